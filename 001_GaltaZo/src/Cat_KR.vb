@@ -1,0 +1,1530 @@
+Imports Autodesk.AutoCAD.Interop.Common
+
+Module Cat_KR
+
+    ''' <summary>
+    ''' This is a module-wide switch read by the profile tables. Every routine that sets it puts it
+    ''' back to False before returning, so it must never stay True between calls.
+    ''' </summary>
+    Private bZF As Boolean = False
+
+    Public Sub KR__ProfileMax_()
+        KVar = {120, 540}
+    End Sub
+    ''' <summary>
+    ''' The list is flat triples {rating, middle, third}, scanned elsewhere in steps of 3 from the
+    ''' top. With bZF, 5000 is dropped and each rating takes the next larger third value; for
+    ''' example, 800 gets 110 instead of 90.
+    ''' </summary>
+    Public Sub KRA_Profiles_()
+        Dim P25 As Short
+        ' Only exact polarity 5 gives 120; 41 and 42 get 100.
+        If CurrentRun(3) = 5 Then
+            P25 = 120
+        Else : P25 = 100
+        End If
+        If bZF Then
+            KVar = {800, P25, 110, 1000, P25, 130, 1250, P25, 190, 1600, P25, 230, 2000, P25, 270, 2500, P25, 380, 3200, P25, 460, _
+                4000, P25, 540}
+        Else
+            KVar = {800, 90, 90, 1000, P25, 110, 1250, P25, 130, 1600, P25, 190, 2000, P25, 230, 2500, P25, 270, 3200, P25, 380, _
+                4000, P25, 460, 5000, P25, 540}
+        End If
+    End Sub
+    ''' <summary>
+    ''' The layout matches KRA with every rating one step up, so a KRC row sits at the same index as
+    ''' its KRA equivalent.
+    ''' </summary>
+    Public Sub KRC_Profiles_()
+        Dim P25 As Short
+        If CurrentRun(3) = 5 Then
+            P25 = 120
+        Else : P25 = 100
+        End If
+        If bZF Then
+            KVar = {1000, P25, 110, 1350, P25, 130, 1600, P25, 190, 2000, P25, 230, 2500, P25, 270, 3200, P25, 380, 4000, P25, 460, 5000, P25, 540}
+        Else
+            KVar = {1000, 90, 90, 1350, P25, 110, 1600, P25, 130, 2000, P25, 190, 2500, P25, 230, 3200, P25, 270, 4000, P25, 380, 5000, P25, 460, 6300, P25, 540}
+        End If
+    End Sub
+
+    Public Sub KR_FLNG__ProfileMax_()
+        KVar = {590, 620}
+    End Sub
+    ''' <summary>
+    ''' Polarities 41 and 42 fold to 4. The middle column is polarity × 100 + 80, so 3 gives 380, 4
+    ''' gives 480 and 5 gives 580.
+    ''' </summary>
+    Public Sub KRA_FLNG_Profiles_()
+        Dim p31 As Short = CurrentRun(3)
+        If p31 >= 40 Then p31 = 4
+        Dim P32 As Short = p31 * 100 + 80
+        KVar = {800, P32, 170, 1000, P32, 190, 1250, P32, 210, 1600, P32, 270, 2000, P32, 310, 2500, P32, 350, 3200, P32, 460, 4000, P32, 540, 5000, P32, 620}
+    End Sub
+    Public Sub KRC_FLNG_Profiles_()
+        ' Only the rating column (every third entry from index 0) is overwritten. The nine KRA
+        ' rows must stay in the same order for these indexes to land on the right rows.
+        KRA_FLNG_Profiles_()
+        KVar(0) = 1000
+        KVar(3) = 1350
+        KVar(6) = 1600
+        KVar(9) = 2000
+        KVar(12) = 2500
+        KVar(15) = 3200
+        KVar(18) = 4000
+        KVar(21) = 5000
+        KVar(24) = 6300
+    End Sub
+
+    Public Sub KR_DB__ProfileMax_()
+        KVar = {314, 540}
+    End Sub
+    Public Sub KRA_DB_Profiles_()
+        Dim P31 As Short = CurrentRun(3)
+        If P31 >= 40 Then P31 = 4
+        Dim P32 As Short
+        If P31 = 5 Then
+            P32 = 314
+        Else
+            P32 = 269
+        End If
+        KVar = {800, P32, 120, 1000, P32, 140, 1250, P32, 155, 1600, P32, 220, 2000, P32, 260, 2500, P32, 300, 3200, P32, 406, _
+            4000, P32, 490, 5000, P32, 566}
+        ' Index 18 is the 3200 row and index 21 the 4000 row. Polarity 4 gives {3200, 255, 425}.
+        ' Polarity 5 also gives {3200, 300, 425} and {4000, 286, 505}.
+        If P31 = 4 Then
+            KVar(19) = 255 : KVar(20) = 425
+        End If
+        If P31 = 5 Then
+            KVar(19) = 300 : KVar(20) = 425 : KVar(22) = 286 : KVar(23) = 505
+        End If
+
+    End Sub
+    Public Sub KRC_DB_Profiles_()
+        KRA_DB_Profiles_()
+        KVar(0) = 1000
+        KVar(3) = 1350
+        KVar(6) = 1600
+        KVar(9) = 2000
+        KVar(12) = 2500
+        KVar(15) = 3200
+        KVar(18) = 4000
+        KVar(21) = 5000
+        KVar(24) = 6300
+    End Sub
+
+    ''' <summary>
+    ''' The table is a flat list of pairs {KRC, KRA}. With bKRC, only even indexes (KRC ratings) are
+    ''' scanned and the following KRA value is returned; otherwise odd indexes are scanned and the
+    ''' preceding KRC value is returned. For example, 1350 gives 1000, and KRA 5000 gives 6300. An
+    ''' unknown rating returns 0.
+    ''' </summary>
+    Private Function KRC2KRA(ByVal rating As Short, ByRef bKRC As Boolean) As Short
+        Dim n, p As Short
+        Dim v As Object = {1000, 800, 1350, 1000, 1600, 1250, 2000, 1600, 2500, 2000, _
+                    3200, 2500, 4000, 3200, 5000, 4000, 6300, 5000}
+        KRC2KRA = 0
+        p = UBound(v)
+        If bKRC Then p -= 1
+        For n = p To 0 Step -2
+            If v(n) = rating Then
+                If bKRC Then
+                    KRC2KRA = v(n + 1)
+                Else : KRC2KRA = v(n - 1)
+                End If
+                Exit For
+            End If
+        Next
+    End Function
+
+    Public Sub KRA_Polarities_()
+        KVar = {3S, 41, 42, 4S, 5S}
+    End Sub
+    Public Sub KRC_Polarities_()
+        KRA_Polarities_()
+    End Sub
+
+    Public Sub KRA_Options_()
+        KVar = {1S}
+    End Sub
+    Public Sub KRC_Options_()
+        KRA_Options_()
+    End Sub
+
+    Public Sub KRA_Caps_()
+        KVar = {"Alim", "Straight", "DirChg", "Acc", "Line", "Supp"}
+    End Sub
+    Public Sub KRC_Caps_()
+        KRA_Caps_()
+    End Sub
+
+    Public Sub KRA_Alims_()
+        Dim nLevel As Short
+        ' If KVar2 is not a Short, p32 stays 0, so all three Modif calls below run.
+        If VarType(KVar) = VariantType.Short Then nLevel = KVar
+        Dim p32 As Short
+        If VarType(KVar2) = VariantType.Short Then p32 = KVar2
+        ' Each row has 12 values, with the code in the second column. The width passed to Modif
+        ' must change with the row layout.
+        KVar = {1224, 609S, 300, 300, 500, 0, 0, 0, 115, 1, 800, 1S, _
+                1224, 610S, 300, 300, 500, 0, 0, 0, 115, 1, 800, 1S, _
+                1224, 673S, 0, 1, 500, 0, 0, 0, 0, 1, 1200, 1S, _
+                1224, 674S, 0, 1, 500, 0, 0, 0, 0, 1, 1200, 1S, _
+                1224, 801S, 0, 1, 700, 0, 0, 0, 0, 1, 2200, 1S, _
+                1224, 802S, 0, 1, 700, 0, 0, 0, 0, 1, 2200, 1S, _
+                1225, 5316S, 0, 1, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1225, 5315S, 0, 1, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1225, 5318S, 0, 1, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1225, 5317S, 0, 1, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1225, 5348S, 0, 1, 500, 0, 0, 0, 0, 1, 1200, 1S, _
+                1225, 5347S, 0, 1, 500, 0, 0, 0, 0, 1, 1200, 1S, _
+                1225, 5350S, 0, 1, 500, 0, 0, 0, 0, 1, 1200, 1S, _
+                1225, 5349S, 0, 1, 500, 0, 0, 0, 0, 1, 1200, 1S, _
+                1225, 5384S, 0, 1, 700, 0, 0, 0, 0, 1, 1200, 1S, _
+                1225, 5383S, 0, 1, 700, 0, 0, 0, 0, 1, 1200, 1S, _
+                1225, 5386S, 0, 1, 700, 0, 0, 0, 0, 1, 1200, 1S, _
+                1225, 5385S, 0, 1, 700, 0, 0, 0, 0, 1, 1200, 1S, _
+                1226, 1640S, 300, 200, 500, 0, 0, 0, 115, 1, 800, 1S, _
+                1226, 1639S, 300, 200, 500, 0, 0, 0, 115, 1, 800, 1S, _
+                1226, 1642S, 300, 200, 500, 0, 0, 0, 115, 1, 800, 1S, _
+                1226, 1641S, 300, 200, 500, 0, 0, 0, 115, 1, 800, 1S, _
+                1226, 1860S, 0, 200, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1226, 1859S, 0, 200, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1226, 1862S, 0, 200, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1226, 1861S, 0, 200, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1226, 1700S, 0, 200, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1226, 1699S, 0, 200, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1226, 1702S, 0, 200, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1226, 1701S, 0, 200, 500, 0, 0, 0, 0, 1, 800, 1S, _
+                1226, 1732S, 0, 200, 500, 0, 0, 0, 0, 1, 2200, 1S, _
+                1226, 1731S, 0, 200, 500, 0, 0, 0, 0, 1, 2200, 1S, _
+                1226, 1734S, 0, 200, 500, 0, 0, 0, 0, 1, 2200, 1S, _
+                1226, 1733S, 0, 200, 500, 0, 0, 0, 0, 1, 2200, 1S, _
+                1216, 2401S, 300, 0, 0, 0, 0, 0, 100, 0, 0, 1S, _
+                1216, 2402S, 300, 0, 0, 0, 0, 0, 100, 0, 0, 1S, _
+                1229, 4257S, 600, 0, 0, 0, 0, 0, 0, 0, 0, 1S, _
+                1229, 4258S, 600, 0, 0, 0, 0, 0, 0, 0, 0, 1S, _
+                1229, 4289S, 600, 0, 0, 0, 0, 0, 0, 0, 0, 1S, _
+                1229, 4290S, 600, 0, 0, 0, 0, 0, 0, 0, 0, 1S, _
+                1229, 4321S, 600, 0, 0, 0, 0, 0, 0, 0, 0, 1S, _
+                1229, 4322S, 600, 0, 0, 0, 0, 0, 0, 0, 0, 1S, _
+                1220, 3584S, 0, 0, 0, 0, 0, 0, 0, 0, 0, 1S}
+        Modif(KVar, 1, 12)
+        If p32 <> 3 And p32 <> 41 And p32 <> 42 Then Modif(4256S, -1S, 0)
+        If p32 <> 4 And p32 <> 5 Then Modif(4288S, -1S, 0)
+        If p32 <> 5 Then Modif(4320S, -1S, 0)
+    End Sub
+    Public Sub KRC_Alims_()
+        ' KRC ratings are mapped to the KRA rating one step lower, and the KRA tables are reused.
+        ' An unlisted rating becomes 0.
+        If VarType(KVar) = VariantType.Short Then KVar = KRC2KRA(KVar, True)
+        KRA_Alims_()
+    End Sub
+
+    ''' <summary>
+    ''' A rating that is not listed, including a KRC rating mapped to 0, leaves KVar unchanged.
+    ''' </summary>
+    Public Sub KRA_Bars_()
+        Dim v1 As Short
+        If VarType(KVar) = VariantType.Short Then v1 = KVar
+        Select Case v1
+            Case 800
+                KVar = {60, 6, 60, 6, 50, 10, 40, 12}
+            Case 1000
+                KVar = {80, 6, 80, 10, 60, 10, 50, 20}
+            Case 1250
+                KVar = {100, 6, 100, 10, 80, 10, 60, 20, 50, 20}
+            Case 1600
+                KVar = {160, 6, 120, 10, 100, 10, 80, 20, 60, 20}
+            Case 2000
+                KVar = {200, 6, 120, 20, 100, 20, 80, 20}
+            Case 2500
+                KVar = {240, 6, 200, 10, 160, 10, 120, 20, 100, 30}
+            Case 3200
+                KVar = {320, 6, 200, 20, 160, 20, 120, 30, 100, 40}
+            Case 4000
+                KVar = {400, 6, 200, 20, 160, 30, 120, 40, 100, 50}
+            Case 5000
+                KVar = {480, 6, 200, 30, 160, 40, 120, 50}
+        End Select
+    End Sub
+    Public Sub KRC_Bars_()
+        If VarType(KVar) = VariantType.Short Then KVar = KRC2KRA(KVar, True)
+        KRA_Bars_()
+    End Sub
+
+    Public Sub KRA_Straights_()
+        Dim p11 As Short
+        If VarType(KVar) = VariantType.Short Then p11 = KVar
+        Dim p42 As Short
+        If VarType(KVar2) = VariantType.Short Then p42 = KVar2
+        If p42 >= 40 Then p42 = 4
+        ' Each row has 9 values, which matches the width passed to Modif.
+        KVar = {1010, 5639S, 0, 0, 0, 0, 300, 3000, 1S, _
+            1010, 5638S, 0, 0, 0, 0, 500, 3000, 1S, _
+            1014, 7200S, 1000, 0, 0, 0, 0, 0, 1S, _
+            1014, 7264S, 1000, 0, 0, 0, 0, 0, 1S, _
+            1014, 7296S, 1000, 0, 0, 0, 0, 0, 1S, _
+            1014, 7456S, 1000, 0, 0, 0, 0, 0, 1S, _
+            1014, 7521S, 1000, 0, 0, 0, 0, 0, 1S, _
+            1014, 7522S, 1000, 0, 0, 0, 0, 0, 1S}
+        Modif(KVar, 1, 9)
+        If p42 <> 4 And p42 <> 5 Then Modif(7264S, -1S, 0)
+        If p11 = 5000 Then
+            Modif(5638S, -1S, 0)
+            Modif(7520S, -1S, 0)
+        End If
+    End Sub
+    Public Sub KRC_Straights_()
+        If VarType(KVar) = VariantType.Short Then KVar = KRC2KRA(KVar, True)
+        KRA_Straights_()
+    End Sub
+
+    Public Sub KRA_DirChgs_()
+        Dim rInner As Short
+        Dim lLeg As Short
+        Dim lMax1 As Short
+        Dim lMid As Short
+        Dim lShort As Short
+        Dim lMax2 As Short
+
+        Dim p11 As Short
+        If VarType(KVar) = VariantType.Short Then p11 = KVar
+        Dim p42 As Short
+        If VarType(KVar2) = VariantType.Short Then p42 = KVar2
+        If p42 >= 40 Then p42 = 4
+        ' Ratings up to 2500, and a non-Short input read as 0, take the smaller geometry set.
+        If p11 <= 2500 Then
+            rInner = 350
+            lLeg = 1150
+            lMax1 = 1000
+            lMid = 700
+            lShort = 500
+            lMax2 = 1400
+        Else
+            rInner = 500
+            lLeg = 1000
+            lMax1 = 1500
+            lMid = 1000
+            lShort = 700
+            lMax2 = 2000
+        End If
+        Dim dOffset As Short
+        Select Case p11
+            Case 800
+                dOffset = 90
+            Case 1000
+                dOffset = 105
+            Case 1250
+                dOffset = 115
+            Case 1600
+                dOffset = 145
+            Case 2000
+                dOffset = 165
+            Case 2500
+                dOffset = 185
+            Case 3200
+                dOffset = 240
+            Case 4000
+                dOffset = 280
+            Case 5000
+                dOffset = 320
+        End Select
+        ' Polarity 5 adds 10 to every offset except 800. For example, 1000 gives 115, and an
+        ' unlisted rating stays 0.
+        If dOffset > 90 And p42 = 5 Then dOffset = dOffset + 10
+
+        ' Each row has 15 values, which matches the width passed to Modif.
+        KVar = {1111, 10821S, 300, 300, 1200, 300, 300, 1200, 0, 0, 0, 0, 1000, 1500, 1S, _
+                1111, 10820S, 300, 300, 1200, 300, 300, 1200, 0, 0, 0, 0, 1000, 1500, 1S, _
+                1111, 10789S, 300, 300, 1200, 300, 300, 1200, 0, 0, 0, 0, 1000, 1500, 1S, _
+                1111, 10788S, 300, 300, 1200, 300, 300, 1200, 0, 0, 0, 0, 1000, 1500, 1S, _
+                1111, 10882S, rInner, rInner, lLeg, rInner, rInner, lLeg, 0, 0, 0, 0, lMax1, 1500, 1S, _
+                1111, 10881S, 500, 500, 1000, 500, 500, 1000, 0, 0, 0, 0, 1500, 1500, 1S, _
+                1111, 10850S, rInner, rInner, lLeg, rInner, rInner, lLeg, 0, 0, 0, 0, lMax1, 1500, 1S, _
+                1111, 10849S, 500, 500, 1000, 500, 500, 1000, 0, 0, 0, 0, 1500, 1500, 1S, _
+                1112, 11331S, rInner, rInner, lLeg, rInner, rInner, lShort, rInner, rInner, lLeg, 0, 0, 2000, 1S, _
+                1112, 11299S, rInner, rInner, lLeg, rInner, rInner, lShort, rInner, rInner, lLeg, 0, 0, 2000, 1S, _
+                1112, 11400S, rInner, rInner, lLeg, rInner, rInner, lShort, rInner, rInner, lLeg, 0, 0, 2000, 1S, _
+                1112, 11368S, rInner, rInner, lLeg, rInner, rInner, lShort, rInner, rInner, lLeg, 0, 0, 2000, 1S, _
+                1113, 11857S, 0, 300, 700, 0, 1, 700, 0, 300, 700, 0, 0, 1200, 1S, _
+                1113, 11825S, 0, 300, 700, 0, 1, 700, 0, 300, 700, 0, 0, 1200, 1S, _
+                1113, 11922S, 0, rInner, 700, 0, 10, lMid, 0, rInner, 700, 0, 0, lMax2, 1S, _
+                1113, 11890S, 0, rInner, 700, 0, 10, lMid, 0, rInner, 700, 0, 0, lMax2, 1S, _
+                1114, 12554S, 0, 300, 700, 0, dOffset, lMid, 0, rInner, lMid, 0, 0, lMax2, 1S, _
+                1114, 12521S, 0, 300, 700, 0, dOffset, lMid, 0, rInner, lMid, 0, 0, lMax2, 1S, _
+                1114, 12489S, 0, 300, 700, 0, dOffset, lMid, 0, rInner, lMid, 0, 0, lMax2, 1S, _
+                1114, 12458S, 0, 300, 700, 0, dOffset, lMid, 0, rInner, lMid, 0, 0, lMax2, 1S, _
+                1114, 12681S, 0, rInner, lMid, 0, dOffset, lMid, 0, 300, 700, 0, 0, lMax2, 1S, _
+                1114, 12650S, 0, rInner, lMid, 0, dOffset, lMid, 0, 300, 700, 0, 0, lMax2, 1S, _
+                1114, 12618S, 0, rInner, lMid, 0, dOffset, lMid, 0, 300, 700, 0, 0, lMax2, 1S, _
+                1114, 12585S, 0, rInner, lMid, 0, dOffset, lMid, 0, 300, 700, 0, 0, lMax2, 1S}
+        Modif(KVar, 1, 15)
+        If p11 = 5000 Then
+            Modif(10756S, -1S, 0)
+            Modif(10753S, -1S, 0)
+        End If
+    End Sub
+    Public Sub KRC_DirChgs_()
+        If VarType(KVar) = VariantType.Short Then KVar = KRC2KRA(KVar, True)
+        KRA_DirChgs_()
+    End Sub
+
+    Public Sub KRA_Tapoffs_()
+        KVar = {0}
+    End Sub
+    Public Sub KRC_Tapoffs_()
+        KRA_Tapoffs_()
+    End Sub
+
+    Public Sub KRA_Accs_()
+        ' Each row has 10 values, with the code first. In these rows column 7 holds 4000; KRC
+        ' passes 5000 with position 7 for &H5C01 and &H5202.
+        KVar = {&H5201S, 1411, 1411, 0, "KR???YA?", "KR_joint", 0, 0, 0, &H400S, _
+                &H5C01S, 1411, 1411, 0, "KR?!!YA?", "KR_joint", 0, 4000, 0, &H400S, _
+                &H5202S, 1411, 1410, 0, "KRB??FM??", "KR_jointFM", 0, 4000, 0, &H400S, _
+                &H5801S, 1446, 0, 0, "KRB??CF??", "KR_cf", 0, 0, 0, &H400S}
+        Modif(KVar, 0, 10)
+    End Sub
+    Public Sub KRC_Accs_()
+        KRA_Accs_()
+        Modif(&H5C01S, 5000, 7)
+        Modif(&H5202S, 5000, 7)
+    End Sub
+
+    ''' <summary>
+    ''' Entries are triples {code, 0, template}. Placeholders are filled by KR__FinishRef_:
+    ''' character 3 is the range letter, 4-5 the rating, 8 the polarity, 9-10 a length or type code,
+    ''' and "_inv" marks inversion.
+    ''' </summary>
+    Public Sub KR__Refs_()
+        KVar = {5639S, 0, "KR???ET?ll", 5638S, 0, "KR???FT?ll", 7200S, 0, "KR???DB?", 7264S, 0, "KR???TN?", 7296S, 0, "KR???TP?", 7456S, 0, "KR???TO?", 7520S, 0, "KR???RU?", _
+               10757S, 0, "KR???LP?ll", 10756S, 0, "KR???FP?ll", 10754S, 0, "KR???LC?ll", 10753S, 0, "KR???FC?ll", 11267S, 0, "KR???TD?ll", 11272S, 0, "KR???TC?ll", _
+               11793S, 0, "KR???ZP?", 11794S, 0, "KR???ZC?", 12544S, 0, "KR???CP?2", 12512S, 0, "KR???CP?1", 12480S, 0, "KR???CP?1", 12448S, 0, "KR???CP?2", 12672S, 0, "KR???CP?1_inv", _
+               12640S, 0, "KR???CP?2_inv", 12608S, 0, "KR???CP?2_inv", 12576S, 0, "KR???CP?1_inv", 512S, 0, "KR???ER?0x", 5120S, 0, "KR???ER?0x", 1536S, 0, "KR???EL?0x", _
+               2048S, 0, "KR???ER?9", 4096S, 0, "KR???RT?0x", 3584S, 0, "KRB??FA??"}
+    End Sub
+
+    ''' <summary>
+    ''' Input is a reference template in KVar and a parameter array in KVar2. The output is the
+    ''' finished reference in KVar and the parameter array, possibly updated, in KVar2. TxtRating
+    ''' reads the profile list back through KVar, so the inputs are copied to s1 and v12 first and
+    ''' KVar is written only at the end.
+    ''' </summary>
+    Public Sub KR__FinishRef_()
+        Dim s1 As String = KVar
+        Dim r11 As String
+        Dim vValue As Object
+        Dim v12 As Object = KVar2
+        Dim ip12 As Short
+        KVar = ""
+        Dim p21 As Object
+        Dim wOneItem As Short
+        Dim p31 As Short = CurrentRun(2)
+        Dim p42 As Short = CurrentRun(3)
+        If p42 >= 40 Then p42 = 4
+        ' Character 3 becomes the last letter of the run name, and character 8 becomes the
+        ' polarity digit, with 41 and 42 folded to 4. For example, "KR???ET?ll" on run KRA with
+        ' polarity 5 becomes "KRA??ET5ll". KRB templates already hold B at position 3 and keep it.
+        If Mid(s1, 3, 1) = "?" Then s1 = Left(s1, 2) & Right(CurrentRun(1), 1) & Mid(s1, 4)
+        If Mid(s1, 8, 1) = "?" Then s1 = Left(s1, 7) & Format(p42, "0") & Mid(s1, 9)
+        ' The "ll" pair is replaced from parameter 200, the length. If parameter 201 exists, the
+        ' pair becomes a single elbow letter, so the result is one character shorter than the
+        ' template.
+        If Mid(s1, 9, 2) = "ll" And FindParam(200, v12, vValue, p21) Then
+            'elbow straight
+            ip12 = vValue
+            ' A nonzero p21 whose size is below the length caps the length used for the code.
+            If p21 <> 0 And Math.Abs(p21) < ip12 Then ip12 = Math.Abs(p21)
+            If FindParam(201, v12, vValue, p21) Then 'additonal length
+                ip12 += vValue
+                If FindParam(208, v12, vValue, p21) Then 'final elbow type
+                    ' The combined length is compared with a limit. The limit is 2000 for TC and
+                    ' TD, 1500 for FC, and 1500 for LC above 2500 on KRA or above 3200 on KRC;
+                    ' otherwise it is 1000. Up to the limit gives "B", above it gives "C", and
+                    ' without parameter 208 the letter is "A".
+                    Dim lmax As Short = 1000
+                    r11 = Mid(s1, 6, 2)
+                    If CurrentRun(1) = "KRA" Then
+                        ' p21 is reused here as a Boolean for the high-rating test.
+                        p21 = p31 > 2500
+                    Else
+                        p21 = p31 > 3200
+                    End If
+                    If (r11 = "LC" And p21) Or r11 = "FC" Then lmax = 1500
+                    If r11 = "TC" Or r11 = "TD" Then lmax = 2000
+                    If ip12 <= lmax Then
+                        r11 = "B"
+                    Else : r11 = "C"
+                    End If
+                Else : r11 = "A"
+                End If
+            Else
+                ' The length is rounded up to the next 500 step, so 1800 becomes "20".
+                If FindParam(208, v12, vValue, p21) Then 'bend degrees
+                    If ip12 <= 3000 Then r11 = "30"
+                    If ip12 <= 2500 Then r11 = "25"
+                    If ip12 <= 2000 Then r11 = "20"
+                    If ip12 <= 1500 Then r11 = "15"
+                    If ip12 <= 1000 Then r11 = "10"
+                Else
+                    ' Otherwise the length is written in hundreds with two digits, so 950 becomes
+                    ' "09" and 1250 becomes "12".
+                    r11 = Left(Format(ip12 \ 100, "00"), 2)
+                End If
+            End If
+            s1 = Left(s1, 8) & r11 & Mid(s1, 11)
+        End If
+        If Mid(s1, 9, 2) = "0x" Then
+            'type_BYTE
+            vValue = (v12(0) And &H7E00)
+            ' Bits &H1E0 of the code are divided by 32 and reduced by 2. For example, &HC0 gives 6
+            ' - 2 = 4. The result is the single digit written at position 9.
+            ip12 = CShort(v12(0) And &H1E0) / 32 - 2
+            If ip12 = 1 And (vValue = &H200 Or vValue = &H600) Then
+                If FindParam(208, v12, vValue, p21) Then 'bend degrees
+                    ip12 = 2
+                End If
+            End If
+            If (vValue = &H200 And ip12 = 7) Or (vValue = &H600 And ip12 = 4) Then
+                ' The parameter id depends on polarity: 206 for 3, 207 for 4 and 219 for 5.
+                ' Parameter 204 minus that value, plus parameter 221, above 1100 raises the digit
+                ' by one.
+                If p42 = 5 Then wOneItem = 219 Else wOneItem = 206 + p42 - 3
+                If FindParam(wOneItem, v12, vValue, p21) Then wOneItem = vValue
+                If FindParam(204, v12, vValue, p21) Then wOneItem = vValue - wOneItem
+                If FindParam(221, v12, vValue, p21) Then wOneItem = wOneItem + vValue
+                If wOneItem > 1100 Then ip12 += 1
+            End If
+
+            If ip12 = 8 And vValue = &H600 Then ip12 = 3
+            s1 = Left(s1, 8) & Format(ip12, "0") & Mid(s1, 11)
+        End If
+
+        ' ip12 selects the rating text. -1 means none. 0 means the rating for "??". 1 means the
+        ' third profile column for KRB. 2 means the next rating for "!!".
+        ip12 = -1
+        If Mid(s1, 4, 2) = "??" Then
+            If Left(s1, 3) = "KRB" Then
+                ip12 = 1 '?? is Byte 1
+            Else
+                ip12 = 0 '?? is Byte 0
+            End If
+        End If
+        If Mid(s1, 4, 2) = "!!" Then ip12 = 2
+        If ip12 >= 0 Then
+            ' bZF is raised only for F-type templates other than FA, so that the profile lookup
+            ' inside TxtRating uses the shifted table. It is lowered again at once so it does not
+            ' leak into later calls.
+            If Mid(s1, 6, 1) = "F" And Mid(s1, 7, 1) <> "A" Then
+                bZF = True
+            End If
+            ' Two placeholder characters are replaced by four digits, which moves every later
+            ' position right by two. For example, "KRA??ET5B" becomes "KRA1000ET5B", so the type
+            ' code sits at positions 8-9 for KR__Supports_.
+            s1 = Left(s1, 3) & TxtRating(ip12) & Mid(s1, 6)
+            ' For KRB, a remaining "?" at position 11 replaces everything from position 10 with
+            ' the middle column divided by 10. For example, "KRB0190FM??" with a middle value of
+            ' 100 gives "KRB0190FM10".
+            If ip12 = 1 And Mid(s1, 11, 1) = "?" Then s1 = Left(s1, 9) & TxtRating(10)
+            bZF = False
+        End If
+
+
+        ' The "_inv" suffix is not part of the reference. It only sets parameter 212 to 1.
+        If Right(s1, 4) = "_inv" Then
+            s1 = Left(s1, Len(s1) - 4)
+            UpdateParam(212, v12, 1, 0) 'invert elbows
+        End If
+        KVar = s1
+        KVar2 = v12
+    End Sub
+    Public Sub KR__FinishDim_()
+        Dim s1 As String = KVar
+        Dim v12 As Object = KVar2
+        Dim v21, v22 As Object
+        Dim s2 As String
+        Dim p11, p13, p14, lStartElement As Short
+        Dim pnt1 As Short = (v12(0) And &H7E00)
+
+        s1 = Replace(s1, "l=", "x=")
+        s1 = Replace(s1, "a=", "x=")
+        s1 = Replace(s1, "b=", "y=")
+
+        ' Each Replace keeps the string length, so the position of "c=" found before them stays
+        ' valid. Example: "x=100,y=200,c=300" becomes "x=100,y=300,z=200". This relies on the z=
+        ' entry coming before c= with one separator in front of it.
+        p11 = InStr(1, s1, "c=")
+        If p11 > 0 Then
+            s1 = Replace(s1, "y=", "z=")
+            s1 = Replace(s1, "c=", "y=")
+            p13 = InStr(1, s1, "z=")
+            s2 = Mid(s1, p13 - 1, p11 - p13)
+            s1 = Left(s1, p13 - 1) & Mid(s1, p11) & s2
+        End If
+
+        ' Type &H1400 rewrites the z= value as start element plus parameter 200. The start element
+        ' uses the same offsets as pt1(2) in KR__Alim3D_, so the two must change together. For
+        ' example, &HE0 with parameter 222 = 20, polarity 5 and length 500 gives z=660.
+        If pnt1 = &H200 Or pnt1 = &H600 Or pnt1 = &H1400 Then
+            s1 = Replace(s1, "x=", "z=")
+            If pnt1 = &H1400 Then
+                p13 = CurrentRun(3)
+                If p13 >= 40 Then p13 = 4
+                p14 = (v12(0) And &H1E0)
+                If p14 = &HC0 Then
+                    If FindParam(221, v12, v21, v22) Then
+                    Else : v21 = 0
+                    End If
+                    lStartElement = 85 + v21
+                ElseIf p14 = &HE0 Then
+                    If FindParam(222, v12, v21, v22) Then
+                    Else : v21 = 0
+                    End If
+                    lStartElement = 100 + v21
+                    If p13 = 5 Then lStartElement += 40
+                ElseIf p14 = &H100 Then
+                    If FindParam(222, v12, v21, v22) Then
+                    Else : v21 = 0
+                    End If
+                    Call Execute("_Profiles")
+                    ' If the run rating is not in the list, the first row's third value is used.
+                    lStartElement = KVar(2)
+                    For p13 = UBound(KVar) - 2 To 0 Step -3
+                        If CurrentRun(2) = KVar(p13) Then
+                            lStartElement = KVar(p13 + 2)
+                            Exit For
+                        End If
+                    Next
+                    lStartElement = lStartElement + v21 + 130 ' origin
+                    If lStartElement > 480 Then lStartElement = 480
+                End If
+                If lStartElement > 0 And FindParam(200, v12, v21, v22) Then
+                    lStartElement += v21
+                    p13 = InStr(1, s1, "z=")
+                    p11 = InStr(p13, s1, ",")
+                    ' Only the z= value is replaced, up to the next comma. Anything after it is
+                    ' kept.
+                    If p11 = 0 Then s2 = "" Else s2 = Mid(s1, p11)
+                    s1 = Left(s1, p13 + 1) & Format(lStartElement, "0") & s2
+                End If
+            End If
+        End If
+        ' Replace can return Nothing for an empty input, so s1 is normalised before concatenation.
+        If s1 Is Nothing Then s1 = ""
+
+        ' Most parts get a polarity prefix, such as "n=3L+PE," for polarity 41. It uses the
+        ' unfolded CurrentRun(3), so 41 and 42 keep their own labels, and any other value gives
+        ' "?". &HE00 and the &H52xx–&H5Cxx accessory group have no prefix, except &H5201 and
+        ' &H5C01.
+        s2 = "n="
+        If pnt1 = &HE00 Then s2 = ""
+        If (pnt1 = &H5200 Or pnt1 = &H5400 Or pnt1 = &H5600 Or pnt1 = &H5800 Or pnt1 = &H5A00 Or pnt1 = &H5C00) AndAlso _
+                    (v12(0) <> &H5201S And v12(0) <> &H5C01S) Then s2 = ""
+        If Not s2 = "" Then
+            Select Case CurrentRun(3)
+                Case 3 : s2 += "3L"
+                Case 41 : s2 += "3L+PE"
+                Case 42 : s2 += "3L+PEN"
+                Case 4 : s2 += "3L+N"
+                Case 5 : s2 += "3L+N+PE"
+                Case Else : s2 += "?"
+            End Select
+            If s1 <> "" Then s2 += ","
+            s1 = s2 & s1
+        End If
+        KVar = s1
+    End Sub
+
+    ''' <summary>
+    ''' If k is below 1, the result is the run rating as 4 digits. If k is 1, it is the third
+    ''' profile column as 4 digits. If k is 2, it is the rating of the next row. Any other k gives
+    ''' the middle column divided by 10 as 2 digits. A rating missing from the list falls back to
+    ''' the first row's third value, with a middle value of 0.
+    ''' </summary>
+    Private Function TxtRating(ByRef k As Short) As String
+        Dim s As String
+
+        Dim p2, n, lStartElement As Short
+        Dim p31 As Short = CurrentRun(2)
+        If k < 1 Then
+            s = Format(p31, "0000")
+        Else
+            Call Execute("_Profiles")
+            p2 = KVar(2)
+            For n = UBound(KVar) - 2 To 0 Step -3
+                If p31 = KVar(n) Then
+                    lStartElement = KVar(n + 1)
+                    p2 = KVar(n + 2)
+                    Exit For
+                End If
+            Next
+            If k = 2 Then
+                ' On the last row there is no next rating, so the row's own rating is kept. For
+                ' example, KRA 1250 gives "1600", and 5000 stays "5000".
+                If n + 3 <= UBound(KVar) Then p31 = KVar(n + 3)
+                s = Format(p31, "0000")
+            ElseIf k = 1 Then
+                s = Format(p2, "0000")
+            Else : s = Format(lStartElement \ 10, "00")
+            End If
+        End If
+        TxtRating = s
+
+    End Function
+
+    ''' <summary>
+    ''' begin inverts binv so that start and end pieces face each other. Retract and height are read
+    ''' from KVar and KVar2 straight after ExplodeStretch, so nothing may touch KVar in between. The
+    ''' UCS is then moved by retract so the next profile starts after the end piece.
+    ''' </summary>
+    Public Sub KR_Begin3D(ByRef retract As Short, ByRef height As Short, ByVal begin As Boolean, ByVal binv As Boolean)
+        Dim c1x As AcadBlockReference
+        Dim s As String
+
+        If begin Then binv = Not binv
+        If binv Then
+            s = "devsnap1"
+            Call Insert(s, PT000, 50, 180)
+        Else
+            s = "devsnap2"
+            Call Insert(s, PT000, 50, 180)
+        End If
+
+        s = "KR_ending"
+        c1x = Insert(s, PT000, 1, 0)
+        Call Dev_3D.ExplodeStretch(c1x, True, False, "0")
+        retract = KVar
+        height = KVar2(1)
+        Call UCS("TRANSX", retract)
+
+    End Sub
+    ''' <summary>
+    ''' This mirrors KR_Begin3D: the end piece is rotated 180 and the snap is rotated 0.
+    ''' </summary>
+    Public Sub KR_End3D(ByVal binv As Boolean)
+        Dim c1x As AcadBlockReference
+        Dim s As String
+
+        s = "KR_ending"
+        c1x = Insert(s, PT000, 1, 180)
+        Call Dev_3D.ExplodeStretch(c1x, True, True, "0")
+        If binv Then
+            s = "devsnap1"
+            Call Insert(s, PT000, 50, 0)
+        Else
+            s = "devsnap2"
+            Call Insert(s, PT000, 50, 0)
+        End If
+
+    End Sub
+
+    Public Sub KR__Straight3D_()
+        Dim p11 As Short
+        Dim v12 As Object
+        Dim p2x, p12, p41, p51, p31, height As Short
+        Dim p22, limit, lStartElement As Object
+        Dim c1x As AcadBlockReference
+        Dim b3Param As String
+        Dim s3Param As String
+        Dim sLetter As String
+        Dim z_Param(2) As Double
+        Dim bIsOriginal As Boolean
+        Dim b2064 As Boolean, binv As Boolean
+
+        v12 = KVar
+        p11 = v12(0)
+        bIsOriginal = False
+        If FindParam(218, v12, lStartElement, limit) Then
+            If lStartElement > 0 Then bIsOriginal = True
+        End If
+        binv = bIsOriginal
+
+        ' Bits &H7E00 give the type, and the low 5 bits give the variant tested for the F profile.
+        Dim p13 As Integer = (p11 And &H7E00)
+        b2064 = False
+        p12 = p11 And &H1F
+        If p12 = 6 Or p11 = &H1D62 Then
+            bZF = True
+        End If
+        FindParam(200, v12, lStartElement, p22)
+        p41 = lStartElement
+
+        Call KR_Begin3D(p2x, height, True, bIsOriginal)
+        If Not p13 = &H1C00 Then
+            If bZF Then
+                Call UCS("PUSH")
+                Call UCS("TRANSX", 150 - p2x)
+                ' The F profile is shortened by 150 at each end. PUSH and POP leave the main UCS
+                ' unchanged for the profile that follows.
+                Call Dev_3D.InsertProfile(p41 - 300, binv, "F")
+                Call UCS("POP")
+            End If
+            ' The straight is the length minus one retract at each end.
+            Call Dev_3D.InsertProfile(p41 - p2x - p2x, binv)
+        Else
+            ' The insert is centred; the UCS has already been moved by one retract. &H160 shifts
+            ' it by +100 when the low bits are 1, otherwise by -100.
+            z_Param(0) = p41 / 2 - p2x
+            z_Param(1) = 0
+            z_Param(2) = 0
+            sLetter = CurrentRun(1)
+            Select Case p11 And &H1E0
+                Case &H60
+                    s3Param = "KR_atn"
+                    b2064 = True
+                Case &H80
+                    s3Param = "KR_atp"
+                Case &H120
+                    s3Param = "KR_ato"
+                Case &H160
+                    s3Param = "KR_aru"
+                    bZF = True
+                    If p12 = 1 Then p31 = 100 Else p31 = -100
+                Case Else 'basic atenuator
+                    s3Param = "KR_adb"
+                    b3Param = "_DB"
+            End Select
+            z_Param(0) += p31
+            c1x = Insert(s3Param, z_Param, 1, 0)
+            If Not c1x Is Nothing And Not Right(s3Param, 1) = "0" Then
+                ' Only the default case sets b3Param, so the "_DB" suffix is present only while
+                ' this insert is exploded. The run name is restored afterwards in every case.
+                CurrentRun(1) = CurrentRun(1) + b3Param
+                Call Dev_3D.ExplodeStretch(c1x, True, False, "0")
+                CurrentRun(1) = Left(CurrentRun(1), 3)
+            End If
+            CurrentRun(1) = sLetter
+            ' For &H1D01 the first half is drawn without the F profile and the second half with
+            ' it. For &H1D02 the F profile is cleared for the second half.
+            If p11 = &H1D01 Then bZF = False
+            ' p51 is taken from KVar as left by the insert and explode above. Example: length
+            ' 3000, retract 50, p51 100, shift 100 gives halves of 1450 and 1250 with 200 between,
+            ' which is 2900 = 3000 − 2 × 50.
+            p51 = KVar
+            limit = p41 / 2 - p2x - p51 + p31
+            Call Dev_3D.InsertProfile(limit, binv)
+            Call UCS("TRANSX", p51 + p51) 'move the coordinate system for next segment
+            If p11 = &H1D01 Then bZF = True
+            If p11 = &H1D02 Then bZF = False
+            If b2064 Then
+                'retract to go the other direction and add more straight
+                Call UCS("TRANSX", p41 / 2 - p51)
+                Call UCS("ROTZ", , 180, 0)
+                Call KR_Begin3D(p2x, height, True, bIsOriginal)
+                Call Dev_3D.InsertProfile(p41 / 2 - p2x - p51, binv)
+                Call UCS("ROTZ", , 180, 0)
+                Call UCS("TRANSX", p41 / 2 - p2x - p51)
+            Else
+                Call Dev_3D.InsertProfile(p41 / 2 - p2x - p51 - p31, binv)
+            End If
+        End If
+        Call UCS("TRANSX", p2x)
+        ' With b2064 the second KR_Begin3D already drew the end piece, so no end piece is added
+        ' here.
+        If Not b2064 Then Call KR_End3D(bIsOriginal)
+        bZF = False
+    End Sub
+
+    Public Sub KR__Elbow3D_()
+        Dim p11 As Short
+        Dim p12, p13 As Short
+        Dim p22, p31, p33 As Short
+        Dim v12 As Object
+        Dim p41, p42, p51 As Object
+        Dim p44 As Object
+        Dim Param_p3, bIsOriginal As Boolean
+        Dim c1x As AcadBlockReference
+        Dim s3Param As String
+        Dim z_Param(2) As Double
+
+        v12 = KVar
+        p11 = v12(0) And &H7E00
+        p22 = v12(0) And &H1E0
+        bIsOriginal = False
+        If FindParam(218, v12, p41, p44) Then
+            If p41 > 0 Then
+                bIsOriginal = True
+            End If
+        End If
+        Param_p3 = bIsOriginal
+        p12 = v12(0) And &H1F
+        ' Low bits 1 and 4 draw the extra F profile, trimmed by 150 at each end.
+        If p12 = 1 Or p12 = 4 Then
+            bZF = True
+        End If
+        Call KR_Begin3D(p13, p31, True, bIsOriginal)
+        If bZF Then
+            Call UCS("PUSH")
+            Call UCS("TRANSX", 150 - p13)
+            p51 = Dev_3D.GetPathFromParams(v12, 150, 150, 1)
+            Call Dev_3D.InsertProfile(p51, Param_p3, "F")
+            Call UCS("POP")
+        End If
+        Call UCS("PUSH")
+        p51 = Dev_3D.GetPathFromParams(v12, p13, p13, 1)
+        Call Dev_3D.InsertProfile(p51, Param_p3)
+        Call UCS("TRANSX", p13)
+        Call KR_End3D(bIsOriginal)
+        If p11 = &H2C00 Then
+            ' The UCS returns to the frame saved before the first leg and saves it again, so the
+            ' second leg starts at the same point.
+            Call UCS("POP+PUSH")
+            p51 = Dev_3D.GetPathFromParams(v12, p13, p13, 2)
+            Call Dev_3D.InsertProfile(p51, Param_p3)
+            Call UCS("TRANSX", p13)
+            Call KR_End3D(bIsOriginal)
+            If p12 = 3 Then
+                Call Execute("_Profiles")
+                For n As Integer = UBound(KVar) - 2 To 0 Step -3
+                    If KVar(n) = CurrentRun(2) Then
+                        p33 = KVar(n + 1)
+                        Exit For
+                    End If
+                Next
+                FindParam(202, v12, p41, p42)
+                ' The KR_td insert is placed from parameter 202 and the middle profile value. For
+                ' example, a middle value of 100 gives a y shift of (100 − 150) / 2 = −25. An
+                ' unlisted rating leaves p33 at 0.
+                z_Param(0) = -p41 - p33 / 2
+                z_Param(1) = (p33 - 150) / 2
+                z_Param(2) = 0
+                If p22 = &H20 Then 'rotate 180 degrees to make elbow correct
+                    Call UCS("ROTX", , 180)
+                End If
+                s3Param = "KR_td"
+                c1x = Insert(s3Param, z_Param, 1, 0)
+                Call Dev_3D.ExplodeStretch(c1x, True, False, "!W")
+            End If
+        End If
+        ' This pairs with the PUSH before the first leg and runs on both the one-leg and two-leg
+        ' paths.
+        Call UCS("FORGET")
+        bZF = False
+
+    End Sub
+
+    Public Sub KR__Alim3D_()
+        Dim p11, p12, p13 As Short
+        Dim v12 As Object
+        Dim p2x, p42 As Short
+        Dim p21, p22, p23, p31, p32, p33, p41, p43, p44 As Short
+        Dim pt1(2) As Short
+        Dim sngValue(4) As Double
+        Dim p3x, p4x As Object
+        Dim s1 As String
+        Dim sngMathValue As Double
+        Dim bFlip, bElbows As Boolean
+        Dim bIsOriginal, bIsBarLess, bSide, bInv As Boolean
+        Dim c1x As AcadBlockReference
+        Dim s3Param As String
+
+        v12 = KVar
+        ' The code is split into three bit fields: type (&H7E00), variant (&H1E0) and low bits
+        ' (&H1F).
+        p11 = v12(0) And &H7E00
+        p12 = v12(0) And &H1E0
+        p13 = v12(0) And &H1F
+        p22 = CurrentRun(2)
+        p31 = CurrentRun(3)
+        If p31 >= 40 Then p31 = 4
+        bIsOriginal = False
+        If FindParam(218, v12, p3x, p4x) Then
+            If p3x > 0 Then
+                bIsOriginal = True
+            End If
+        End If
+        bElbows = bIsOriginal
+        ' This path and the &H1000 path leave pt1(1) at 0, so the bar block below is skipped for
+        ' them.
+        If p11 = &HE00 Then 'close branch
+            c1x = Insert("KR_close", PT000, 1, 0)
+            If Not c1x Is Nothing Then
+                Call Dev_3D.ExplodeStretch(c1x, True, False, "0")
+            End If
+        ElseIf p11 = &H1000 Then 'control damper retract
+            pt1(0) = 0
+            pt1(1) = 0
+            If CurrentRun(1) = "KRC" Then
+                p32 = KRC2KRA(p22, True)
+            Else : p32 = p22
+            End If
+            ' The KT run gets the KRA-equivalent rating, with 5000 capped to 4000.
+            If p32 = 5000 Then p32 = 4000
+            p21 = 180
+        Else
+            If FindParam(220, v12, p3x, p4x) Then
+                sngValue(0) = p3x
+            End If
+            If FindParam(222, v12, p3x, p4x) Then
+                sngValue(1) = p3x
+            End If
+            If FindParam(221, v12, p3x, p4x) Then
+                sngValue(2) = p3x
+            End If
+            ' A value above 240 is halved, and sngValue(3) is set to −30. For example, 300 gives
+            ' 150.
+            If p3x > 240 Then
+                sngValue(2) = sngValue(2) / 2
+                sngValue(3) = -30
+            End If
+
+            Call Execute("_Profiles")
+            For p33 = UBound(KVar) - 2 To 0 Step -3
+                If p22 = KVar(p33) Then
+                    p41 = KVar(p33 + 1)
+                    p43 = KVar(p33 + 2)
+                    Exit For
+                End If
+            Next
+            pt1(1) = -50
+            pt1(2) = p43
+            If Not FindParam(208, v12, p3x, p4x) Then
+                bIsBarLess = True 'barless
+                If p11 = &H200 Or p11 = &H600 Then
+                    s1 = "KR_flng"
+                ElseIf p11 = &H800 Then
+                    s1 = "KR_cbl"
+                    ' The cable box size follows the third profile column. For example, 190 gives
+                    ' "KR_cbl800", and anything above 270 gives "KR_cbl900".
+                    If p43 <= 90 Then
+                        s1 = s1 & "400"
+                    ElseIf p43 <= 150 Then
+                        s1 = s1 & "600"
+                    ElseIf p43 <= 270 Then
+                        s1 = s1 & "800"
+                    Else : s1 = s1 & "900"
+                    End If
+                End If
+            End If
+
+            If p11 = &H200 Or p11 = &H800 Then
+                If p12 = &HA0 Then
+                    If p31 < 5 Then
+                        sngMathValue = 85 + sngValue(1)
+                    Else
+                        sngMathValue = 125 + sngValue(1)
+                    End If
+                ElseIf p12 = &H120 Then
+                    sngMathValue = p43 + 100
+                    If sngMathValue > 370 Then sngMathValue = 370
+                    ' Width is (polarity − 1) × 42 + (polarity − 2) × spacing + 80. For example,
+                    ' polarity 4 with spacing 20 gives 126 + 40 + 80 = 246.
+                    pt1(2) = (p31 - 1) * 42 + (p31 - 2) * sngValue(1) + 80
+                Else
+                    sngMathValue = 156
+                End If
+                pt1(0) = sngMathValue
+                p21 = sngMathValue
+                bSide = p12 = &HA0 Or p12 = &H120
+            End If
+            If p11 = &H600 Then
+                If p12 = &H60 Then
+                    If bIsBarLess Then
+                        sngMathValue = 50
+                    Else : sngMathValue = 80
+                    End If
+                    pt1(0) = p41 + sngMathValue
+                Else
+                    pt1(0) = p43 + 50
+
+                    If p12 = &HA0 Then 'rear
+                        sngMathValue = sngValue(2) + 30
+                        pt1(2) = p41 + sngMathValue
+                    Else
+                        pt1(2) = (p31 - 1) * 36 + (p31 - 2) * sngValue(1) + 80
+                        sngMathValue = (p43 - p41) / 2
+                    End If
+                End If
+                bSide = p12 = &HC0
+            End If
+
+            If p11 = &H1400 Then
+                If p12 = &H100 Then
+                    pt1(0) = (p31 - 1) * 42 + (p31 - 2) * sngValue(1) + 80
+                    sngMathValue = p43 + sngValue(1) + 130
+                    ' This is the same cap of 480 used for the z= dimension in KR__FinishDim_.
+                    If sngMathValue > 480 Then sngMathValue = 480
+                    pt1(2) = sngMathValue
+                Else
+                    pt1(0) = p43 + 50
+                    If p12 = &HC0 Then
+                        sngMathValue = 85 + sngValue(2)
+                    Else
+                        sngMathValue = 100 + sngValue(1)
+                        If p31 = 5 Then sngMathValue += 40
+                    End If
+                    pt1(2) = sngMathValue
+                End If
+                bSide = p12 = &HE0 Or p12 = &H100
+                If p12 = &HE0 Then
+                    sngMathValue = 40
+                Else : sngMathValue = 30
+                End If
+                sngMathValue -= pt1(2) / 2
+                If bSide Then
+                    sngValue(4) = sngValue(1) / 2 + sngMathValue
+                Else
+                    sngValue(4) = sngValue(2) / 2 + sngMathValue
+                End If
+                If p12 = &H100 Then sngValue(4) = -sngValue(4)
+            End If
+
+            ' The bars are centred by half of the spacing that matches the side the bars face.
+            If Not bIsBarLess Then 'center bars
+                If bSide Then
+                    pt1(1) -= sngValue(2) / 2
+                Else : pt1(1) -= sngValue(1) / 2
+                End If
+            End If
+        End If ' ctrl damper
+
+        If FindParam(200, v12, p3x, p4x) Then
+            p44 = p3x
+        Else : p44 = 0
+        End If
+        ' Low codes 1, 3, 4, 7 and 8 are drawn without flipping. All others are flipped.
+        bFlip = p13 <> 1 And p13 <> 3 And p13 <> 4 And p13 <> 7 And p13 <> 8
+        If bFlip Then
+            If p44 > 0 Then
+                Call KR_Begin3D(p2x, p42, True, bIsOriginal)
+                p3x = Dev_3D.GetPathFromParams(v12, p2x, p21, 1)
+                Call Dev_3D.InsertProfile(p3x, bElbows)
+            Else
+                Insert("devsnap1", PT000, 50, 180)
+            End If
+        Else
+            ' These types move out by the length first, then rotate 180 so the straight is drawn
+            ' back toward the start.
+            If (p11 = &H1000 Or p11 = &H200) Then
+                UCS("TRANSX", p44, 0, 0)
+            End If
+            UCS("ROTZ", , 180, 0)
+            If p44 > 0 Then
+                Call KR_Begin3D(p2x, p42, False, bIsOriginal)
+                p3x = Dev_3D.GetPathFromParams(v12, p21, p2x, 1)
+                Call Dev_3D.InsertProfile(p3x, Not bElbows)
+            Else
+                Insert("devsnap2", PT000, 50, 180)
+            End If
+        End If ' straight
+
+        If Not pt1(1) = 0 Then
+            If bFlip Then
+                UCS("PUSH+ROTX", , 180)
+            End If
+            p23 = 0
+            If p11 = &H200 Or p11 = &H800 Then
+                UCS("TRANSX", pt1(0))
+                If p12 = &H120 Then UCS("ROTX", , 90, 0)
+                If Not bIsOriginal Then
+                    UCS("ROTX", , 180, 0)
+                End If
+            End If
+            If p11 = &H600 Then
+                p33 = -pt1(1)
+                If FindParam(204, v12, p3x, p4x) Then p33 += p3x
+                UCS("TRANSX", p33)
+                If p13 = 8 Or p13 = 10 Or p13 = 3 Or p13 = 6 Then 'rotate 90
+                    UCS("ROTZ", , 90, 0)
+                    p23 += 8
+                Else
+                    UCS("ROTZ", , -90, 0)
+                    UCS("ROTX", , 180, 0)
+                End If
+                If p12 = &H60 Then
+                    UCS("TRANSX", pt1(0) - p41 / 2)
+                Else
+                    sngMathValue = (pt1(2) - p41) / 2
+                    If p12 = &H140 Or p12 = &HC0 Then
+                        sngMathValue = -sngMathValue
+                        ' This toggles bit 8 of p23 without touching bit 4.
+                        If p23 And 8 Then p23 -= 8 Else p23 += 8
+                    End If
+                    If Not p12 = &HC0 Then
+                        UCS("TRANSX", sngMathValue)
+                    End If
+                    UCS("TRANSZ", pt1(0) - p43 / 2)
+                    UCS("ROTY", , 90, 0)
+                End If
+                If bIsOriginal Then
+                    If p23 And 8 Then p23 -= 8 Else p23 += 8
+                End If
+            End If
+            If p11 = &H1400 Then
+                UCS("TRANSX", pt1(2) / 2)
+                If Not p12 = &H100 Then
+                    If p13 = 3 Or p13 = 6 Then 'rotate 90
+                        UCS("ROTY", , 90, 0)
+                        p23 += 8
+                    Else
+                        UCS("ROTY", , -90, 0)
+                        UCS("ROTX", , 180, 0)
+                    End If
+                    UCS("TRANSX", pt1(0) - p43 / 2)
+                Else
+                    If p13 = 8 Or p13 = 10 Then
+                        UCS("ROTY", , -90, 0)
+                    Else
+                        UCS("ROTY", , 90, 0)
+                        UCS("ROTX", , 180, 0)
+                        p23 += 8
+                    End If
+                    UCS("ROTZ", , 90, 0)
+                    UCS("TRANSX", pt1(0) - p41 / 2)
+                End If
+                If bIsOriginal Then
+                    If p23 And 8 Then p23 -= 8 Else p23 += 8
+                End If
+            End If
+            If bSide Then p23 += 4
+            Call Dev_3D.MakeBars(v12, pt1, sngValue, p23)
+            If Not s1 Is Nothing Then
+                c1x = Insert(s1, PT000, 1, 0)
+                ' The "_FLNG" suffix applies only while the flange or cable insert is exploded,
+                ' then the run name is trimmed back to its first three characters.
+                CurrentRun(1) += "_FLNG"
+                If Not c1x Is Nothing Then
+                    Call Dev_3D.ExplodeStretch(c1x, True, False, "0")
+                End If
+                CurrentRun(1) = Left(CurrentRun(1), 3)
+            End If
+            If bFlip Then Call UCS("POP")
+        End If 'bars
+        If p11 = &H1000 Then
+            UCS("TRANSX", p21)
+            UCS("PUSH+ROTZ", , 180, 0)
+            ' The damper is handed to the KT catalogue with range KTA and the mapped rating. The
+            ' run name and rating are restored straight afterwards.
+            s3Param = CurrentRun(1)
+            CurrentRun(1) = "KTA"
+            CurrentRun(2) = p32
+            bInv = bFlip
+            If bIsOriginal Then bInv = Not bInv
+            Call Cat_KT.KT_Begin3D(p21, p42, bInv, 0)
+            CurrentRun(1) = s3Param
+            CurrentRun(2) = p22
+            Call UCS("POP")
+        End If
+    End Sub
+
+    Public Sub KR__Insert3D_()
+        Dim s1 As Short = KVar(0)
+        ' Only these two accessory codes are drawn with the F profile, and the flag is cleared
+        ' afterwards.
+        If s1 = &H5202 Or s1 = &H5C01 Then bZF = True
+        Call Dev_3D.Insert3D()
+        bZF = False
+    End Sub
+    Public Sub KR__TapOff3D_()
+        Call Dev_3D.Insert3D()
+    End Sub
+
+    Public Sub KR__FinishDev_()
+        Dim s1 As Short
+        Dim v11 As Object = KVar
+        s1 = v11(0)
+        Dim vDev, p3, p4 As Object
+        Dim bIsOriginal As Boolean = False
+        If FindParam(218, v11, p3, p4) Then
+            If p3 > 0 Then
+                bIsOriginal = True
+            End If
+        End If
+        ' A &H5202 part also places a &H5C01 device, but only when FindUdev returns 0.
+        If s1 = &H5202 Then
+            s1 = &H5C01
+            vDev = {s1}
+            If FindUdev(s1, vDev) = 0 Then
+                Dev_3D.InsertDev3D(vDev, bIsOriginal)
+            End If
+        End If
+    End Sub
+
+    Public Sub KR__Supports_()
+        ' Characters 8-9 of the finished reference hold the type code, such as "ET" in
+        ' "KRA1000ET5B".
+        Dim s2 As String = Mid(KVar(0), 8, 2)
+        Dim s1, tube1, sTube, sOut As String
+        Dim p31 As Short = KVar(1)
+        s1 = KVar(2)
+        Dim p33 As Short = KVar(3)
+        tube1 = KVar(4)
+        Dim p42 As Short = KVar(5)
+        Dim p43 As Short = KVar(6)
+        Dim p44 As Short = KVar(7)
+        Dim p45 As Short = KVar(8)
+        Dim p46 As Short = KVar(9)
+        Dim pe0, pe1 As Short
+        pe0 = KVar(10)
+        pe1 = KVar(11)
+        Dim p32, p34, p35 As Short
+        Dim sSuffix As String = "+UDLR"
+        If (s2 = "ET" Or s2 = "FT") And p31 > 0 Then
+            ' Values of p45 between −9 and 9 take the first branch; otherwise the sign decides.
+            If Math.Abs(p45) < 10 Then
+                ' A length above 500 and up to 1000 gets one support in the middle, so 800 gives
+                ' "S0400+UDLR". A length of 500 or less gets none, and sOut stays Nothing.
+                If p31 > 500 And p31 <= 1000 Then
+                    sOut = "S" & Format(p31 / 2, "0000") & sSuffix
+                ElseIf p31 > 1000 Then
+                    If p31 <= 2000 Then
+                        p42 = 250
+                    Else
+                        ' Above 2000 both supports move inward equally. For example, 3000 gives
+                        ' supports at 750 and 2250.
+                        p42 = (p31 - 1500) / 2
+                    End If
+                    sOut = "S" & Format(p42, "0000") & sSuffix & "S" & Format(p31 - p42, "0000") & sSuffix
+                End If
+            Else
+                If p31 >= 2000 Then
+                    ' Only runs of 2000 or more get a support, placed 700 from the end chosen by
+                    ' the sign of p45.
+                    If p45 > 0 Then p42 = p31 - 700 Else p42 = 700
+                    sOut = "S" & Format(p42, "0000") & sSuffix
+                End If
+            End If
+        End If
+        If (s2 = "DB" Or s2 = "TN" Or s2 = "TP" Or s2 = "TO" Or s2 = "RU") And p31 > 0 Then
+            If Math.Abs(p45) < 10 Then
+                If s2 = "RU" Then
+                    p42 = p31 / 2
+                    ' When entries 3 and 4 of KVar(12) differ by less than 1, entry 5 × 30 is
+                    ' added to the middle position.
+                    If Math.Abs(KVar(12)(3) - KVar(12)(4)) < 1 Then
+                        p42 += KVar(12)(5) * 30
+                    End If
+                    sOut = "S" & Format(p42, "0000") & sSuffix
+                Else
+                    sOut = "Bcwh " & sSuffix
+                End If
+            End If
+        End If
+        If (s2 = "LP" Or s2 = "LC" Or s2 = "FP" Or s2 = "FC") And p31 > 0 And p33 > 0 Then
+            If Math.Abs(p45) < 10 And Math.Abs(p46) < 10 Then
+                If s2 = "LP" Or s2 = "FP" Then
+                    ' Leg lengths are measured to the inner face by subtracting half the profile
+                    ' width.
+                    p32 = p31 - p43 / 2
+                    p34 = p33 - p43 / 2
+                    If p32 > 300 Or p34 > 300 Or p44 > 190 Then
+                        sOut = "S" & Format(p31, "0000")
+                        If Left(s1, 1) = "R" Then sOut += ">UDLR" Else sOut += "<UDLR"
+                    End If
+                    If p32 >= 800 Then sOut += "S0250" & sSuffix
+                    If p34 >= 800 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000") & sSuffix
+                Else
+                    p32 = p31 - p44 / 2
+                    p34 = p33 - p44 / 2
+                    If p32 > 350 Or p34 > 350 Or p44 > 190 Then
+                        sOut = "S" & Format(p31, "0000")
+                        If Left(s1, 1) = "U" Then sOut += "^UDLR" Else sOut += "vUDLR"
+                    End If
+                    If p32 >= 700 Then sOut += "S0250" & sSuffix
+                    If p34 >= 700 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000") & sSuffix
+                End If
+            Else
+                If s2 = "LP" Or s2 = "FP" Then
+                    p32 = p31 - p43 / 2
+                    p34 = p33 - p43 / 2
+                    If p46 <= -10 Then
+                        sOut = "S" & Format(p32 - 70, "0000") & sSuffix
+                        If p32 > 800 Then sOut += "S0250" & sSuffix
+                    ElseIf p45 >= 10 Then
+                        sOut = "S" & Format(p31, "0000") & s1 & "S" & Format(p43 / 2 + 70, "0000") & sSuffix
+                        If p34 > 800 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 300, "0000") & sSuffix
+                    End If
+                    If p46 >= 10 Then
+                        sOut = "S" & Format(p31, "0000")
+                        If Left(s1, 1) = "R" Then sOut += "+udL " Else sOut += "+ud R"
+                        If p32 >= 800 Then sOut += "S0250" & sSuffix
+                    ElseIf p45 <= -10 Then
+                        sOut = "S" & Format(p31, "0000") & s1
+                        If Left(s1, 1) = "R" Then sOut += "+udL " Else sOut += "+ud R"
+                        If p34 >= 800 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000") & sSuffix
+                    End If
+                Else
+                    p32 = p31 - p44 / 2
+                    p34 = p33 - p44 / 2
+                    If p46 <= -10 Then
+                        If p32 < 800 Then
+                            sOut = "S" & Format(p32 - 30, "0000") & sSuffix
+                        Else : sOut = "S0250" & sSuffix & "S" & Format(p32 - 70, "0000") & sSuffix
+                        End If
+                    ElseIf p45 >= 10 Then
+                        If p34 < 800 Then
+                            sOut = "S" & Format(p31, "0000") & s1 & "S" & Format(p44 / 2 + 30, "0000") & sSuffix
+                        Else : sOut = "S" & Format(p31, "0000") & s1 & "S" & Format(p44 / 2 + 70, "0000") & sSuffix & "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000")
+                        End If
+                    End If
+                    If p46 >= 10 Then
+                        sOut = "S" & Format(p31, "0000")
+                        If Left(s1, 1) = "U" Then sOut += "+ Dlr" Else sOut += "+U lr"
+                        If p32 >= 700 Then sOut += "S0250" & sSuffix
+                    ElseIf p45 <= -10 Then
+                        sOut = "S" & Format(p31, "0000") & s1
+                        If Left(s1, 1) = "U" Then sOut += "+ Dlr" Else sOut += "+U lr"
+                        If p34 >= 700 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000") & sSuffix
+                    End If
+                End If
+            End If
+        End If
+        If (s2 = "TC" Or s2 = "TD") And p31 > 0 And p33 > 0 And p42 > 0 Then
+            sTube = Left(s1, 1)
+            sOut = "S" & Format(p31, "0000")
+            If Math.Abs(p45) < 10 And Math.Abs(p46) < 10 Then
+                If sTube = "L" Then sOut += "+ D!R"
+                If sTube = "R" Then sOut += "+ DL "
+                If sTube = "U" Then sOut += "^ DLR"
+                If sTube = "D" Then sOut += "vU LR"
+            Else
+                If p46 <= -10 Then
+                    If s2 = "TD" Then
+                        sOut = "S" & Format(p31 - p44 / 2 - 30, "0000") & sSuffix
+                    Else
+                        sOut = "S" & Format(p31 + p44 / 2 + 70, "0000") & sSuffix
+                    End If
+                ElseIf p46 >= 10 Then
+                    If sTube = "U" Then sOut += "+ Dlr"
+                    If sTube = "D" Then sOut += "+U lr"
+                    If sTube = "R" Then sOut += "+udL "
+                    If sTube = "L" Then sOut += "+ud R"
+                End If
+            End If
+        End If
+        If (s2 = "ZP" Or s2 = "ZC") And p31 > 0 And p33 > 0 And p42 > 0 Then
+            If s2 = "ZP" Then p34 = p33 - p43 Else p34 = p33 - p44
+            sOut = "S" & Format(p31, "0000")
+            If Math.Abs(p46) >= 10 Or p45 <= -10 Or pe0 >= 10 Then
+                If p46 <= -10 Or (Math.Abs(p46) < 10 And pe0 >= 10) Then
+                    sOut = sOut & s1 & "S" & Format(p33, "0000")
+                    sTube = tube1
+                Else
+                    sTube = s1
+                End If
+                If p46 <= -10 Then
+                    sOut = sOut & tube1
+                ElseIf Math.Abs(p46) < 10 And p45 <= -10 Then
+                    sOut = sOut & s1
+                End If
+                sTube = Left(sTube, 1)
+                If sTube = "U" Then sOut += "+ Dlr"
+                If sTube = "D" Then sOut += "+U lr"
+                If sTube = "R" Then sOut += "+udL "
+                If sTube = "L" Then sOut += "+ud R"
+                If Math.Abs(p46) < 10 And p34 < 0 Then sOut = Nothing
+            Else
+                sOut = sOut & s1 & "S" & Format(p33 / 2, "0000")
+                If p34 < 100 Then
+                    sTube = Left(s1, 1)
+                    If sTube = "U" Then sOut += "^RDUL"
+                    If sTube = "D" Then sOut += "vRDUL"
+                    If sTube = "R" Then sOut += ">RDUL"
+                    If sTube = "L" Then sOut += "<RDUL"
+                Else
+                    sOut += sSuffix
+                End If
+            End If
+        End If
+        If s2 = "CP" And p31 > 0 And p33 > 0 And p42 > 0 Then
+            p34 = p33 - p43 / 2 - p44 / 2
+            sTube = Left(s1, 1)
+            If sTube = "R" Or sTube = "L" Then
+                p32 = p31 - p43 / 2
+                p35 = p42 - p44 / 2
+            Else
+                p32 = p31 - p44 / 2
+                p35 = p42 - p43 / 2
+            End If
+            sOut = "S" & Format(p31, "0000")
+            If Math.Abs(p46) >= 10 Then
+                If p46 <= -10 Then
+                    sOut = sOut & s1 & "S" & Format(p33, "0000") & tube1
+                    sTube = Left(tube1, 1)
+                End If
+                If sTube = "U" Then sOut += "+ Dlr"
+                If sTube = "D" Then sOut += "+U lr"
+                If sTube = "R" Then sOut += "+udL "
+                If sTube = "L" Then sOut += "+ud R"
+                If p32 > 600 And (p35 <= 600 Or p46 <= -10) Then
+                    sOut = sOut & "S0250" & sSuffix
+                ElseIf p35 > 600 Then
+                    sOut = sOut & "S" & Format(p31, "0000") & s1 & "S" & Format(p33, "0000") & tube1 & "S" & Format(p42 - 250, "0000") & sSuffix
+                End If
+            ElseIf pe0 >= 10 Or (pe0 > -10 And p45 <= -10) Then
+                If pe0 >= 10 Then
+                    sOut = sOut & s1 & "S" & Format(p33, "0000")
+                    sTube = Left(tube1, 1)
+                Else
+                    sOut = sOut & s1
+                End If
+                If sTube = "U" Then sOut += "+ Dlr"
+                If sTube = "D" Then sOut += "+U lr"
+                If sTube = "R" Then sOut += "+udL "
+                If sTube = "L" Then sOut += "+ud R"
+                If p34 > 400 Then
+                    sOut = sOut & "S" & Format(p31, "0000")
+                    If pe0 < 10 Then
+                        sOut = sOut & s1 & "S" & Format(p33, "0000")
+                        sTube = tube1
+                    Else : sTube = s1
+                    End If
+                    sTube = Left(sTube, 1)
+                    If sTube = "U" Then sOut += "^UDLR"
+                    If sTube = "D" Then sOut += "vUDLR"
+                    If sTube = "R" Then sOut += ">UDLR"
+                    If sTube = "L" Then sOut += "<UDLR"
+                End If
+            ElseIf pe0 <= -10 Or (pe0 < 10 And p45 >= 10) Then
+                If p34 <= 50 Or p34 > 400 Then
+                    If pe0 > -10 Then
+                        sOut = sOut & s1 & "S" & Format(p33, "0000")
+                        sTube = Left(tube1, 1)
+                    End If
+                    If sTube = "U" Then sOut += "^UDLR"
+                    If sTube = "D" Then sOut += "vUDLR"
+                    If sTube = "R" Then sOut += ">UDLR"
+                    If sTube = "L" Then sOut += "<UDLR"
+                Else
+                    sOut = Nothing
+                End If
+                If p34 > 50 Then
+                    sOut = sOut & "S" & Format(p31, "0000") & s1
+                    If pe0 <= -10 Then
+                        p34 = p34 + (p31 - p32 - 25)
+                    Else
+                        p34 = (p31 - p32) + 25
+                    End If
+                    sOut = sOut & "S" & Format(p34, "0000") & sSuffix
+                End If
+            End If
+        End If
+        If s2 = "ER" And p31 > 0 Then
+            ' Position 11 holds the type digit written by KR__FinishRef_. Digits 6 to 8 add three
+            ' 90-degree turns.
+            p42 = Val(Mid(KVar(0), 11, 1))
+            If p42 >= 6 And p42 <= 8 Then
+                sTube = "U0090" & "R0090" & "D0090"
+            Else
+                sTube = ""
+            End If
+            If Math.Abs(p45) >= 10 Then
+                sTube += "U0090"
+            End If
+            sOut = sTube & "Blwh W0000" & "+  L " & sTube & "Brwh W0000" & "+   R"
+        End If
+        If s2 = "EL" And p31 > 0 Then
+            If p31 >= 300 Then
+                sOut = "S0250" & sSuffix
+            End If
+            sOut += "R0090"
+            If Math.Abs(p45) >= 10 Then
+                sOut += "U0090"
+            End If
+            sOut += "Blwh W0000" & "+  L "
+        End If
+        ' If no type matched, KVar is returned as Nothing.
+        KVar = sOut
+    End Sub
+End Module
