@@ -78,7 +78,7 @@ Partial Module Dev_3D
 
 
   '########################################################################################################################
-  Function GetDim(ByRef params As Object, ByRef bLabel As Boolean) As String
+  Function GetDim(ByRef params As Object, Optional ByRef bLabel As Boolean = False) As String
 
     Dim i, nC, nD As Short
     Dim d1(3) As Short, d2(3) As Double

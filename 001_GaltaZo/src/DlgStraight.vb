@@ -472,7 +472,7 @@ Private Sub CbDims_SelectedIndexChanged(ByVal sender As System.Object, ByVal e A
 	TxtFbMax.Visible = opNotImp
 End Sub
 
-Private Sub OptStd1_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub OptStd1_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OptStd1.CheckedChanged
 	If CurrentRun(1) = "KHF" And (dims(index, 0) And 32256) = 5632 And OptStd2.Visible Then
 		CbDims_SelectedIndexChanged(CbDims, New System.EventArgs())
 	End If

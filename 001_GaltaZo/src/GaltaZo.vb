@@ -38,7 +38,7 @@ Module GaltaZo
             dirMnu = LCase(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location))
             ' When run from a :\projets\galtazo.net tree, both folders point inside that tree
             ' instead of the install folder and AppData.
-            If dirMnu.EndsWith("\programs") And Not dirMnu.EndsWith(":\projets\galtazo.net\programs") Then
+            If dirMnu.EndsWith(System.IO.Path.DirectorySeparatorChar & "programs") And Not dirMnu.EndsWith(":\projets\galtazo.net\programs") Then
                 ' This drops the 8 letters of "programs" and keeps the backslash, so
                 ' "c:\cnc\programs" gives "c:\cnc\".
                 dirCNC = Left(dirMnu, Len(dirMnu) - 8)

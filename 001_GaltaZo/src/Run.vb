@@ -140,7 +140,7 @@ Module Run
     IsDisabled = Not func_found
   End Function
 
-  Function GetProdName(ByVal vprod, ByVal fmt As Short) As String
+  Function GetProdName(ByVal vprod As Object, ByVal fmt As Short) As String
     Dim i As Short, name As String, n As String, fn As String, r As String, is_f As Boolean
     Dim prods As Object = {"KSAnew", "KSC", "KVA", "KVC", "KHF", "KTA", "KTC", "KRA", "KRC"}
     name = ""
@@ -217,7 +217,7 @@ Module Run
     GetOptName = name
   End Function
 
-  Function GetProdRating(ByVal vprod, ByVal num As Short) As Short
+  Function GetProdRating(ByVal vprod As Object, ByVal num As Short) As Short
     Dim prod As String, rating As Short
     rating = 0
     prod = GetProdName(vprod, 0)
@@ -236,7 +236,7 @@ Module Run
     GetProdRating = rating
   End Function
 
-  Function GetProdPol(ByVal vprod, ByVal rating As Short, ByVal num As Short) As Short
+  Function GetProdPol(ByVal vprod As Object, ByVal rating As Short, ByVal num As Short) As Short
     Dim prod As String, pol As Short, ppol As String, cpol As Short
     pol = 0
     prod = GetProdName(vprod, 0)
@@ -258,7 +258,7 @@ Module Run
     GetProdPol = pol
   End Function
 
-  Function GetProdOpt(ByVal vprod, ByVal rating As Short, ByVal pol As Short, ByVal num As Short) As Short
+  Function GetProdOpt(ByVal vprod As Object, ByVal rating As Short, ByVal pol As Short, ByVal num As Short) As Short
     Dim prod As String, opt As Short, kv2
     opt = 0
     prod = GetProdName(vprod, 0)
@@ -276,7 +276,7 @@ Module Run
     GetProdOpt = opt
   End Function
 
-  Function GetProdCap(ByVal vprod, ByVal rating As Short, ByVal cap As String) As Short
+  Function GetProdCap(ByVal vprod As Object, ByVal rating As Short, ByVal cap As String) As Short
     Dim prod As String, f As Short, s As Short
     f = 0
     prod = GetProdName(vprod, 0)
@@ -297,7 +297,7 @@ Module Run
     End If
   End Sub
 
-  Function SetProp(ByVal name As String, ByVal prop As String, ByVal val) As Boolean
+  Function SetProp(ByVal name As String, ByVal prop As String, ByVal val As Object) As Boolean
 Retry:
     If val Is Nothing Then Return DelProp(name, prop)
     Select Case prop
@@ -307,7 +307,7 @@ Retry:
     End Select
 
     SetProp = False
-    Dim rd, i As Short, l As Short
+    Dim rd As Object, i As Short, l As Short
     If GetXRecord("RunProp", name, rd) <> 0 Then
       rd = {name, prop, val}
       SetProp = AddXRecord("RunProp", name, rd) = 0
@@ -335,8 +335,8 @@ Retry:
     End If
   End Function
 
-  Function GetProp(ByVal name As String, ByVal prop As String, ByRef val) As Boolean
-    Dim rd, i As Short
+  Function GetProp(ByVal name As String, ByVal prop As String, ByRef val As Object) As Boolean
+    Dim rd As Object, i As Short
     GetProp = False
     If GetXRecord("RunProp", name, rd) = 0 Then
       For i = UBound(rd) - 1 To 1 Step -2
@@ -355,7 +355,7 @@ Retry:
   End Function
 
   Function DelProp(ByVal name As String, ByVal prop As String) As Boolean
-    Dim rd, i As Short, j As Short, l As Short
+    Dim rd As Object, i As Short, j As Short, l As Short
     DelProp = False
     If GetXRecord("RunProp", name, rd) = 0 Then
       l = UBound(rd)

@@ -127,7 +127,7 @@ Module ToolsACAD
                     t(i) = 1                                                        'string or name
                 Case vbByte
                     t(i) = 170                                                      'boolean
-                Case vbShort
+                Case VariantType.Short
                     t(i) = 60                                                       'short
                 Case vbInteger
                     t(i) = 90                                                       'long
@@ -793,17 +793,17 @@ L8:
         If ucsicon > 3 Then ucsicon = 3
 
         ' Settings are written back only if they were read as Short.
-        If VarType(blipmode) = vbShort Then
+        If VarType(blipmode) = VariantType.Short Then
             ThisDrawing.SetVariable("BLIPMODE", blipmode)
         End If
 
-        If VarType(osnap) = vbShort Then
+        If VarType(osnap) = VariantType.Short Then
             ThisDrawing.SetVariable("OSMODE", osnap)
         End If
 
         ThisDrawing.SetVariable("UCSICON", ucsicon)
 
-        If VarType(cmdecho) = vbShort Then
+        If VarType(cmdecho) = VariantType.Short Then
             ThisDrawing.SetVariable("CMDECHO", cmdecho)
         End If
         On Error GoTo 0
@@ -894,7 +894,7 @@ L8:
     ''' ROTX/Y/Z; e.g. "PUSH+ROTZ" saves the current system, then rotates it about Z. Returns False
     ''' when nothing was changed.
     ''' </summary>
-    Public Function UCS(ByRef kw As String, ByRef orig As Object, ByRef x As Object, ByRef y As Object) As Boolean
+    Public Function UCS(ByRef kw As String, Optional ByRef orig As Object = Nothing, Optional ByRef x As Object = Nothing, Optional ByRef y As Object = Nothing) As Boolean
 
         Static ucsm(29, 2, 2) As Double
         Static ucscount As Short = 0
@@ -1019,9 +1019,9 @@ L8:
 
             ' A numeric x is an angle in degrees; otherwise a numeric y is taken in radians, so
             ' callers pass x as Nothing to hand over radians.
-            If ((VarType(x) = vbShort) Or (VarType(x) = vbInteger) Or (VarType(x) = vbDouble)) Then
+            If ((VarType(x) = VariantType.Short) Or (VarType(x) = vbInteger) Or (VarType(x) = vbDouble)) Then
                 r = Tools.Deg2Rad(x)
-            ElseIf ((VarType(y) = vbShort) Or (VarType(y) = vbInteger) Or (VarType(y) = vbDouble)) Then
+            ElseIf ((VarType(y) = VariantType.Short) Or (VarType(y) = vbInteger) Or (VarType(y) = vbDouble)) Then
                 r = y
             Else
                 Exit Function
@@ -1112,7 +1112,7 @@ L7:
     ''' drawing; otherwise a file under CanCADdir\Blocks, in a folder chosen by its first two
     ''' letters. orig is in UCS coordinates.
     ''' </summary>
-    Public Function Insert(ByRef file As String, ByVal orig As Object, ByVal z As Double, ByVal ang As Double) As AcadBlockReference
+    Public Function Insert(ByRef file As String, ByVal orig As Object, Optional ByVal z As Double = 1.0, Optional ByVal ang As Double = 0) As AcadBlockReference
 
         On Error GoTo L14
 

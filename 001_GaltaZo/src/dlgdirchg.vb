@@ -299,7 +299,7 @@ Friend Class DlgDirChg
             f = dims(index, 13)
             ' DlgVar is a Short while it holds only flags, and an array once options carry
             ' keywords.
-            bCopy = VarType(DlgVar) <> vbShort
+            bCopy = VarType(DlgVar) <> VariantType.Short
 
             b = False
             If f And 8192 Then

@@ -1,0 +1,72 @@
+' Stand-in host playing AutoCAD's part, not AutoCAD: it loads GaltaZo.dll as NETLOAD does and runs its
+' CommandMethod subs named on standard input; prompts read their answers from the following lines.
+' NEW opens a new drawing, SWITCH n makes drawing n active. After each command it prints the drawing.
+Imports System.Reflection
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.Interop
+Imports Autodesk.AutoCAD.Interop.Common
+Imports Autodesk.AutoCAD.Runtime
+
+Module Program
+
+    <STAThread>
+    Sub Main(ByVal args As String())
+        Dim docs As DocumentCollection = Application.DocumentManager         ' one new, empty drawing
+        Dim dll As String = If(args.Length > 0, args(0), IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GaltaZo.dll"))
+        Dim cmds As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
+        For Each t As Type In Assembly.LoadFrom(dll).GetTypes()
+            For Each m As MethodInfo In t.GetMethods(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance)
+                For Each a As CommandMethodAttribute In m.GetCustomAttributes(GetType(CommandMethodAttribute), False)
+                    cmds(a.GlobalName) = m
+                Next
+            Next
+        Next
+        Console.WriteLine("Loaded " & dll & ": " & cmds.Count & " commands.")
+        Do
+            Console.Write("Command: ")
+            Dim line As String = Application.Input.ReadLine()
+            If line Is Nothing Then Exit Do
+            line = line.Trim()
+            If Console.IsInputRedirected Then Console.WriteLine(line)
+            Dim w As String() = line.Split(" "c)
+            If line = "" Then Continue Do
+            If w(0).ToUpperInvariant() = "NEW" Then
+                docs.Add("")
+            ElseIf w(0).ToUpperInvariant() = "SWITCH" AndAlso w.Length > 1 AndAlso Val(w(1)) >= 1 AndAlso Val(w(1)) <= docs.Count Then
+                docs.MdiActiveDocument = docs.Cast(Of Document)()(CInt(Val(w(1))) - 1)
+            ElseIf cmds.ContainsKey(w(0)) Then
+                Dim m As MethodInfo = cmds(w(0))
+                Try
+                    m.Invoke(If(m.IsStatic, Nothing, Activator.CreateInstance(m.DeclaringType)), Nothing)
+                Catch ex As TargetInvocationException
+                    Console.WriteLine("Error: " & ex.InnerException.ToString())
+                End Try
+            Else
+                Console.WriteLine("Unknown command """ & line & """.")
+                Continue Do
+            End If
+            Print(docs)
+        Loop
+    End Sub
+
+    ' The active drawing: one line an entity of model and paper space, the blocks defined, the sent commands.
+    Sub Print(ByVal docs As DocumentCollection)
+        Dim d As AcadDocument = CType(docs.MdiActiveDocument.AcadDocument, AcadDocument)
+        Console.WriteLine("--- " & d.Name & " (drawing " & (docs.Cast(Of Document)().ToList().IndexOf(docs.MdiActiveDocument) + 1) & " of " & docs.Count & ")")
+        For Each lay As AcadLayout In d.Layouts
+            For Each e As AcadEntity In lay.Block
+                Dim s As String = lay.Name & ": " & e.ObjectName.Substring(4) & " " & e.Handle & " layer " & e.Layer
+                If TypeOf e Is AcadBlockReference Then s &= " block " & e.Name
+                Console.WriteLine(s & " " & e.Describe())
+            Next
+        Next
+        For Each b As AcadBlock In d.Blocks
+            If Not b.IsLayout Then Console.WriteLine("Block " & b.Name & ": " & b.Count & " entities")
+        Next
+        For Each c As String In d.SentCommands
+            Console.WriteLine("Sent: " & c)
+        Next
+        d.SentCommands.Clear()
+    End Sub
+
+End Module
