@@ -7,20 +7,13 @@ Imports Autodesk.AutoCAD.Interop
 Imports Autodesk.AutoCAD.Interop.Common
 Imports Autodesk.AutoCAD.Runtime
 
-Module Program
+Public Module Program
 
     <STAThread>
     Sub Main(ByVal args As String())
         Dim docs As DocumentCollection = Application.DocumentManager         ' one new, empty drawing
         Dim dll As String = If(args.Length > 0, args(0), IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GaltaZo.dll"))
-        Dim cmds As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
-        For Each t As Type In Assembly.LoadFrom(dll).GetTypes()
-            For Each m As MethodInfo In t.GetMethods(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance)
-                For Each a As CommandMethodAttribute In m.GetCustomAttributes(GetType(CommandMethodAttribute), False)
-                    cmds(a.GlobalName) = m
-                Next
-            Next
-        Next
+        Dim cmds As Dictionary(Of String, MethodInfo) = Commands(Assembly.LoadFrom(dll))
         Console.WriteLine("Loaded " & dll & ": " & cmds.Count & " commands.")
         Do
             Console.Write("Command: ")
@@ -35,9 +28,8 @@ Module Program
             ElseIf w(0).ToUpperInvariant() = "SWITCH" AndAlso w.Length > 1 AndAlso Val(w(1)) >= 1 AndAlso Val(w(1)) <= docs.Count Then
                 docs.MdiActiveDocument = docs.Cast(Of Document)()(CInt(Val(w(1))) - 1)
             ElseIf cmds.ContainsKey(w(0)) Then
-                Dim m As MethodInfo = cmds(w(0))
                 Try
-                    m.Invoke(If(m.IsStatic, Nothing, Activator.CreateInstance(m.DeclaringType)), Nothing)
+                    Run(cmds(w(0)))
                 Catch ex As TargetInvocationException
                     Console.WriteLine("Error: " & ex.InnerException.ToString())
                 End Try
@@ -47,6 +39,23 @@ Module Program
             End If
             Print(docs)
         Loop
+    End Sub
+
+    ' The CommandMethod subs of a loaded plug-in, by command name (case ignored), as NETLOAD registers them.
+    Public Function Commands(ByVal plugin As Assembly) As Dictionary(Of String, MethodInfo)
+        Dim cmds As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
+        For Each t As Type In plugin.GetTypes()
+            For Each m As MethodInfo In t.GetMethods(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance)
+                For Each a As CommandMethodAttribute In m.GetCustomAttributes(GetType(CommandMethodAttribute), False)
+                    cmds(a.GlobalName) = m
+                Next
+            Next
+        Next
+        Return cmds
+    End Function
+
+    Public Sub Run(ByVal m As MethodInfo)
+        m.Invoke(If(m.IsStatic, Nothing, Activator.CreateInstance(m.DeclaringType)), Nothing)
     End Sub
 
     ' The active drawing: one line an entity of model and paper space, the blocks defined, the sent commands.
