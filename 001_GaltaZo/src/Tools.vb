@@ -100,9 +100,9 @@ Module Tools
             If Not savedArr Is Nothing Then
                 For i = savedStart To UBound(savedArr) Step savedStep
                     v = savedArr(i)
-                    If VarType(vold) = VariantType.Short And VarType(v) = VariantType.Short Then
+                    If VarType(vold) = VariantType.Short And (VarType(v) = VariantType.Short Or VarType(v) = VariantType.Integer) Then
                         bTest = True
-                        ' For Short codes, each non-zero field of vold must match: family
+                        ' For a Short code against a Short or Integer table entry, each non-zero field of vold must match: family
                         ' &H7E00, subgroup &H1E0, variant &H1F. A zero field is a wildcard.
                         ' Example: &H1600 matches every code of family &H1600.
                         If (vold And &H7E00S) <> 0 And (vold And &H7E00S) <> (v And &H7E00S) Then
