@@ -35,6 +35,26 @@ Public Class RunTests
         Assert.True(MenuItem("ID_Straight").Enable)
     End Sub
 
+    ' A refused duplicate name leaves the existing run and its properties as they were.
+    <Fact>
+    Public Sub ADuplicateRunNameIsRefused()
+        NewDrawing()
+        MakeRun("Main", "KSAnew", 400S)
+        SetProp("Main", "KS_STEP", 0S)
+        WhenShown(Of DlgNewRun)(Sub(d)
+                                    d.EdtName.Text = "Main"
+                                    d.CbProduct.SelectedIndex = 2
+                                    AnswerMsgBox("OK")
+                                    d.BtnOK.PerformClick()
+                                    d.BtnCancel.PerformClick()
+                                End Sub)
+        Cmd("CNC_Run")
+        Dim rec As Object = Nothing
+        GetXRecord("Run", "Main", rec)
+        Assert.Equal("KSAnew", rec(1))
+        Assert.True(GetProp("Main", "KS_STEP", rec))
+    End Sub
+
     <Fact>
     Public Sub RunsDeletesARunWithItsRecordsAndLabel()
         Dim doc As AcadDocument = NewDrawing()

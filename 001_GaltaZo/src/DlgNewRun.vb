@@ -398,7 +398,7 @@ Friend Class DlgNewRun
 		If strModif = "" Then
 			j = AddXRecord("Run", Name, mRun)
 			' A new run never inherits a RunProp record left under the same name.
-			DelXRecord("RunProp", Name)
+			If j = 0 Then DelXRecord("RunProp", Name)
 		Else
 			j = ModifyXRecord("Run", strModif, mRun)
 			If j = 0 Then
