@@ -49,11 +49,8 @@ Public Class PrefsTests
         Assert.Equal("2.5", GetParam("GaltaZo.CFG", "Preferences", "LabelScale"))
         Assert.True(CanCADmg.Toolbars.Item(0).Visible)
         ' The next run label is inserted at that scale (Other_3D.InsertRunLabel reads it).
-        Dim lbl As String = CanCADdir & "Blocks/Common/RunLabel.dwg", made As Boolean = Not File.Exists(lbl)
-        If made Then Directory.CreateDirectory(Path.GetDirectoryName(lbl)) : File.WriteAllText(lbl, "")
         MakeRun("L1")
         Cmd("CNC_Label")
-        If made Then File.Delete(lbl)
         SaveParam("GaltaZo.CFG", "Preferences", "LabelScale", "1")
         Assert.Equal(2.5, ThisDrawing.ModelSpace.Cast(Of AcadEntity)().OfType(Of AcadBlockReference)().Single().XEffectiveScaleFactor)
     End Sub

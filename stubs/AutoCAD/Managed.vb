@@ -33,8 +33,11 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                 Return mDocs
             End Get
         End Property
+        ' AutoCAD's main window owns its modal dialogs; Mono's ShowDialog makes the active dialog the owner
+        ' instead, which is let go afterwards (an owned form left to the finalizer hangs Mono at exit).
         Public Shared Function ShowModalDialog(ByVal formToShow As Form) As DialogResult
-            Return formToShow.ShowDialog()
+            ShowModalDialog = formToShow.ShowDialog()
+            formToShow.Owner = Nothing
         End Function
 
         ' The answer line to a prompt; Nothing at the end of the input.
