@@ -246,6 +246,7 @@ Namespace Autodesk.AutoCAD.Interop
                 If value.Erased Then Throw New InvalidOperationException("Object was erased")
                 mLayout = value
                 If Not value.ModelType Then lastPaper = value
+                                If Not value.ModelType Then CType(value.Block, AcadPaperSpace).Initialize()
                 mMSpace = False
             End Set
         End Property

@@ -177,6 +177,32 @@ Namespace Autodesk.AutoCAD.Interop.Common
             If ActiveVp Is Nothing OrElse ActiveVp.Erased Then ActiveVp = v
             Return v
         End Function
+        ' The layout's own viewport (the sheet), made when the layout is first made current, as AutoCAD
+        ' does; it is the active viewport while working on the layout itself.
+        Friend Sheet As AcadSheetViewport
+        Friend Sub Initialize()
+            If Sheet IsNot Nothing Then Return
+            Dim w, h As Double
+            LayoutObj.GetPaperSize(w, h)
+            If LayoutObj.PlotRotation = AcPlotRotation.ac90degrees Or LayoutObj.PlotRotation = AcPlotRotation.ac270degrees Then
+                Dim t As Double = w : w = h : h = t
+            End If
+            If LayoutObj.PaperUnits = AcPlotPaperUnits.acInches Then w /= 25.4 : h /= 25.4
+            Sheet = Append(New AcadSheetViewport(Doc, New Double() {w / 2, h / 2, 0}, w, h))
+            ActiveVp = Sheet
+        End Sub
+    End Class
+
+    ' A layout's own viewport: the sheet has no extents of its own, so it is neither picked nor counted
+    ' in extents.
+    Public Class AcadSheetViewport
+        Inherits AcadPViewport
+        Friend Sub New(ByVal d As AcadDocument, ByVal center As Object, ByVal w As Double, ByVal h As Double)
+            MyBase.New(d, center, w, h)
+        End Sub
+        Friend Overrides Function Extent() As List(Of Double())
+            Return New List(Of Double())
+        End Function
     End Class
 
     Public Class AcadBlocks
