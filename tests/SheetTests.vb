@@ -59,7 +59,7 @@ Public Class SheetTests
         WhenShown(Of DlgStamp)(Sub(f)
                                    f.EdtF1.Text = "Busbar layout"
                                    f.EdtNum.Text = "2"
-                                   f.CbScale.Text = "1:50"
+                                   f.CbScale.Text = "1:75"
                                    WhenShown(Of DlgRev)(Sub(r)
                                                             r.EdtModif.Text = "First issue"
                                                             r.BtnOK.PerformClick()
@@ -70,8 +70,8 @@ Public Class SheetTests
         Cmd("CNC_EditCart")
         Dim a4 As AcadLayout = ThisDrawing.Layouts.Item("Layout3"), a3 As AcadLayout = ThisDrawing.Layouts.Item("Layout2")
         Assert.Equal("2", Att(a4, "NUPAGE").TextString)
-        Assert.Equal("1:50", Att(a4, "ECHELLE").TextString)
-        Assert.Equal(0.02, Views(a4).Single().CustomScale, 9)
+        Assert.Equal("1:75", Att(a4, "ECHELLE").TextString)
+        Assert.Equal(1 / 75, Views(a4).Single().CustomScale, 9)
         Assert.Equal("A", Att(a4, "IN0").TextString)
         Assert.Equal("First issue", Att(a4, "MO0").TextString)
         Assert.Equal(ThisDrawing.GetVariable("LOGINNAME"), Att(a4, "DE0").TextString)

@@ -267,7 +267,6 @@ Partial Friend Class DlgStamp
             ' Only a viewport on layer BKG_VIEW counts as the sheet's main viewport.
             If obj.ObjectName = "AcDbViewport" And obj.Layer = "BKG_VIEW" Then
                 pvp = obj
-                pvpzoom = pvp.CustomScale
                 Exit For
             End If
         Next obj
