@@ -6,12 +6,21 @@ Imports AcadApp = Autodesk.AutoCAD.ApplicationServices.Application
 Public Module Host
 
     Private cmds As Dictionary(Of String, MethodInfo)
+    Private ReadOnly shown As New List(Of Form)
 
     ' Runs a command as the host does: looked up by its CommandMethod name in the loaded plug-in.
     Public Sub Cmd(ByVal name As String, ParamArray answers As String())
         If cmds Is Nothing Then cmds = AcadHost.Program.Commands(GetType(Macros).Assembly)
         AcadApp.Input = New StringReader(String.Join(vbLf, answers) & vbLf)
-        AcadHost.Program.Run(cmds(name))
+        Try
+            AcadHost.Program.Run(cmds(name))
+        Finally
+            ' The dialogs are disposed here: Mono hangs at exit finalizing forms left with an owner.
+            For Each f As Form In Enumerable.Reverse(shown)
+                f.Dispose()
+            Next
+            shown.Clear()
+        End Try
     End Sub
 
     ' A new, empty drawing made active, with the plug-in initialised as at AutoCAD's start.
@@ -21,16 +30,33 @@ Public Module Host
         Return ThisDrawing
     End Function
 
-    ' Fills the next dialog of type T when it shows, as the user would.
-    Public Sub WhenShown(Of T As Form)(ByVal fill As Action(Of T))
+    ' Fills the next dialog of type T (that isIt accepts) when it shows, as the user would.
+    Public Sub WhenShown(Of T As Form)(ByVal fill As Action(Of T), Optional ByVal isIt As Func(Of T, Boolean) = Nothing)
         Dim h As EventHandler = Nothing
         h = Sub(s, e)
-                Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                If f Is Nothing OrElse Not f.Visible Then Return
+                Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible AndAlso (isIt Is Nothing OrElse isIt(x)))
+                If f Is Nothing Then Return
                 RemoveHandler Application.Idle, h
+                shown.Add(f)
                 fill(f)
             End Sub
         AddHandler Application.Idle, h
+    End Sub
+
+    ' Clicks the button of the next message box (a modal form of its own under Mono) when it shows;
+    ' its text goes to seen.
+    Public Sub AnswerMsgBox(ByVal button As String, Optional ByVal seen As Action(Of String) = Nothing)
+        WhenShown(Of Form)(Sub(f)
+                               If seen IsNot Nothing Then seen(String.Join(vbLf, f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
+                               f.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
+                           End Sub, Function(f) f.GetType().Name = "MessageBoxForm")
+    End Sub
+
+    ' A stored run made current, as DlgNewRun's OK leaves it, with the first polarity and option offered.
+    Public Sub MakeRun(ByVal name As String, ByVal prod As String, ByVal rating As Short)
+        Dim p As Short = GetProdPol(prod, rating, 1)
+        AddXRecord("Run", name, New Object() {name, prod, rating, p, GetProdOpt(prod, rating, p, 1), "", "L_" & name})
+        SetRun(name)
     End Sub
 
     Public Function MenuItem(ByVal tag As String) As AcadPopupMenuItem

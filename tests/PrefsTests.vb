@@ -3,13 +3,6 @@ Imports AcadApp = Autodesk.AutoCAD.ApplicationServices.Application
 
 Public Class PrefsTests
 
-    ' A run stored and made current as DlgNewRun's OK does, with the first choices the catalogue offers.
-    Private Shared Sub MakeRun(ByVal name As String)
-        Dim r As Short = GetProdRating("KTA", 1), p As Short = GetProdPol("KTA", r, 1)
-        AddXRecord("Run", name, New Object() {name, "KTA", r, p, GetProdOpt("KTA", r, p, 1), "", ""})
-        SetRun(name)
-    End Sub
-
     Private Shared Function LangRow(ByVal f As DlgPrefs, ByVal lang As String) As ListViewItem
         Return f.listLang.Items.Cast(Of ListViewItem)().First(Function(i) i.SubItems(1).Text = lang)
     End Function
@@ -49,7 +42,7 @@ Public Class PrefsTests
         Assert.Equal("2.5", GetParam("GaltaZo.CFG", "Preferences", "LabelScale"))
         Assert.True(CanCADmg.Toolbars.Item(0).Visible)
         ' The next run label is inserted at that scale (Other_3D.InsertRunLabel reads it).
-        MakeRun("L1")
+        MakeRun("L1", "KTA", GetProdRating("KTA", 1))
         Cmd("CNC_Label")
         SaveParam("GaltaZo.CFG", "Preferences", "LabelScale", "1")
         Assert.Equal(2.5, ThisDrawing.ModelSpace.Cast(Of AcadEntity)().OfType(Of AcadBlockReference)().Single().XEffectiveScaleFactor)
@@ -106,7 +99,7 @@ Public Class PrefsTests
     Public Sub SwitchingDrawingsReloadsTheirRunAndMenuStates()
         NewDrawing()
         Dim first = AcadApp.DocumentManager.MdiActiveDocument
-        MakeRun("S1")
+        MakeRun("S1", "KTA", GetProdRating("KTA", 1))
         Assert.True(MenuItem("ID_Straight").Enable)
         AcadApp.DocumentManager.Add("")
         Assert.Equal("", CurrentRun(0))

@@ -1,23 +1,5 @@
 Public Class RunTests
 
-    ' Clicks the button of the next message box (a modal form of its own under Mono) when it shows.
-    Private Shared Sub AnswerMsgBox(ByVal button As String)
-        Dim h As EventHandler = Nothing
-        h = Sub(s, e)
-                Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm")
-                If f Is Nothing Then Return
-                RemoveHandler Application.Idle, h
-                f.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
-            End Sub
-        AddHandler Application.Idle, h
-    End Sub
-
-    ' A stored run, made current, as CNC_Run leaves it.
-    Private Shared Sub MakeRun(ByVal name As String, ByVal prod As String, ByVal rating As Short)
-        AddXRecord("Run", name, New Object() {name, prod, rating, 4S, 1S, "", "L_" & name})
-        SetRun(name)
-    End Sub
-
     <Fact>
     Public Sub RunCreatesTheCurrentRunAndEnablesTheDevices()
         NewDrawing()
