@@ -55,7 +55,7 @@ Partial Module Dev_3D
         ' ends as the count of numbers plus one, which is the number of rows.
         For i = m To 0 Step -1
             Select Case VarType(vals(i))
-                Case vbDouble, vbSingle, vbInteger, vbLong
+                Case vbDouble, vbSingle, vbInteger, vbLong, VariantType.Short
                     vals(i) = Math.Abs(CDbl(vals(i)))
                     n = n + 1
                 Case Else

@@ -56,7 +56,7 @@ Module Run
           curr(1) = name
           ModifyXRecord("Current", "Run", curr)
         Else
-          curr = {"Run", name}
+          curr = New Object() {"Run", name}
           AddXRecord("Current", "Run", curr)
         End If
         prod = CurrentRun(1)
