@@ -1,6 +1,7 @@
 ' Stand-in host playing AutoCAD's part, not AutoCAD: it loads GaltaZo.dll as NETLOAD does and runs its
 ' CommandMethod subs named on standard input; prompts read their answers from the following lines.
-' NEW opens a new drawing, SWITCH n makes drawing n active. After each command it prints the drawing.
+' NEW opens a new drawing, SWITCH n makes drawing n active, -INSERT name places a block. After each command it
+' prints the drawing.
 Imports System.Reflection
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Interop
@@ -27,6 +28,8 @@ Public Module Program
                 docs.Add("")
             ElseIf w(0).ToUpperInvariant() = "SWITCH" AndAlso w.Length > 1 AndAlso Val(w(1)) >= 1 AndAlso Val(w(1)) <= docs.Count Then
                 docs.MdiActiveDocument = docs.Cast(Of Document)()(CInt(Val(w(1))) - 1)
+            ElseIf w(0).ToUpperInvariant() = "-INSERT" AndAlso w.Length > 1 Then
+                Insert(CType(docs.MdiActiveDocument.AcadDocument, AcadDocument), w(1))
             ElseIf cmds.ContainsKey(w(0)) Then
                 Try
                     Run(cmds(w(0)))
@@ -56,6 +59,18 @@ Public Module Program
 
     Public Sub Run(ByVal m As MethodInfo)
         m.Invoke(If(m.IsStatic, Nothing, Activator.CreateInstance(m.DeclaringType)), Nothing)
+    End Sub
+
+    ' AutoCAD's -INSERT, as a plug-in's sent "._-insert name" leaves it to the user: a block of the drawing
+    ' placed at a typed point of the current space, scale 1, rotation 0.
+    Sub Insert(ByVal d As AcadDocument, ByVal name As String)
+        Try
+            Dim p As Object = d.Utility.GetPoint(Nothing, "Specify insertion point: ")
+            Dim space As AcadBlock = If(d.ActiveSpace = AcActiveSpace.acPaperSpace AndAlso Not d.MSpace, CType(d.PaperSpace, AcadBlock), d.ModelSpace)
+            space.InsertBlock(p, name, 1, 1, 1, 0)
+        Catch ex As Exception
+            Console.WriteLine(ex.Message)
+        End Try
     End Sub
 
     ' The active drawing: one line an entity of model and paper space, the blocks defined, the sent commands.
