@@ -1,6 +1,7 @@
 ' Stand-in host playing AutoCAD's part, not AutoCAD: it loads GaltaZo.dll as NETLOAD does and runs its
 ' CommandMethod subs named on standard input; prompts read their answers from the following lines.
-' NEW opens a new drawing, SWITCH n makes drawing n active. After each command it prints the drawing.
+' NEW opens a new drawing, SWITCH n makes drawing n active; LINE and CIRCLE draw as AutoCAD's own commands
+' do. After each command it prints the drawing.
 Imports System.Reflection
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Interop
@@ -27,6 +28,8 @@ Public Module Program
                 docs.Add("")
             ElseIf w(0).ToUpperInvariant() = "SWITCH" AndAlso w.Length > 1 AndAlso Val(w(1)) >= 1 AndAlso Val(w(1)) <= docs.Count Then
                 docs.MdiActiveDocument = docs.Cast(Of Document)()(CInt(Val(w(1))) - 1)
+            ElseIf w(0).ToUpperInvariant() = "LINE" OrElse w(0).ToUpperInvariant() = "CIRCLE" Then
+                Draw(w(0).ToUpperInvariant(), CType(docs.MdiActiveDocument.AcadDocument, AcadDocument))
             ElseIf cmds.ContainsKey(w(0)) Then
                 Try
                     Run(cmds(w(0)))
@@ -56,6 +59,20 @@ Public Module Program
 
     Public Sub Run(ByVal m As MethodInfo)
         m.Invoke(If(m.IsStatic, Nothing, Activator.CreateInstance(m.DeclaringType)), Nothing)
+    End Sub
+
+    ' LINE: a start and an end point; CIRCLE: a centre and a radius (UCS). A cancelled prompt draws nothing.
+    Sub Draw(ByVal cmd As String, ByVal d As AcadDocument)
+        Try
+            Dim p As Object = d.Utility.GetPoint(, If(cmd = "LINE", "Specify first point: ", "Specify center point: "))
+            If cmd = "LINE" Then
+                d.ModelSpace.AddLine(p, d.Utility.GetPoint(p, "Specify next point: "))
+            Else
+                d.ModelSpace.AddCircle(p, Double.Parse(Application.Ask("Specify radius: "), Globalization.CultureInfo.InvariantCulture))
+            End If
+        Catch ex As Exception When TypeOf ex Is OperationCanceledException Or TypeOf ex Is FormatException Or TypeOf ex Is ArgumentException
+            Console.WriteLine("*Cancel*")
+        End Try
     End Sub
 
     ' The active drawing: one line an entity of model and paper space, the blocks defined, the sent commands.
