@@ -822,7 +822,7 @@ Module Other_3D
 
     msg = "" & Chr(10) & Language.GetMsg(2284) & " "
     vert = ThisDrawing.GetVariable("BLIPMODE") : ThisDrawing.SetVariable("BLIPMODE", 0)
-    array = ThisDrawing.Utility.GetPoint(, msg)
+    array = ToolsACAD.GetPoint(Nothing, msg) ' Nothing on cancel, where Utility.GetPoint raises
     ' BLIPMODE is restored whether or not a point was picked.
     ok = Not array Is Nothing : ThisDrawing.SetVariable("BLIPMODE", vert)
 
