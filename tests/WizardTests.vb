@@ -72,4 +72,23 @@ Public Class WizardTests
         Assert.Equal(9400.0, CType(devs.Last().InsertionPoint, Double())(2))
     End Sub
 
+    ' Fire barriers go in 100 below each floor; the fixing beside them stays.
+    <Fact>
+    Public Sub RisingWithFireBarriersKeepsItsFixings()
+        NewDrawing()
+        MakeRun("A", "KTA", 1600S)
+        WhenShown(Of DlgWizard2)(Sub(d)
+                                     d.ChkSpk.Checked = True
+                                     d.EdtH.Text = "1000"
+                                     d.BtnAdd.PerformClick()
+                                     d.EdtH.Text = "3500"
+                                     AnswerMsgBox("OK")
+                                     d.BtnOK.PerformClick()
+                                 End Sub)
+        Cmd("CNC_WizardV", "0,0,0", "", "0,-1000,0")
+        Dim z As Func(Of String, Double()) = Function(ref) Devices().Where(Function(b) Att(b, "REF") = ref).Select(Function(b) CType(b.InsertionPoint, Double())(2)).ToArray()
+        Assert.Equal({900.0}, z("KTB0164CF6"))
+        Assert.Equal({2275.0}, z("KTB0164ZA51"))
+    End Sub
+
 End Class

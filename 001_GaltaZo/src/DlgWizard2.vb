@@ -934,6 +934,8 @@ Fin:
 					UCS("PUSH+TRANSX", m, Nothing, Nothing)
 					InsertDev3D(dPm0, OK4)
 					UCS("POP", Nothing, Nothing, Nothing)
+					' m held the barrier's offset; cleared so the support below gets its default part.
+					m = 0
 				End If
 				If prod = "KV" And dPm5(0) = 5639S Then
 					dPm0 = New Object() {21505S}
