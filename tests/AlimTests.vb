@@ -1,0 +1,46 @@
+' CNC_Alim: the feed units of the current run, chosen in DlgAlim and inserted at the typed point.
+Public Class AlimTests
+
+    Private Shared Function Devices() As List(Of AcadBlockReference)
+        Return ThisDrawing.ModelSpace.OfType(Of AcadBlockReference)().Where(Function(b) b.Name.StartsWith("*D")).ToList()
+    End Function
+
+    <Fact>
+    Public Sub FeedUnitOfTheRunIsInsertedAtTheTypedPoint()
+        NewDrawing()
+        MakeRun("A", "KTA", 1600)
+        Dim types As String() = Nothing
+        WhenShown(Of DlgAlim)(Sub(d)
+                                  types = d.Frame1.Controls.OfType(Of RadioButton)().Where(Function(o) o.Visible).Select(Function(o) o.Text).OrderBy(Function(t) t).ToArray()
+                                  d.OptUtil1.Checked = True          ' Feed unit, its first type
+                                  d.CbDims.SelectedIndex = 0         ' the standard length
+                                  d.BtnOK.PerformClick()
+                              End Sub)
+        Cmd("CNC_Alim", "500,0,0", "1000,0,0")
+        Assert.Equal({"End cover", "Feed box", "Feed unit", "Feed unit with elbow"}, types)
+        Dim dev As AcadBlockReference = Devices().Single()
+        Dim atts As IEnumerable(Of Object) = CType(dev.GetAttributes(), Object()).Concat(CType(dev.GetConstantAttributes(), Object()))
+        Assert.Equal({500.0, 0.0, 0.0}, CType(dev.InsertionPoint, Double()))
+        Assert.Equal("KTA1600ER31", atts.First(Function(a) a.TagString = "REF").TextString)
+    End Sub
+
+    <Fact>
+    Public Sub CustomLengthOutsideTheRangeIsRefused()
+        NewDrawing()
+        MakeRun("A", "KTA", 1600)
+        Dim answered, stayed, red As Boolean
+        WhenShown(Of DlgAlim)(Sub(d)
+                                  d.CbDims.SelectedIndex = 1         ' custom lengths: L1 235..734
+                                  d.EdtLength1.Text = "100"
+                                  AnswerMsgBox("OK", Sub(t) answered = True)
+                                  d.BtnOK.PerformClick()
+                                  stayed = d.Visible
+                                  red = d.EdtLength1.ForeColor = Drawing.Color.Red
+                                  d.BtnCancel.PerformClick()
+                              End Sub)
+        Cmd("CNC_Alim")
+        Assert.True(answered And stayed And red)
+        Assert.Empty(Devices())
+    End Sub
+
+End Class
