@@ -1,0 +1,64 @@
+' Device options: DlgOptions opened from DlgDirChg's BtnOption (KT straights offer no options, KT elbows the angle).
+Public Class OptionsTests
+
+    Private Shared Function Devices() As List(Of AcadBlockReference)
+        Return ThisDrawing.ModelSpace.OfType(Of AcadBlockReference)().Where(Function(b) b.Name.StartsWith("*D")).ToList()
+    End Function
+
+    ' BtnOption clicked: under Mono only a click (CheckState) raises CheckStateChanged, not setting Checked.
+    Private Shared Sub ClickOption(ByVal d As DlgDirChg)
+        d.BtnOption.CheckState = CheckState.Checked
+    End Sub
+
+    <Fact>
+    Public Sub ElbowAngleChosenInTheOptionsReachesTheElbow()
+        NewDrawing()
+        MakeRun("A", "KTA", 1600)
+        WhenShown(Of DlgDirChg)(Sub(d)
+                                    WhenShown(Of DlgOptions)(Sub(o)
+                                                                 o.EdtAng.Text = "135"
+                                                                 o.BtnOK.PerformClick()
+                                                             End Sub)
+                                    ClickOption(d)
+                                    d.BtnOK.PerformClick()
+                                End Sub)
+        Cmd("CNC_Elbow", "3000,0,0", "4000,0,0")
+        Dim dev As AcadBlockReference = Devices().Single()
+        Dim atts As IEnumerable(Of Object) = CType(dev.GetAttributes(), Object()).Concat(CType(dev.GetConstantAttributes(), Object()))
+        Assert.Equal("W=135", atts.First(Function(a) a.TagString = "DIM").TextString)
+        ' Leg a runs 300 along X, leg b 300 turned 45° off it to the right (at 90° it ends at y -300).
+        Dim xs As New List(Of Double), ys As New List(Of Double)
+        For Each e As AcadEntity In ThisDrawing.Blocks.Item(dev.Name)
+            If TypeOf e Is AcadPolygonMesh Then
+                Dim c As Double() = CType(e, AcadPolygonMesh).Coordinates
+                For i As Integer = 0 To c.Length - 1 Step 3
+                    xs.Add(Math.Round(c(i))) : ys.Add(Math.Round(c(i + 1)))
+                Next
+            End If
+        Next
+        Assert.Equal({3000.0, 3562.0, -262.0, 70.0}, {xs.Min(), xs.Max(), ys.Min(), ys.Max()})
+    End Sub
+
+    <Fact>
+    Public Sub AngleOutsideTheRangeIsRefused()
+        NewDrawing()
+        MakeRun("A", "KTA", 1600)
+        Dim answered, stayed, red As Boolean
+        WhenShown(Of DlgDirChg)(Sub(d)
+                                    WhenShown(Of DlgOptions)(Sub(o)
+                                                                 o.EdtAng.Text = "180"          ' 90..179
+                                                                 AnswerMsgBox("OK", Sub(t) answered = True)
+                                                                 o.BtnOK.PerformClick()
+                                                                 stayed = o.Visible
+                                                                 red = o.EdtAng.ForeColor = Drawing.Color.Red
+                                                                 o.BtnCancel.PerformClick()
+                                                             End Sub)
+                                    ClickOption(d)
+                                    d.BtnCancel.PerformClick()
+                                End Sub)
+        Cmd("CNC_Elbow")
+        Assert.True(answered And stayed And red)
+        Assert.Empty(Devices())
+    End Sub
+
+End Class
