@@ -59,6 +59,25 @@ Public Class DeviceTests
         Assert.Equal({0.0, 1500.0, 0.0}, CType(v(1), Double()).Select(Function(x) Math.Round(x)).ToArray())
     End Sub
 
+    ' The other catalogues' straights (KV's profiles are withdrawn: KVA_Profiles_ offers no rating).
+    <Theory>
+    <InlineData("KSAnew", 100, 2, "KSA250ET43A")>
+    <InlineData("KRA", 1600, 1, "KRA1600ET315")>
+    Public Sub StraightOfEachCatalogueIsSweptToItsLength(ByVal prod As String, ByVal rating As Short, ByVal group As Integer, ByVal ref As String)
+        NewRun(prod, rating, 3)
+        WhenShown(Of DlgStraight)(Sub(d)
+                                      CType(d.Frame1.Controls("OptUtil" & group), RadioButton).Checked = True
+                                      d.CbDims.SelectedIndex = d.CbDims.Items.Count - 1
+                                      d.EdtLength1.Text = "1500"
+                                      d.BtnOK.PerformClick()
+                                  End Sub)
+        Cmd("CNC_Straight", "0,0,0", "1000,0,0")
+        Dim dev As AcadBlockReference = Devices().Single(Function(b) Att(b, "REF") = ref)
+        Dim ext As Double()() = Extent(dev)
+        Assert.Equal(0.0, ext(0)(0))
+        Assert.Equal(1500.0, ext(1)(0))
+    End Sub
+
     <Fact>
     Public Sub StraightLengthOutsideTheRangeIsRefused()
         NewRun("KTA", 1600, 4)
