@@ -1,10 +1,6 @@
 ' CNC_Alim: the feed units of the current run, chosen in DlgAlim and inserted at the typed point.
 Public Class AlimTests
 
-    Private Shared Function Devices() As List(Of AcadBlockReference)
-        Return ThisDrawing.ModelSpace.OfType(Of AcadBlockReference)().Where(Function(b) b.Name.StartsWith("*D")).ToList()
-    End Function
-
     <Fact>
     Public Sub FeedUnitOfTheRunIsInsertedAtTheTypedPoint()
         NewDrawing()

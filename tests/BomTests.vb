@@ -33,14 +33,6 @@ Public Class BomTests
         Cmd("CNC_BOM")
     End Sub
 
-    Private Shared Function Att(ByVal b As AcadBlockReference, ByVal tag As String) As String
-        Return CType(b.GetAttributes(), Object()).First(Function(a) a.TagString = tag).TextString
-    End Function
-
-    Private Shared Function Devices() As List(Of AcadBlockReference)
-        Return ThisDrawing.ModelSpace.OfType(Of AcadBlockReference)().Where(Function(b) b.Name.StartsWith("*D")).ToList()
-    End Function
-
     <Fact>
     Public Sub BomToAFileHasOneRowPerReferenceAndDimension()
         RunWithDevices()

@@ -10,16 +10,6 @@ Public Class DeviceTests
         SetRun("A")
     End Sub
 
-    ' The device blocks (*D) of model space, in insertion order.
-    Private Shared Function Devices() As List(Of AcadBlockReference)
-        Return ThisDrawing.ModelSpace.OfType(Of AcadBlockReference)().Where(Function(b) b.Name.StartsWith("*D")).ToList()
-    End Function
-
-    Private Shared Function Att(ByVal dev As AcadBlockReference, ByVal tag As String) As String
-        Dim atts As IEnumerable(Of Object) = CType(dev.GetAttributes(), Object()).Concat(CType(dev.GetConstantAttributes(), Object()))
-        Return atts.First(Function(a) a.TagString = tag).TextString
-    End Function
-
     ' World extent {min, max} of the meshes and faces the device's block holds.
     Private Shared Function Extent(ByVal dev As AcadBlockReference) As Double()()
         Dim pts As New List(Of Double())
@@ -81,24 +71,17 @@ Public Class DeviceTests
     <Fact>
     Public Sub StraightLengthOutsideTheRangeIsRefused()
         NewRun("KTA", 1600, 4)
-        Dim message As Form = Nothing, stayed As Boolean
+        Dim message As Boolean, stayed As Boolean
         WhenShown(Of DlgStraight)(Sub(d)
                                       d.CbDims.SelectedIndex = 1
                                       d.EdtLength1.Text = "5000"     ' the range is 500..3000
-                                      Dim h As EventHandler = Nothing
-                                      h = Sub(s, e)
-                                              message = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot d AndAlso f.Visible)
-                                              If message Is Nothing Then Return
-                                              RemoveHandler Application.Idle, h
-                                              message.Close()
-                                          End Sub
-                                      AddHandler Application.Idle, h
+                                      AnswerMsgBox("OK", Sub(t) message = True)
                                       d.BtnOK.PerformClick()
                                       stayed = d.Visible
                                       d.BtnCancel.PerformClick()
                                   End Sub)
         Cmd("CNC_Straight")
-        Assert.NotNull(message)
+        Assert.True(message)
         Assert.True(stayed)
         Assert.Empty(Devices())
     End Sub

@@ -59,6 +59,17 @@ Public Module Host
         SetRun(name)
     End Sub
 
+    ' The device blocks (*D) of model space, in insertion order.
+    Public Function Devices() As List(Of AcadBlockReference)
+        Return ThisDrawing.ModelSpace.OfType(Of AcadBlockReference)().Where(Function(b) b.Name.StartsWith("*D")).ToList()
+    End Function
+
+    ' The text of a block reference's attribute, or constant attribute, of that tag.
+    Public Function Att(ByVal dev As AcadBlockReference, ByVal tag As String) As String
+        Dim atts As IEnumerable(Of Object) = CType(dev.GetAttributes(), Object()).Concat(CType(dev.GetConstantAttributes(), Object()))
+        Return atts.First(Function(a) a.TagString = tag).TextString
+    End Function
+
     Public Function MenuItem(ByVal tag As String) As AcadPopupMenuItem
         Return GetMenuItem(CanCADmg.Menus.Item(0), tag)
     End Function

@@ -1,10 +1,6 @@
 ' Device options: DlgOptions opened from DlgDirChg's BtnOption (KT straights offer no options, KT elbows the angle).
 Public Class OptionsTests
 
-    Private Shared Function Devices() As List(Of AcadBlockReference)
-        Return ThisDrawing.ModelSpace.OfType(Of AcadBlockReference)().Where(Function(b) b.Name.StartsWith("*D")).ToList()
-    End Function
-
     ' BtnOption clicked: under Mono only a click (CheckState) raises CheckStateChanged, not setting Checked.
     Private Shared Sub ClickOption(ByVal d As DlgDirChg)
         d.BtnOption.CheckState = CheckState.Checked

@@ -7,14 +7,6 @@ Public Class PropTests
         MakeRun("A", "KTA", 1600)
     End Sub
 
-    Private Shared Function Att(ByVal dev As AcadBlockReference, ByVal tag As String) As String
-        Return CType(dev.GetAttributes(), Object()).First(Function(a) a.TagString = tag).TextString
-    End Function
-
-    Private Shared Function Devices() As List(Of AcadBlockReference)
-        Return ThisDrawing.ModelSpace.OfType(Of AcadBlockReference)().Where(Function(b) b.Name.StartsWith("*D")).ToList()
-    End Function
-
     <Fact>
     Public Sub EditingADeviceWritesItsAttributes()
         NewRun()

@@ -1,16 +1,6 @@
 ' Wizards: CNC_WizardH (sub CNC_Line) lays a line of straights, CNC_WizardV (sub CNC_Rising) a rising main.
 Public Class WizardTests
 
-    ' The device blocks (*D) of model space, in insertion order.
-    Private Shared Function Devices() As List(Of AcadBlockReference)
-        Return ThisDrawing.ModelSpace.OfType(Of AcadBlockReference)().Where(Function(b) b.Name.StartsWith("*D")).ToList()
-    End Function
-
-    Private Shared Function Att(ByVal dev As AcadBlockReference, ByVal tag As String) As String
-        Dim atts As IEnumerable(Of Object) = CType(dev.GetAttributes(), Object()).Concat(CType(dev.GetConstantAttributes(), Object()))
-        Return atts.First(Function(a) a.TagString = tag).TextString
-    End Function
-
     ' "min..max" of coordinate i (0 = X, 2 = Z) over the meshes and faces of the device's block.
     Private Shared Function Range(ByVal dev As AcadBlockReference, ByVal i As Integer) As String
         Dim v As New List(Of Double)
