@@ -173,11 +173,6 @@ Namespace Autodesk.AutoCAD.Interop
                 Return mName
             End Get
         End Property
-        Public ReadOnly Property FullName As String
-            Get
-                Return ""
-            End Get
-        End Property
         Public ReadOnly Property Utility As AcadUtility
             Get
                 Return mUtility

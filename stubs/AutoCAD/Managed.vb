@@ -123,16 +123,6 @@ Namespace Autodesk.AutoCAD.ApplicationServices
 
 End Namespace
 
-Namespace Autodesk.AutoCAD.ApplicationServices.Core
-    Public NotInheritable Class Application
-        Public Shared ReadOnly Property DocumentManager As Global.Autodesk.AutoCAD.ApplicationServices.DocumentCollection
-            Get
-                Return Global.Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager
-            End Get
-        End Property
-    End Class
-End Namespace
-
 Namespace Autodesk.AutoCAD.Geometry
     Public Structure Point3d
         Private ReadOnly mX, mY, mZ As Double

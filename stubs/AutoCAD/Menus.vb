@@ -211,11 +211,6 @@ Namespace Autodesk.AutoCAD.Interop
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Items.ToArray().GetEnumerator()
         End Function
-        Public ReadOnly Property OnMenuBar As Boolean
-            Get
-                Return Bar IsNot Nothing
-            End Get
-        End Property
         ' Index: the position in the application's menu bar (or the name of the popup to go before).
         Public Sub InsertInMenuBar(ByVal Index As Object)
             If Bar IsNot Nothing Then Throw New InvalidOperationException("Already on the menu bar")

@@ -109,12 +109,6 @@ Namespace Autodesk.AutoCAD.Interop.Common
         Public Function Add3DMesh(ByVal M As Integer, ByVal N As Integer, ByVal PointsMatrix As Object) As AcadPolygonMesh
             Return Append(New AcadPolygonMesh(Doc, M, N, PointsMatrix))
         End Function
-        Public Function Add3DFace(ByVal Point1 As Object, ByVal Point2 As Object, ByVal point3 As Object, ByVal Point4 As Object) As Acad3DFace
-            Return Append(New Acad3DFace(Doc, Geo.Flat(New List(Of Double()) From {Geo.P(Point1), Geo.P(Point2), Geo.P(point3), Geo.P(Point4)})))
-        End Function
-        Public Function Add3DPoly(ByVal PointsArray As Object) As Acad3DPolyline
-            Return Append(New Acad3DPolyline(Doc, PointsArray))
-        End Function
         Public Function AddLeader(ByVal PointsArray As Object, ByVal Annotation As AcadEntity, ByVal Type As AcLeaderType) As AcadLeader
             Return Append(New AcadLeader(Doc, PointsArray, Annotation, Type))
         End Function
@@ -468,7 +462,7 @@ Namespace Autodesk.AutoCAD.Interop.Common
                 Return Entries.Count
             End Get
         End Property
-        Private Function Adopt(Of T As AcadObject)(ByVal key As String, ByVal o As T) As T
+        Friend Function Adopt(Of T As AcadObject)(ByVal key As String, ByVal o As T) As T
             If key Is Nothing OrElse key = "" Then Throw New ArgumentException("Invalid key")
             o.mName = key
             Entries(key) = o
@@ -479,11 +473,6 @@ Namespace Autodesk.AutoCAD.Interop.Common
         ' An existing xrecord of that key is returned.
         Public Function AddXRecord(ByVal Keyword As String) As AcadXRecord
             If Entries.ContainsKey(Keyword) AndAlso TypeOf Entries(Keyword) Is AcadXRecord Then Return CType(Entries(Keyword), AcadXRecord)
-            Return Adopt(Keyword, New AcadXRecord(Doc))
-        End Function
-        Public Function AddObject(ByVal Keyword As String, ByVal ObjectName As String) As AcadObject
-            If Entries.ContainsKey(Keyword) Then Return Entries(Keyword)
-            If ObjectName = "AcDbDictionary" Then Return Adopt(Keyword, New AcadDictionary(Doc))
             Return Adopt(Keyword, New AcadXRecord(Doc))
         End Function
         Public Function GetObject(ByVal Name As String) As AcadObject
@@ -517,7 +506,8 @@ Namespace Autodesk.AutoCAD.Interop.Common
             MyBase.New(d)
         End Sub
         Public Function Add(ByVal Name As String) As AcadDictionary
-            Return CType(AddObject(Name, "AcDbDictionary"), AcadDictionary)
+            If Entries.ContainsKey(Name) Then Return CType(Entries(Name), AcadDictionary)
+            Return CType(Adopt(Name, New AcadDictionary(Doc)), AcadDictionary)
         End Function
     End Class
 
