@@ -147,47 +147,45 @@ Namespace Autodesk.AutoCAD.Interop
         ' Takes the group's popups off the menu bar and the group out of the application.
         Public Sub Unload()
             For Each p As AcadPopupMenu In Pops
-                If p.Bar IsNot Nothing Then p.Bar.Pops.Remove(p) : p.Bar = Nothing
+                If p.Bar IsNot Nothing Then p.Bar.List.Remove(p) : p.Bar = Nothing
             Next
             Parent.List.Remove(Me)
         End Sub
     End Class
 
-    Public Class AcadMenuBar
+    ' A list of popups or toolbars, found by index or by name (case ignored).
+    Public Class MenuList(Of T)
         Implements IEnumerable
-        Friend Pops As New List(Of AcadPopupMenu)
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Pops.Count
-            End Get
-        End Property
-        Public Function Item(ByVal Index As Object) As AcadPopupMenu
-            If TypeOf Index Is String Then Return Pops.First(Function(p) p.Name = CStr(Index))
-            Return Pops(CInt(Index))
-        End Function
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Pops.ToArray().GetEnumerator()
-        End Function
-    End Class
-
-    Public Class AcadPopupMenus
-        Implements IEnumerable
-        Private ReadOnly Pops As List(Of AcadPopupMenu)
-        Friend Sub New(ByVal l As List(Of AcadPopupMenu))
-            Pops = l
+        Friend List As List(Of T)
+        Friend Sub New(ByVal l As List(Of T))
+            List = l
         End Sub
         Public ReadOnly Property Count As Integer
             Get
-                Return Pops.Count
+                Return List.Count
             End Get
         End Property
-        Public Function Item(ByVal Index As Object) As AcadPopupMenu
-            If TypeOf Index Is String Then Return Pops.First(Function(p) String.Equals(p.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-            Return Pops(CInt(Index))
+        Public Function Item(ByVal Index As Object) As T
+            If TypeOf Index Is String Then Return List.First(Function(x) String.Equals(CObj(x).Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
+            Return List(CInt(Index))
         End Function
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Pops.ToArray().GetEnumerator()
+            Return List.ToArray().GetEnumerator()
         End Function
+    End Class
+
+    Public Class AcadMenuBar
+        Inherits MenuList(Of AcadPopupMenu)
+        Friend Sub New()
+            MyBase.New(New List(Of AcadPopupMenu))
+        End Sub
+    End Class
+
+    Public Class AcadPopupMenus
+        Inherits MenuList(Of AcadPopupMenu)
+        Friend Sub New(ByVal l As List(Of AcadPopupMenu))
+            MyBase.New(l)
+        End Sub
     End Class
 
     Public Class AcadPopupMenu
@@ -214,9 +212,9 @@ Namespace Autodesk.AutoCAD.Interop
         ' Index: the position in the application's menu bar (or the name of the popup to go before).
         Public Sub InsertInMenuBar(ByVal Index As Object)
             If Bar IsNot Nothing Then Throw New InvalidOperationException("Already on the menu bar")
-            Dim i As Integer = If(TypeOf Index Is String, MB.Pops.FindIndex(Function(p) p.Name = CStr(Index)), CInt(Index))
-            If i < 0 Or i > MB.Pops.Count Then i = MB.Pops.Count
-            MB.Pops.Insert(i, Me)
+            Dim i As Integer = If(TypeOf Index Is String, MB.List.FindIndex(Function(p) p.Name = CStr(Index)), CInt(Index))
+            If i < 0 Or i > MB.List.Count Then i = MB.List.Count
+            MB.List.Insert(i, Me)
             Bar = MB
         End Sub
     End Class
@@ -247,23 +245,10 @@ Namespace Autodesk.AutoCAD.Interop
     End Class
 
     Public Class AcadToolbars
-        Implements IEnumerable
-        Private ReadOnly Bars As List(Of AcadToolbar)
+        Inherits MenuList(Of AcadToolbar)
         Friend Sub New(ByVal l As List(Of AcadToolbar))
-            Bars = l
+            MyBase.New(l)
         End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Bars.Count
-            End Get
-        End Property
-        Public Function Item(ByVal Index As Object) As AcadToolbar
-            If TypeOf Index Is String Then Return Bars.First(Function(b) String.Equals(b.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-            Return Bars(CInt(Index))
-        End Function
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Bars.ToArray().GetEnumerator()
-        End Function
     End Class
 
     Public Class AcadToolbar
