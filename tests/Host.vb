@@ -6,21 +6,12 @@ Imports AcadApp = Autodesk.AutoCAD.ApplicationServices.Application
 Public Module Host
 
     Private cmds As Dictionary(Of String, MethodInfo)
-    Private ReadOnly shown As New List(Of Form)
 
     ' Runs a command as the host does: looked up by its CommandMethod name in the loaded plug-in.
     Public Sub Cmd(ByVal name As String, ParamArray answers As String())
         If cmds Is Nothing Then cmds = AcadHost.Program.Commands(GetType(Macros).Assembly)
         AcadApp.Input = New StringReader(String.Join(vbLf, answers) & vbLf)
-        Try
-            AcadHost.Program.Run(cmds(name))
-        Finally
-            ' The dialogs are disposed here: Mono hangs at exit finalizing forms left with an owner.
-            For Each f As Form In Enumerable.Reverse(shown)
-                f.Dispose()
-            Next
-            shown.Clear()
-        End Try
+        AcadHost.Program.Run(cmds(name))
     End Sub
 
     ' A new, empty drawing made active, with the plug-in initialised as at AutoCAD's start.
@@ -37,7 +28,6 @@ Public Module Host
                 Dim f As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible AndAlso (isIt Is Nothing OrElse isIt(x)))
                 If f Is Nothing Then Return
                 RemoveHandler Application.Idle, h
-                shown.Add(f)
                 fill(f)
             End Sub
         AddHandler Application.Idle, h

@@ -59,8 +59,21 @@ Public Module Program
         Return cmds
     End Function
 
+    ' Runs a command; the dialogs it showed are disposed when it ends, nested ones and the message boxes
+    ' they own first: Mono, finalizing a closed form later, lets go of its owner on the finalizer thread
+    ' and dies there.
     Public Sub Run(ByVal m As MethodInfo)
-        m.Invoke(If(m.IsStatic, Nothing, Activator.CreateInstance(m.DeclaringType)), Nothing)
+        Try
+            m.Invoke(If(m.IsStatic, Nothing, Activator.CreateInstance(m.DeclaringType)), Nothing)
+        Finally
+            For Each f As System.Windows.Forms.Form In Enumerable.Reverse(Application.Shown)
+                For Each o As System.Windows.Forms.Form In f.OwnedForms
+                    o.Dispose()
+                Next
+                f.Dispose()
+            Next
+            Application.Shown.Clear()
+        End Try
     End Sub
 
     ' AutoCAD's -INSERT, as a plug-in's sent "._-insert name" leaves it to the user: a block of the drawing

@@ -34,11 +34,13 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             End Get
         End Property
         ' AutoCAD's main window owns its modal dialogs; Mono's ShowDialog makes the active dialog the owner
-        ' instead, which is let go afterwards (an owned form left to the finalizer hangs Mono at exit).
+        ' instead, so the host disposes the dialogs shown once their command ends (Shown).
         Public Shared Function ShowModalDialog(ByVal formToShow As Form) As DialogResult
-            ShowModalDialog = formToShow.ShowDialog()
-            formToShow.Owner = Nothing
+            Shown.Add(formToShow)
+            Return formToShow.ShowDialog()
         End Function
+        ' Stand-in only: the dialogs shown since the running command began, in order.
+        Friend Shared ReadOnly Shown As New List(Of Form)
 
         ' The answer line to a prompt; Nothing at the end of the input.
         Friend Shared Function Ask(ByVal prompt As String) As String
