@@ -1,4 +1,4 @@
-' Device options: DlgOptions opened from DlgDirChg's BtnOption (KT straights offer no options, KT elbows the angle).
+' Device options: DlgOptions opened from DlgDirChg's BtnOption (KT straights offer no options, KT elbows the angle, KS elbows fire barriers).
 Public Class OptionsTests
 
     ' BtnOption clicked: under Mono only a click (CheckState) raises CheckStateChanged, not setting Checked.
@@ -55,6 +55,32 @@ Public Class OptionsTests
         Cmd("CNC_Elbow")
         Assert.True(answered And stayed And red)
         Assert.Empty(Devices())
+    End Sub
+
+    <Fact>
+    Public Sub ElbowWithAFireBarrierHoldsTheBarrierFitting()
+        NewDrawing()
+        MakeRun("A", "KSAnew", 400)
+        WhenShown(Of DlgDirChg)(Sub(d)
+                                    d.CbProp.SelectedIndex = 0          ' Right
+                                    d.CbDims.SelectedIndex = 1          ' custom lengths
+                                    WhenShown(Of DlgOptions)(Sub(o)
+                                                                 o.ChkFb1.Checked = True
+                                                                 o.EdtFb1.Text = "500"
+                                                                 o.BtnOK.PerformClick()
+                                                             End Sub)
+                                    ClickOption(d)
+                                    d.EdtLength1.Text = "1000"
+                                    d.EdtLength2.Text = "400"
+                                    d.BtnOK.PerformClick()
+                                End Sub)
+        Cmd("CNC_Elbow", "0,0,0", "1000,0,0")
+        Dim dev As AcadBlockReference = Devices().Single()
+        Assert.Equal("KSA400DLR43F", Att(dev, "REF"))
+        Assert.Equal("A=1000,B=400,Xa=500,Ya=500", Att(dev, "DIM"))
+        ' The barrier fitting, exploded into the device's block, stands across leg a 500 from its start.
+        Dim fb As Acad3DFace = ThisDrawing.Blocks.Item(dev.Name).OfType(Of Acad3DFace)().Single()
+        Assert.Equal({500.0, 500.0, 500.0, 500.0}, Enumerable.Range(0, 4).Select(Function(k) Math.Round(fb.Coordinates(3 * k))))
     End Sub
 
 End Class

@@ -929,7 +929,7 @@ Module Cat_KS
                   If pDs > 0 Then
                      Width = CShort(Val(Mid(RefName1, pDs + 3)))
                      ValueA = CStr(Width)
-                     pDs = pDs + 3 + ValueA.Length
+                     pDs = pDs + 2 + ValueA.Length
                      ValueA = CStr(Full - Width)
                      RefName1 = Left(RefName1, pDs) & ",Y" & Chr(97 + T4) & "=" & ValueA & Mid(RefName1, pDs + 1)
                   End If
