@@ -58,7 +58,7 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
-    Public Sub ElbowWithAFireBarrierHoldsTheBarrierFitting()
+    Public Sub ElbowWithFireBarriersHoldsTheBarrierFittings()
         NewDrawing()
         MakeRun("A", "KSAnew", 400)
         WhenShown(Of DlgDirChg)(Sub(d)
@@ -67,20 +67,24 @@ Public Class OptionsTests
                                     WhenShown(Of DlgOptions)(Sub(o)
                                                                  o.ChkFb1.Checked = True
                                                                  o.EdtFb1.Text = "500"
+                                                                 o.ChkFb2.Checked = True
+                                                                 o.EdtFb2.Text = "400"
                                                                  o.BtnOK.PerformClick()
                                                              End Sub)
                                     ClickOption(d)
                                     d.EdtLength1.Text = "1000"
-                                    d.EdtLength2.Text = "400"
+                                    d.EdtLength2.Text = "800"
                                     d.BtnOK.PerformClick()
                                 End Sub)
         Cmd("CNC_Elbow", "0,0,0", "1000,0,0")
         Dim dev As AcadBlockReference = Devices().Single()
         Assert.Equal("KSA400DLR43F", Att(dev, "REF"))
-        Assert.Equal("A=1000,B=400,Xa=500,Ya=500", Att(dev, "DIM"))
-        ' The barrier fitting, exploded into the device's block, stands across leg a 500 from its start.
-        Dim fb As Acad3DFace = ThisDrawing.Blocks.Item(dev.Name).OfType(Of Acad3DFace)().Single()
-        Assert.Equal({500.0, 500.0, 500.0, 500.0}, Enumerable.Range(0, 4).Select(Function(k) Math.Round(fb.Coordinates(3 * k))))
+        Assert.Equal("A=1000,B=800,Xa=500,Ya=500,b400", Att(dev, "DIM"))
+        ' The barrier fittings, exploded into the device's block, stand across leg a 500 from its start and
+        ' across leg b (turned right, -Y) 400 from the corner: their centres.
+        Dim centres As IEnumerable(Of String) = ThisDrawing.Blocks.Item(dev.Name).OfType(Of Acad3DFace)().Select(
+            Function(f) String.Join(",", {0, 1}.Select(Function(k) Math.Round(Enumerable.Range(0, 4).Average(Function(v) CDbl(f.Coordinates(3 * v + k)))))))
+        Assert.Equal({"1000,-400", "500,0"}, centres.OrderBy(Function(c) c))
     End Sub
 
 End Class
