@@ -15,9 +15,8 @@ Public Class AlimTests
         Cmd("CNC_Alim", "500,0,0", "1000,0,0")
         Assert.Equal({"End cover", "Feed box", "Feed unit", "Feed unit with elbow"}, types)
         Dim dev As AcadBlockReference = Devices().Single()
-        Dim atts As IEnumerable(Of Object) = CType(dev.GetAttributes(), Object()).Concat(CType(dev.GetConstantAttributes(), Object()))
         Assert.Equal({500.0, 0.0, 0.0}, CType(dev.InsertionPoint, Double()))
-        Assert.Equal("KTA1600ER31", atts.First(Function(a) a.TagString = "REF").TextString)
+        Assert.Equal("KTA1600ER31", Att(dev, "REF"))
     End Sub
 
     <Fact>

@@ -20,8 +20,7 @@ Public Class OptionsTests
                                 End Sub)
         Cmd("CNC_Elbow", "3000,0,0", "4000,0,0")
         Dim dev As AcadBlockReference = Devices().Single()
-        Dim atts As IEnumerable(Of Object) = CType(dev.GetAttributes(), Object()).Concat(CType(dev.GetConstantAttributes(), Object()))
-        Assert.Equal("W=135", atts.First(Function(a) a.TagString = "DIM").TextString)
+        Assert.Equal("W=135", Att(dev, "DIM"))
         ' Leg a runs 300 along X, leg b 300 turned 45° off it to the right (at 90° it ends at y -300).
         Dim xs As New List(Of Double), ys As New List(Of Double)
         For Each e As AcadEntity In ThisDrawing.Blocks.Item(dev.Name)
