@@ -1856,7 +1856,7 @@ Module Cat_KT
                         pos(1) = 36
                         If direction = 1 Then pos(1) = -pos(1)
                     End If
-                    If rotate Then pos(2) = -pos(2)
+                    If rotate Then pos(1) = -pos(1)
                     Call Insert(box, pos, 50.0F, 0.0F)
                 End If
             End If
