@@ -541,7 +541,7 @@ Module Cat_KV
 
         ' CurrentRun(1) and (2) are rewritten for the KSA side. They are set back after each
         ' KS_Begin3D call, and CurrentRun is reassigned from VarC1 at the end.
-        VarC1 = CurrentRun
+        VarC1 = CurrentRun.Clone()
         ' From a KSA run, Value0 swaps 1 and 2 and the run is drawn as KVA with the matching
         ' rating, e.g. KSAnew 630 becomes KVA 800. From a KV run the KSA size is derived, e.g. 315
         ' becomes 250. Unlisted sizes leave 0.
