@@ -100,7 +100,7 @@ Partial Module Dev_3D
                         UCSProfile(GetPathFromParams(params, 0, 0, i))
                     End If
 
-                    blk2 = InsertDev3D(pt, binv)
+                    blk2 = InsertDev3D(pt.Clone(), binv)
 
                     UCS("POP")
                 Next i
