@@ -198,20 +198,18 @@ Partial Module Dev_3D
                             ' points above drop by it unless "U" is present. For example, ph = 100
                             ' gives a shift of 30.
                             If br = "r" Or br = "l" Then
-                                ar = Left(st, 5)
 
-                                If InStr(ar, "D") = 0 And r(2) < t(2) Then
+                                If InStr(Left(st, 5), "D") = 0 And r(2) < t(2) Then
                                     r(2) += (ph - 70)
                                 End If
-                                If InStr(ar, "U") = 0 And r(2) > t(2) Then
+                                If InStr(Left(st, 5), "U") = 0 And r(2) > t(2) Then
                                     r(2) -= (ph - 70)
                                 End If
 
                             End If
                             If br = "u" Or br = "d" Then
-                                ar = Left(st, 5)
-                                If InStr(ar, "R") = 0 And r(1) < t(1) Then r(1) += (pw - 70)
-                                If InStr(ar, "L") = 0 And r(1) > t(1) Then r(1) -= (pw - 70)
+                                If InStr(Left(st, 5), "R") = 0 And r(1) < t(1) Then r(1) += (pw - 70)
+                                If InStr(Left(st, 5), "L") = 0 And r(1) > t(1) Then r(1) -= (pw - 70)
                             End If
 
                             r = ThisDrawing.Utility.TranslateCoordinates(r, 1, 0)

@@ -88,6 +88,7 @@ NextStep:
                 Next sdi
                 ' From here j is the index of the station being placed.
                 j = 0
+                rotax = ""
                 For sdi = 0 To UBound(da)
                     ' A turn or insert string counts only after at least one length has been
                     ' placed.
