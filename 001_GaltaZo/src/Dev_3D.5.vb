@@ -106,6 +106,7 @@ Partial Module Dev_3D
                     Next
                 Next
                 n = 0
+                lastrt = ""
                 m = UBound(vals)
 
                 For i = 0 To m
@@ -199,6 +200,7 @@ Partial Module Dev_3D
                     sa(m + 2) = pt(2)
                 Next
                 n = n + 1
+                ReDim Preserve sa(0 To (((n * scp) * 3) - 1))
                 If chk = True Then
                     If scp = 2 Then
                         cmd = "ACAD_ISO03W100"
