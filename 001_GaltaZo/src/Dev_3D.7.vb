@@ -366,7 +366,7 @@ Partial Module Dev_3D
           End If
           If n4 > 0 Then UpdateParam(&H100S, params, i - n4, 0)
           If n5 > 0 Then
-            UpdateParam(&H200S, params, Nothing, Nothing)
+            If n6 <= 0 Then UpdateParam(&H200S, params, Nothing, Nothing)
             UpdateParam(&H80S, params, n - n5, 0)
           End If
 
@@ -381,7 +381,7 @@ Partial Module Dev_3D
             UpdateParam(&H100S, params, j - n6, 0)
           End If
           If n4 > 0 Then
-            UpdateParam(&H100S, params, Nothing, Nothing)
+            If n6 <= 0 Then UpdateParam(&H100S, params, Nothing, Nothing)
             UpdateParam(&H80S, params, i - n4, 0)
           End If
 
