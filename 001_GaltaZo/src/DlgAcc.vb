@@ -44,7 +44,7 @@ Friend Class DlgAcc
             If Run.KVar(j + 8) < 0 And fam = Math.Abs(Run.KVar(j + 8)) Then v2 = 0
             ty = code And &H7E00
             Select Case ty
-                Case &H5200, &H5400, &H5600, &H5800, &H5A00
+                Case &H5200, &H5400, &H5600, &H5800, &H5A00, &H5C00
                 Case Else
                     ' Records outside the fixed use codes are kept only when their message ids in
                     ' columns 1 to 3 are at least 20000 (zero allowed for 2 and 3). They then get
@@ -231,8 +231,9 @@ Friend Class DlgAcc
                         .Visible = True
                         n = Language.GetMsg(c)
                         ' Messages 1416 to 1420 get a size text for the run's rating; for other
-                        ' ratings s is left unset.
+                        ' ratings s is left empty.
                         If c >= 1416 And c <= 1420 Then
+                            s = ""
                             fam = CShort(Run.CurrentRun(2))
                             If Run.CurrentRun(1) = "KTA" Then
                                 If c = 1416 Then
