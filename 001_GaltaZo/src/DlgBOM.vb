@@ -136,7 +136,7 @@ Handles CbLayout.SelectedIndexChanged
                     ' becomes "1.2...6789" (10 characters).
                     If ((n = 0) And (f > strt)) Then	' Truncate POS
                         strt = strt - 4 : f = f - 1
-                        Do Until f < 1
+                        Do Until f < 1 Or strt < 1
                             If VB.Mid(txt, f, 1) = "." Then Exit Do
                             strt = strt - 1 : f = f - 1
                         Loop 
@@ -203,12 +203,16 @@ Handles CbLayout.SelectedIndexChanged
                 End If
             Next f
         Next i
+        FileClose(1)
+        Exit Sub
 
 
 		EXPORTBOM_ERROR: 
 
 
 		FileClose(1)
+		DlgRet = 2
+		MsgBox(Err.Description, MsgBoxStyle.Exclamation)
 	End Sub
 	
 	Private Sub RAZBOM(ByRef name As String)
