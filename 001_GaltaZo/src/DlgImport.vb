@@ -113,7 +113,7 @@ Partial Friend Class DlgImport
 
         Next
 
-        If pv >= 20 Then
+        If pv > 20 Then
             CanCADfls = CanCADfls + 2
         End If
 
@@ -131,7 +131,7 @@ Partial Friend Class DlgImport
 
         Next
 
-        If pv >= 20 Then
+        If pv > 20 Then
             CanCADfls = CanCADfls + 4
         End If
 
@@ -156,11 +156,12 @@ Partial Friend Class DlgImport
 
         Next
 
-        If pv >= 20 Then
+        If pv > 20 Then
             CanCADfls = CanCADfls + 8
         End If
 
         i = Tools.ReadNumber("nbdev", 1)
+        pv = i
         ' An error while reading "nbtpf" does not abort the read.
         On Error Resume Next
         pv = i + Tools.ReadNumber("nbtpf", 1)
