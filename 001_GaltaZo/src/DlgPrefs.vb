@@ -40,7 +40,7 @@ Friend Class DlgPrefs
 			If S <> "" Then
 				v(1) = S
 				' Code Langage
-				CodeLang(n) = CShort(Val(Mid(FileName, 6, 3)))
+				CodeLang(n) = CShort(Val(Mid(FileName, 5, 3)))
 				' Selected ?
 				If CodeLang(n) = Code Then
 					v(0) = ">"
