@@ -56,7 +56,7 @@ Friend Class DlgSetup
 			
 			' When no size matches, the loop leaves i at -1.
 			For i = CbSize.Items.Count - 1 To 0 Step - 1
-				If CbSize.Items(i) = couchcan Then Exit For
+				If InStr(couchcan, CStr(CbSize.Items(i)), CompareMethod.Binary) > 0 Then Exit For
 			Next 
 			
 			If i >= 0 Then
@@ -81,6 +81,7 @@ Friend Class DlgSetup
 		End If
 		
 		bListModel = True
+		If CbSize.SelectedIndex = maxsiz Then CbSize_SelectedIndexChanged(CbSize, System.EventArgs.Empty)
 		CbSize.SelectedIndex = maxsiz
 	End Sub
 	

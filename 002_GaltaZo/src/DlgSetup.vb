@@ -57,9 +57,9 @@ Friend Class DlgSetup
 			l = ThisDrawing.Layouts.Item(s)
 			s = l.CanonicalMediaName
 
-			' The loop ends at -1 when the media name is not exactly one of A0 to A4.
+			' The loop ends at -1 when the media name holds none of A0 to A4.
 			For i = CbSize.Items.Count - 1 To 0 Step -1
-				If CbSize.Items(i) = s Then Exit For
+				If InStr(s, CStr(CbSize.Items(i)), CompareMethod.Binary) > 0 Then Exit For
 			Next
 
 			If i >= 0 Then
