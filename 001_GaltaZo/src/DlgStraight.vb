@@ -534,7 +534,11 @@ Private Sub EdtFbPos_TextChanged(ByVal eventSender As System.Object, ByVal event
 	If index < 0 Then Exit Sub
 	lmin = dims(index, 3) 'First Fb
 
-	lmax = Val(EdtLength1.Text) - dims(index, 4)
+	If EdtLength1.Visible Then
+		lmax = Val(EdtLength1.Text) - dims(index, 4)
+	Else
+		lmax = dims(index, 1) - dims(index, 4)
+	End If
 
 	If (dims(index, 7) And 4096) <> 0 Then k = 5 Else k = 0
 
@@ -585,11 +589,12 @@ Private Sub BtnOption_CheckStateChanged(ByVal eventSender As System.Object, ByVa
 			End If
 		Else
 			' A non-array result leaves the scratch row.
-			index = oldindex
+			If index = 0 Then index = oldindex
 		End If
 		CbDims_SelectedIndexChanged(CbDims, New System.EventArgs())
 		If ret Then OptStd2.Checked = True
 	End If
+	DlgRet = 3
 	bRecurs = False
 End Sub
 
