@@ -283,6 +283,7 @@ Friend Class DlgTapOff
 			Dim bodylimit As Boolean
 			bodylimit = False
 			Dim v As String
+			If (a And 32256) = 20480 Then v = "TxtRisk" Else v = "OptTapOff8"
 			For i = 1 To 8
 				line = "OptTapOff" & Format(i, "0")
 				opt = CType(Frame4.Controls(line), System.Windows.Forms.RadioButton)
