@@ -132,7 +132,7 @@ next_i:
 		If nval >= 0 Then k = k + Val(GetItemData(CbProp, nval))
 		
 		nval = CbDev.SelectedIndex
-		If nval > 0 Then valdev = Val(CbDev.Items(nval))
+		If nval >= 0 Then valdev = Val(CbDev.Items(nval))
 		
 		index = -1
 		CbDev.Items.Clear()
@@ -222,9 +222,9 @@ next_i:
 		r = Val(EdtNb.Text)
 		r = r * nvalue
 		EdtLength.Text = Format(r, "0")
-		ScrollLength.Value = ScrollLength.Maximum - r
+		ScrollLength.Value = Math.Max(ScrollLength.Minimum, Math.Min(ScrollLength.Maximum, ScrollLength.Maximum - r))
 		EdtResult.Text = EdtLength.Text & " m"
-		ChkSpk.Enabled = r > 1
+		ChkSpk.Enabled = Val(EdtNb.Text) > 1
 		bRecurs = False
 		
 	End Sub
