@@ -514,7 +514,7 @@ Fin:
 	End Function
 	
 	Private Sub EdtH_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles EdtH.TextChanged
-		If bRecurs Then Exit Sub
+		If bRecurs Or floor < 0 Then Exit Sub
 		VerifHP(0)
 		' Span limits depend on the height, so they are recomputed after storing it, and then both
 		' fields are checked again.
@@ -609,6 +609,7 @@ Fin:
 	Private Sub chk2P_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Chk2P.CheckedChanged
 		Dim n As Short
 		Dim [lib] As String
+		If bRecurs Then Exit Sub
 		
 		If Chk2P.Checked Then
 			[lib] = "X"
@@ -775,7 +776,7 @@ Fin:
 					' height of 3000 gives 1000 + 2000, and 2800 gives 1300 + 1500.
 					h = m6 + 450
 				Else
-					If m6 > 3400 Then
+					If m6 >= 3400 Then
 						h = m6 - 2500
 					Else
 						h = m6 - 2000
