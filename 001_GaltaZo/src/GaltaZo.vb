@@ -56,7 +56,7 @@ Module GaltaZo
             dirMnu = LCase(Mid(dirLSP, 7)) & "\"
 
             If dirLSP <> "" And Dir(dirMnu & "GaltaZo.lsp") <> "" Then
-                If Not dirMnu.EndsWith(":\projets\galtazo.net") Then
+                If Not dirMnu.EndsWith(":\projets\galtazo.net\") Then
                     ' The first five characters of dirLSP name the AppData folder. The menu folder
                     ' read above starts at character 7.
                     dirUser = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & Left(dirLSP, 5) & "\"
@@ -126,16 +126,19 @@ Module GaltaZo
                                     dirMnu = dirMenu
                                 End If
                             Else 'Dossier AppData
+                                If dirUser Is Nothing Then Exit For
                                 dirMnu = dirUser
                             End If
                             dirMnu = dirMnu & "programs"
                             Dim pos As Short = InStr(sPaths, dirMnu)
-                            ' A match counts only when ";" sits on both sides of it. A match at
-                            ' position 1 or at the very end skips this check and counts as
-                            ' present. For example, "c:\a;c:\cnc\programs;d:" matches, but
+                            ' A match counts only when ";" sits on both sides of it. At position
+                            ' 1 only the trailing side is checked, and at the very end only the
+                            ' leading side. For example, "c:\a;c:\cnc\programs;d:" matches, but
                             ' "c:\cnc\programs2" does not.
-                            If pos > 1 And pos <= Len(sPaths) - Len(dirMnu) Then
+                            If pos > 1 Then
                                 If Mid(sPaths, pos - 1, 1) <> ";" Then pos = 0
+                            End If
+                            If pos > 0 And pos <= Len(sPaths) - Len(dirMnu) Then
                                 If Mid(sPaths, pos + Len(dirMnu), 1) <> ";" Then pos = 0
                             End If
                             If pos = 0 Then
