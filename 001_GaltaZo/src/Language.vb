@@ -7,6 +7,7 @@ Module Language
 Const NBMSG As Short = 500
 Dim numMessages(NBMSG) As Short
 Dim Messages(NBMSG) As String
+Dim loadedLang As Boolean
 
 Public Sub LoadLanguage(ByRef code As Short)
 Dim fileName As String
@@ -41,6 +42,7 @@ End If
         Messages(pos) = ""
     Next
     Messages(0) = "?"
+    loadedLang = True
     FileOpen(1, CanCADdir & fileName, OpenMode.Input)
     numlig = 0
     While Not EOF(1)
@@ -96,9 +98,9 @@ Dim numm As Short
 Dim res As String
 
 res = ""
-' An empty first slot means no file has been loaded yet. Passing 0 makes LoadLanguage use the
+' Until a file has been loaded, passing 0 makes LoadLanguage use the
 ' saved choice.
-If Messages(0) = "" Then LoadLanguage(CShort(0))
+If Not loadedLang Then LoadLanguage(CShort(0))
 For numm = 0 To NBMSG
     If numMessages(numm) = num Then
         Exit For
