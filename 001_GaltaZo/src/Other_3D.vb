@@ -1117,7 +1117,7 @@ Module Other_3D
           hmin = Tools.GetDistance(pmesh2.Coordinate(0), pmesh2.Coordinate(1))
           If hmin < 50 Or hmin > 5000 Then hmin = 0
 
-          If imin * nmin * hmin > sup(0) * sup(1) * sup(2) Then
+          If CDbl(imin) * nmin * hmin > sup(0) * sup(1) * sup(2) Then
 
            sup(0) = imin : sup(1) = nmin : sup(2) = hmin
 
@@ -1196,7 +1196,7 @@ Module Other_3D
        hmin = Tools.GetDistance(pmesh2.Coordinate(0), pmesh2.Coordinate(1))
        If hmin < 50 Or hmin > 5000 Then hmin = 0
 
-       If imin * nmin * hmin > sup(0) * sup(1) * sup(2) Then
+       If CDbl(imin) * nmin * hmin > sup(0) * sup(1) * sup(2) Then
 
         sup(0) = imin : sup(1) = nmin : sup(2) = hmin
 
@@ -1573,9 +1573,11 @@ Module Other_3D
      End If
 
      ' Restores the UCS saved on entry and saves it again, so every support token starts from that
-     ' UCS. Profile tokens only affect the next insert. bx and by return to the device values.
+     ' UCS. Profile tokens only affect the next insert. bx and by return to the device values,
+     ' and the W and H marks are cleared.
      ToolsACAD.UCS("POP+PUSH")
      bx = infos(6) : by = infos(7)
+     width = 0 : height = 0
     End Select
 
     If Not vsupp Is Nothing Then Dev_3D.UCSProfile(vsupp)
