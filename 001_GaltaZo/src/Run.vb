@@ -259,7 +259,7 @@ Module Run
   End Function
 
   Function GetProdOpt(ByVal vprod As Object, ByVal rating As Short, ByVal pol As Short, ByVal num As Short) As Short
-    Dim prod As String, opt As Short, kv2
+    Dim prod As String, opt As Short, kv2, popt As String
     opt = 0
     prod = GetProdName(vprod, 0)
     If prod <> "" Then
@@ -269,7 +269,8 @@ Module Run
       If num >= 0 And num <= UBound(KVar) Then
         opt = KVar(num)
         If KVar2 Then
-          GetParam("GaltaZo.CFG", prod, "Option")
+          popt = GetParam("GaltaZo.CFG", prod, "Option")
+          If InStr(1, popt, CStr(opt)) = 0 Then opt = GRAYED
         End If
       End If
     End If
