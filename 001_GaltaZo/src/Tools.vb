@@ -55,7 +55,7 @@ Module Tools
         pos = InStr(1, txt, token)
         Do While pos > 0
             txt = Left(txt, pos - 1) & Txt1 & Mid(txt, pos + Len(token))
-            pos = InStr(pos + 1, txt, token)
+            pos = InStr(pos + Len(Txt1), txt, token)
         Loop
     End Sub
     Public Sub Format1(ByRef txt As String, ByVal param1 As String)
@@ -644,6 +644,7 @@ Module Tools
         Dim vert(2) As Double
 
         cnt = 0
+        ReDim ptparams(2)
         On Error GoTo 2
         FileOpen(1, file, OpenMode.Input)
         idev = 1
@@ -670,7 +671,7 @@ Module Tools
             ' end of file LineInput in ReadString raises an error, and On Error GoTo 999 turns
             ' that into closing the file. A complete file therefore always ends through the
             ' handler.
-            spos = ReadString("pos", 1)
+            If EOF(1) Then spos = "" Else spos = ReadString("pos", 1)
             Do While spos <> ""
                 Select Case Left(spos, 1)
                     Case "e"
