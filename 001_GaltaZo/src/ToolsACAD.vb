@@ -838,8 +838,8 @@ L8:
 
         ang = blref.Rotation
 
-        ptaux(0) = blref.XEffectiveScaleFactor * (ptout(0) * Cos(ang) - ptout(1) * Sin(ang))
-        ptaux(1) = blref.YEffectiveScaleFactor * (ptout(0) * Sin(ang) + ptout(1) * Cos(ang))
+        ptaux(0) = blref.XEffectiveScaleFactor * ptout(0) * Cos(ang) - blref.YEffectiveScaleFactor * ptout(1) * Sin(ang)
+        ptaux(1) = blref.XEffectiveScaleFactor * ptout(0) * Sin(ang) + blref.YEffectiveScaleFactor * ptout(1) * Cos(ang)
         ptaux(2) = blref.ZEffectiveScaleFactor * ptout(2)
 
         ptaux = ThisDrawing.Utility.TranslateCoordinates(ptaux, AcCoordinateSystem.acOCS, AcCoordinateSystem.acWorld, 0, blref.Normal)

@@ -851,8 +851,8 @@ Get3DError:
       ' Rotation and scale are applied in the reference's OCS before conversion to world. For
       ' example, a block origin at 0, point (10,0,0), rotation pi/2, scale 2 and insertion
       ' (100,0,0) with a Z normal give (100,20,0).
-      N(0) = blref.XEffectiveScaleFactor * (pt(0) * Math.Cos(sng) - pt(1) * Math.Sin(sng))
-      N(1) = blref.YEffectiveScaleFactor * (pt(0) * Math.Sin(sng) + pt(1) * Math.Cos(sng))
+      N(0) = blref.XEffectiveScaleFactor * pt(0) * Math.Cos(sng) - blref.YEffectiveScaleFactor * pt(1) * Math.Sin(sng)
+      N(1) = blref.XEffectiveScaleFactor * pt(0) * Math.Sin(sng) + blref.YEffectiveScaleFactor * pt(1) * Math.Cos(sng)
       N(2) = blref.ZEffectiveScaleFactor * pt(2)
       N = CType(ThisDrawing.Utility.TranslateCoordinates(N, AcCoordinateSystem.acOCS, AcCoordinateSystem.acWorld, 0, blref.Normal), Double())
       If Not bVector Then
