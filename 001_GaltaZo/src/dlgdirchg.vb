@@ -60,9 +60,9 @@ Friend Class DlgDirChg
                     Select Case j
                         Case 4
                             If np = 13824 And nd > 0 And max < 1.5 Then max = 1.5
-                        Case 5, 8, 11
+                        Case 2, 5, 8, 11
                             ' max ends as the highest length number with a range (min > 0 and max
-                            ' >= min): j = 5, 8, 11 give 2, 3, 4. The value 1.5 marks a second
+                            ' >= min): j = 2, 5, 8, 11 give 1, 2, 3, 4. The value 1.5 marks a second
                             ' standard option in group 13824. max decides where Frame4 is cut off.
                             If nd > 0 And KVar(2 + i + j) >= nd And max < (j + 1) / 3 Then max = (j + 1) / 3
                     End Select
@@ -524,6 +524,7 @@ Friend Class DlgDirChg
                         txt = Frame4.Controls.Item(Obj)
                         If txt.Visible Then n = n + Val(txt.Text)
                     Next j
+                    txt = Frame4.Controls.Item("EdtLength" & Format(k, "0"))
 
                     ' L1 to L3 are summed: 300 + 250 + 200 = 750 against a 700 limit turns both
                     ' labels red.
@@ -638,13 +639,14 @@ Friend Class DlgDirChg
                         oldindex = index
                         index = 0
                     End If
-                Else : index = oldindex
+                Else : If index = 0 Then index = oldindex
                 End If
                 CbDims_SelectedIndexChanged(CbDims, New System.EventArgs())
             End If
 
             'displays angle if any
             UpdateAngle()
+            DlgRet = 3
             bRecurs = False
         End If
 
