@@ -230,16 +230,14 @@ Partial Module Dev_3D
                             ' Lowercase side stretch: vertices below the origin rise by ph - 70
                             ' unless "D" is uppercase, e.g. ph 200 moves them 130.
                             If ss = "r" Or ss = "l" Then 'support stretch
-                                oSs = Left(st, 5)
-                                If InStr(oSs, "D") = 0 And Obj2(2) < v(2) Then Obj2(2) += ph - 70
-                                If InStr(oSs, "U") = 0 And Obj2(2) > v(2) Then Obj2(2) -= ph - 70
+                                If InStr(Left(st, 5), "D") = 0 And Obj2(2) < v(2) Then Obj2(2) += ph - 70
+                                If InStr(Left(st, 5), "U") = 0 And Obj2(2) > v(2) Then Obj2(2) -= ph - 70
                             End If
 
                             ' Same rule across the width, using "R" and "L" with pw - 70.
                             If ss = "u" Or ss = "d" Then 'support stretch
-                                oSs = Left(st, 5)
-                                If InStr(oSs, "R") = 0 And Obj2(1) < v(1) Then Obj2(1) += pw - 70
-                                If InStr(oSs, "L") = 0 And Obj2(1) > v(1) Then Obj2(1) -= pw - 70
+                                If InStr(Left(st, 5), "R") = 0 And Obj2(1) < v(1) Then Obj2(1) += pw - 70
+                                If InStr(Left(st, 5), "L") = 0 And Obj2(1) > v(1) Then Obj2(1) -= pw - 70
                             End If
 
                             Obj2 = ThisDrawing.Utility.TranslateCoordinates(Obj2, acUCS, acWorld, 0)
