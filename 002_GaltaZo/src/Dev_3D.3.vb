@@ -185,6 +185,7 @@ NextStep:
                     outpts(k + 2) = pt10(2)
                 Next sdi
                 j = j + 1
+                ReDim Preserve outpts(j * angpts * 3 - 1)
                 If sm Then
                     ' Outlines are drawn only for two-point profiles. Other dashed profiles are
                     ' deleted with no output.
