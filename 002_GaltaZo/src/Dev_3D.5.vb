@@ -423,7 +423,7 @@ Partial Module Dev_3D
                             UpdateParam(256, params, hDim2 - hDim1, 0)
                         End If
                         If vDim3 > 0S Then
-                            UpdateParam(512, params, Nothing, Nothing)
+                            If vDim2 <= 0S Then UpdateParam(512, params, Nothing, Nothing)
                             UpdateParam(128, params, hDim3 - vDim3, 0)
                         End If
                     End If
@@ -436,7 +436,7 @@ Partial Module Dev_3D
                         UpdateParam(256, params, hBlankHolder - vDim2, 0)
                     End If
                     If hDim1 > 0S Then
-                        UpdateParam(256, params, Nothing, Nothing)
+                        If vDim2 <= 0S Then UpdateParam(256, params, Nothing, Nothing)
                         UpdateParam(128, params, hDim2 - hDim1, 0)
                     End If
                 End If
