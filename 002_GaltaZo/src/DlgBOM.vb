@@ -152,7 +152,7 @@ Friend Class DlgBOM
                     If l = 0 And j > lmax Then
                         lmax = CShort(lmax - 4)
                         j = CShort(j - 1)
-                        Do While j >= 1
+                        Do While j >= 1 And lmax > 0
                             If Mid(txt, j, 1) = "." Then Exit Do
                             lmax = CShort(lmax - 1)
                             j = CShort(j - 1)
@@ -237,6 +237,7 @@ Friend Class DlgBOM
         Next i
 
 fin:
+        If Err.Number <> 0 Then DlgRet = 2 : MsgBox(Err.Description, MsgBoxStyle.Exclamation)
         FileClose(1)
     End Sub
 
