@@ -91,7 +91,11 @@ Friend Class DlgSetup
 		End If
 
 		bListModel = True
-		CbSize.SelectedIndex = sel
+		If CbSize.SelectedIndex = sel Then
+			CbSize_SelectedIndexChanged(CbSize, System.EventArgs.Empty)
+		Else
+			CbSize.SelectedIndex = sel
+		End If
 
 	End Sub
 
