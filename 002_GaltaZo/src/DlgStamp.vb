@@ -89,6 +89,7 @@ Partial Friend Class DlgStamp
         ' Only pairs up to index 31 are listed, giving 16 items from the empty entry to 1:250;
         ' later pairs are never added to the combo.
         j = 31
+        CbScale.Items.Clear()
 
         For i = 1 To j Step 2
 
@@ -451,9 +452,9 @@ Partial Friend Class DlgStamp
             vp = Nothing
             'Trouver le viewport et l'echelle inscrite dans le cartouche
             For Each ent In tlay.Block
-                If ent.ObjectName = "AcDbViewport" And ent.Layer = "BKG_VIEW" Then
+                If ent.ObjectName = "AcDbViewport" And ent.Layer = "BKG_VIEW" And vp Is Nothing Then
                     vp = ent
-                    Exit For
+                    If zz <> "" Then Exit For
                 End If
                 If ent.ObjectName = "AcDbBlockReference" Then
                     tt = ent.GetAttributes()
