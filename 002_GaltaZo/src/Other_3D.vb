@@ -884,7 +884,10 @@ EditBomExit:
             ' BLIPMODE is off during the base point pick and restored afterward.
             atts = ThisDrawing.GetVariable("BLIPMODE")
             ThisDrawing.SetVariable("BLIPMODE", 0)
+            pt = Nothing
+            On Error Resume Next
             pt = ThisDrawing.Utility.GetPoint(, ln)
+            On Error GoTo 0
             bresult = Not pt Is Nothing
             ThisDrawing.SetVariable("BLIPMODE", atts)
             If Not bresult Then GoTo TryToSelectAgain
@@ -1201,7 +1204,7 @@ TryToSelectAgain:
                                 u = GetDistance(pm(0), pm(1))
                                 If u < 50 Or u > 5000 Then u = 0
 
-                                If (l * h * u) > (box(0) * box(1) * box(2)) Then
+                                If (CDbl(l) * h * u) > (box(0) * box(1) * box(2)) Then
                                     box(0) = l
                                     box(1) = h
                                     box(2) = u
@@ -1294,7 +1297,7 @@ TryToSelectAgain:
                     u = GetDistance(pm(0), pm(1))
                     If u < 50 Or u > 5000 Then u = 0
 
-                    If (l * h * u) > (box(0) * box(1) * box(2)) Then
+                    If (CDbl(l) * h * u) > (box(0) * box(1) * box(2)) Then
                         box(0) = l
                         box(1) = h
                         box(2) = u
@@ -1766,6 +1769,8 @@ TryToSelectAgain:
                     UCS("POP+PUSH", Nothing, Nothing, Nothing)
                     width = infos(6)
                     height = infos(7)
+                    v = 0
+                    r = 0
             End Select
             If Not opt Is Nothing Then UCSProfile(opt)
         Loop Until supp = ""
