@@ -282,8 +282,8 @@ DelXRecError:
         GetXRecord = XREC_FAIL
 
         On Error GoTo GetXRecError
-        ' Only "_FIRST" and "_NEXT" enumerate; any other name is an exact lookup.
-        If name = "_FIRST" Or name = "_NEXT" Then
+        ' Only "_FIRST", "_NEXT" and "_CURRENT" enumerate; any other name is an exact lookup.
+        If name = "_FIRST" Or name = "_NEXT" Or name = "_CURRENT" Then
             xrecord = GetXRec(group, name, 10)
         Else
             xrecord = GetXRec(group, name, 0)
@@ -1410,7 +1410,7 @@ InsertError:
       On Error GoTo GetEntityError
       pr = ed.GetEntity(txt)
       If pr.Status = PromptStatus.OK Then
-         ent = ThisDrawing.ObjectIdToObject(CType(pr.ObjectId.OldIdPtr, Integer))
+         ent = ThisDrawing.ObjectIdToObject(pr.ObjectId.OldIdPtr.ToInt64())
          pt = PT000.Clone()
          pt(0) = pr.PickedPoint.X
          pt(1) = pr.PickedPoint.Y
