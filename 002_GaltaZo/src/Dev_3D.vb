@@ -100,7 +100,7 @@ Partial Module Dev_3D
                     End If
                     ' Each recursive insert sits inside its own PUSH/POP, so it leaves the UCS
                     ' unchanged.
-                    nid = InsertDev3D(h, binv)
+                    nid = InsertDev3D(h.Clone(), binv)
                     UCS("POP", Nothing, Nothing, Nothing) : ' pop
                 Next
             End If
