@@ -458,11 +458,10 @@ Partial Friend Class DlgStamp
             vp2 = Nothing
             'Search view port area
             For Each e In l.Block
-                ' The scan stops at the viewport, so the scale attribute is read only from block
-                ' references that come before it.
+                ' The first viewport on BKG_VIEW is taken, and the scale attribute is read from the
+                ' block references before or after it.
                 If e.ObjectName = "AcDbViewport" And e.Layer = "BKG_VIEW" Then
-                    vp2 = e
-                    Exit For
+                    If vp2 Is Nothing Then vp2 = e
                 ElseIf e.ObjectName = "AcDbBlockReference" Then
                     att = CObj(e).GetAttributes
                     For v = UBound(att) To 0 Step -1
