@@ -538,9 +538,7 @@ Namespace Autodesk.AutoCAD.Interop.Common
         Friend M, N As Integer
         Friend Sub New(ByVal d As AcadDocument, ByVal m As Integer, ByVal n As Integer, ByVal p As Object)
             MyBase.New(d, p)
-            ' The mesh takes the array's first M x N points; fewer are refused.
-            If Pts.Count < m * n Then Throw New ArgumentException("Invalid input")
-            Pts.RemoveRange(m * n, Pts.Count - m * n)
+            If Pts.Count <> m * n Then Throw New ArgumentException("Invalid input")
             Me.M = m : Me.N = n
         End Sub
         Public Overrides ReadOnly Property ObjectName As String
