@@ -62,6 +62,26 @@ Public Class WizardTests
         Assert.Equal(9400.0, CType(devs.Last().InsertionPoint, Double())(2))
     End Sub
 
+    ' A KS floor is a lower piece and a standard section of 2500 from 3400 up, 2000 below: 3400 gives 900 + 2500.
+    <Fact>
+    Public Sub RisingKSFloorsOfLowerPieceAndSection()
+        NewDrawing()
+        MakeRun("A", "KSAnew", 400S)
+        WhenShown(Of DlgWizard2)(Sub(d)
+                                     d.EdtH.Text = "1000"
+                                     d.BtnAdd.PerformClick()
+                                     d.EdtH.Text = "3400"
+                                     d.BtnAdd.PerformClick()
+                                     d.EdtH.Text = "3000"
+                                     d.BtnOK.PerformClick()
+                                 End Sub)
+        Cmd("CNC_WizardV", "0,0,0", "", "0,-1000,0")
+        Dim devs As List(Of AcadBlockReference) = Devices()
+        Assert.Equal({"KSA400CM4AF 0", "KSA400EV4254 1450", "KSA400CM4AF 3950", "KSA400EV4203 4850"},
+                     devs.Where(Function(b) Att(b, "REF").StartsWith("KSA")).Select(Function(b) Att(b, "REF") & " " & CType(b.InsertionPoint, Double())(2)).ToArray())
+        Assert.Equal(6850.0, CType(devs.Last().InsertionPoint, Double())(2))      ' the end cover on top
+    End Sub
+
     ' Fire barriers go in 100 below each floor; the fixing beside them stays.
     <Fact>
     Public Sub RisingWithFireBarriersKeepsItsFixings()
