@@ -19,6 +19,22 @@ Public Class AlimTests
         Assert.Equal("KTA1600ER31", Att(dev, "REF"))
     End Sub
 
+    ' The KS control box sits in the middle of the unit, between two lengths of casing.
+    <Fact>
+    Public Sub KSControlBoxIsDrawnBetweenTwoLengthsOfCasing()
+        NewDrawing()
+        MakeRun("A", "KSAnew", 400)
+        WhenShown(Of DlgAlim)(Sub(d)
+                                  d.Frame1.Controls.OfType(Of RadioButton)().Single(Function(o) o.Text = "Control box").Checked = True
+                                  d.CbDims.SelectedIndex = 0
+                                  d.BtnOK.PerformClick()
+                              End Sub)
+        Cmd("CNC_Alim", "0,0,0", "1000,0,0")
+        Dim dev As AcadBlockReference = Devices().Single()
+        Assert.Equal("KSA400ABT4", Att(dev, "REF"))
+        Assert.Equal(3, ThisDrawing.Blocks.Item(dev.Name).OfType(Of AcadPolygonMesh)().Count(Function(m) m.MVertexCount = 2))
+    End Sub
+
     <Fact>
     Public Sub CustomLengthOutsideTheRangeIsRefused()
         NewDrawing()
