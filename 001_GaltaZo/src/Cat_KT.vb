@@ -925,41 +925,32 @@ Module Cat_KT
         ' Both heights therefore share one snap at base level, and the second pass (dbl 2) adds
         ' none.
         Dim objBR As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
-        Dim _bn As String
-        Dim dummy1, dummy2, dummy3 As Object
+        Dim dummy1 As Object
 
         'line connection support
         If dbl = 0 Or dbl = 1 Then
             If dbl = 1 Then
                 'Drawing Creation Mode : links with straights in the 2nd drawing
-                _bn = "TRANSZ"
                 ' This −188 and the +188 below must stay paired, or the rest of the part is drawn
                 ' off height.
-                dummy1 = -188 : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
+                UCS("TRANSZ", -188, Nothing, Nothing)
             End If
             If begin Then
-                _bn = "devsnap1"
-                Call Insert(_bn, PT000, 50.0F, 180.0F)
+                Call Insert("devsnap1", PT000, 50.0F, 180.0F)
             Else
-                _bn = "devsnap2"
-                Call Insert(_bn, PT000, 50.0F, 180.0F)
+                Call Insert("devsnap2", PT000, 50.0F, 180.0F)
             End If
             If dbl = 1 Then
                 'Drawing Creation Mode : links with straights in the 2nd drawing
-                _bn = "TRANSZ"
-                dummy3 = 188 : dummy2 = Nothing : dummy1 = Nothing
-                UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("TRANSZ", 188, Nothing, Nothing)
             End If
         End If
 
         'plug and socket
-        _bn = "KT_joint"
-        objBR = Insert(_bn, PT000, 1.0F, 0.0F)
+        objBR = Insert("KT_joint", PT000, 1.0F, 0.0F)
         Call ExplodeStretch(objBR, True, True, "0")
 
-        _bn = "KT_ending"
-        objBR = Insert(_bn, PT000, 1.0F, 0.0F)
+        objBR = Insert("KT_ending", PT000, 1.0F, 0.0F)
         Call ExplodeStretch(objBR, True, False, "0")
 
         ' retract and height come from KVar and KVar2(1) as they stand after the two inserts, not
@@ -967,9 +958,8 @@ Module Cat_KT
         retract = KVar
         height = KVar2(1)
         'profile x=0 must occur at the middle of the plug sockets
-        _bn = "TRANSX"
-        dummy1 = retract : dummy2 = Nothing : dummy3 = Nothing
-        UCS(_bn, dummy1, dummy2, dummy3)
+        dummy1 = retract
+        UCS("TRANSX", dummy1, Nothing, Nothing)
         ' Reading dummy1 back hands the caller the same value that UCS was given.
         retract = dummy1
     End Sub
@@ -980,32 +970,23 @@ Module Cat_KT
     ''' </summary>
     Public Sub KT_End3D(ByVal dbl As Integer)
         Dim objBR As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
-        Dim _bn As String
-        Dim dummy1, dummy2, dummy3 As Object
 
-        _bn = "KT_ending"
-        objBR = Insert(_bn, PT000, 1.0F, 180.0F)
+        objBR = Insert("KT_ending", PT000, 1.0F, 180.0F)
         Call ExplodeStretch(objBR, True, True, "0")
 
-        _bn = "KT_joint"
-        objBR = Insert(_bn, PT000, 1.0F, 180.0F)
+        objBR = Insert("KT_joint", PT000, 1.0F, 180.0F)
         Call ExplodeStretch(objBR, True, True, "0")
 
         'line connection support
         If dbl = 0 Or dbl = 1 Then
             If dbl = 1 Then
                 'Drawing Creation Mode : links with straights in the 2nd drawing
-                _bn = "TRANSZ"
-                dummy1 = -188 : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
+                UCS("TRANSZ", -188, Nothing, Nothing)
             End If
-            _bn = "devsnap2"
-            Call Insert(_bn, PT000, 50.0F, 0.0F)
+            Call Insert("devsnap2", PT000, 50.0F, 0.0F)
             If dbl = 1 Then
                 'Drawing Creation Mode : links with straights in the 2nd drawing
-                _bn = "TRANSZ"
-                dummy3 = 188 : dummy2 = Nothing : dummy1 = Nothing
-                UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("TRANSZ", 188, Nothing, Nothing)
             End If
         End If
     End Sub
