@@ -1006,7 +1006,7 @@ Module Cat_KT
         Dim begin, ampleo, sub2, edStep As Boolean
         Dim oldseries, olddouble As Short
         Dim pos(2) As Double
-        Dim dummy1, dummy2, dummy3 As Object
+        Dim dummy1 As Object
 
         'checks for 5000 A
         rating = CurrentRun(2)
@@ -1023,9 +1023,7 @@ Module Cat_KT
 
         'prepare straight drawn in the 2nd drawing
         If olddouble > 0S Then
-            _bn = "PUSH+TRANSZ"
-            dummy1 = 188 : dummy2 = Nothing : dummy3 = Nothing
-            UCS(_bn, dummy1, dummy2, dummy3)
+            UCS("PUSH+TRANSZ", 188, Nothing, Nothing)
             ' Saved because the base-level pass may rewrite pBar(0).
             oldseries = KVar(0)
         End If
@@ -1059,8 +1057,7 @@ Module Cat_KT
             ' profiles. Every other series, and the &H180 member 7552, gets one profile of qty
             ' minus both retracts: qty 3000 with a retract of 60 gives 2880.
             If series <> &H1C00S Or (profile And &H1E0S) = &H180S Then
-                dummy3 = qty - refL1 - refL1
-                InsertProfile(dummy3, False, "")
+                InsertProfile(qty - refL1 - refL1, False, "")
             Else
                 'One couple bars only
                 pos(0) = qty / 2 - refL1 : pos(1) = 0 : pos(2) = 0
@@ -1090,37 +1087,29 @@ Module Cat_KT
                 ' where set above; for the other pieces it is KVar as it stands after the insert.
                 ' Each half profile is qty/2 minus retract minus llBar: 3000/2 − 60 − 450 = 990.
                 llBar = KVar
-                dummy3 = qty / 2 - refL1 - llBar
-                InsertProfile(dummy3, begin, "")
+                InsertProfile(qty / 2 - refL1 - llBar, begin, "")
                 'redresses symmetrially
-                _bn = "TRANSX" : dummy3 = llBar + llBar : dummy2 = Nothing : dummy1 = Nothing
-                UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("TRANSX", llBar + llBar, Nothing, Nothing)
                 ' The second half is drawn from the far end, turned 180°, with its own KT_Begin3D
                 ' and therefore its own joint and fitting. That is why KT_End3D is skipped for
                 ' these codes further down.
                 If ampleo Then
                     'symmetrical set of 2 couples of bars
-                    _bn = "TRANSX" : dummy1 = qty / 2 - llBar : dummy2 = Nothing : dummy3 = Nothing
-                    UCS(_bn, dummy1, dummy2, dummy3)
-                    _bn = "ROTZ" : dummy3 = Nothing : dummy2 = 180 : dummy1 = 0
-                    UCS(_bn, dummy3, dummy2, dummy1)
+                    UCS("TRANSX", qty / 2 - llBar, Nothing, Nothing)
+                    UCS("ROTZ", Nothing, 180, 0)
                     KT_Begin3D(refL1, height, Not begin, olddouble)
-                    dummy1 = qty / 2 - refL1 - llBar
-                    InsertProfile(dummy1, begin, "")
-                    _bn = "ROTZ" : dummy1 = Nothing : dummy2 = 180 : dummy3 = 0
-                    UCS(_bn, dummy1, dummy2, dummy3)
+                    InsertProfile(qty / 2 - refL1 - llBar, begin, "")
+                    UCS("ROTZ", Nothing, 180, 0)
                     'reset
-                    _bn = "TRANSX" : dummy3 = qty / 2 - refL1 - llBar : dummy2 = Nothing : dummy1 = Nothing
-                    UCS(_bn, dummy3, dummy2, dummy1)
+                    UCS("TRANSX", qty / 2 - refL1 - llBar, Nothing, Nothing)
                 Else
-                    dummy1 = qty / 2 - refL1 - llBar
-                    InsertProfile(dummy1, begin, "")
+                    InsertProfile(qty / 2 - refL1 - llBar, begin, "")
                 End If
             End If
 
             'displace to the next third
-            _bn = "TRANSX" : dummy1 = refL1 : dummy2 = Nothing : dummy3 = Nothing
-            UCS(_bn, dummy1, dummy2, dummy3)
+            dummy1 = refL1
+            UCS("TRANSX", dummy1, Nothing, Nothing)
             refL1 = dummy1
 
             'undercoatings
@@ -1187,8 +1176,7 @@ Module Cat_KT
             If Not refp3 Is Nothing Then
                 ' Plug blocks are placed in a frame turned −90° about X, which is popped after the
                 ' loop.
-                _bn = "PUSH+ROTX" : dummy1 = Nothing : dummy2 = -90 : dummy3 = 0
-                UCS(_bn, dummy1, dummy2, dummy3)
+                UCS("PUSH+ROTX", Nothing, -90, 0)
                 ' The &H40 coefficient uses KT_plugb. Only KT_plug sets sub2, which shifts the
                 ' plugsnap 13 outward on each side.
                 If (profile And &H1E0S) = 64S Then
@@ -1222,8 +1210,7 @@ Module Cat_KT
                         Call Insert("plugsnap", pos, 30.0F, 90.0F)
                     End If
                 Next
-                _bn = "POP" : dummy1 = Nothing : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
+                UCS("POP", Nothing, Nothing, Nothing)
             End If
 
             'end of element
@@ -1237,25 +1224,19 @@ Module Cat_KT
             ' The base-level pass runs with olddouble 2 and ends the loop.
             If olddouble <> 1S Then Exit Do
             'end of drawing
-            _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-            UCS(_bn, dummy3, dummy2, dummy1)
+            UCS("POP", Nothing, Nothing, Nothing)
             ' Only code 7552 itself gets this closing piece. It is 132 long and shifted back 66,
             ' so after the 90° turn about Y it is centred on the point 500 along the run.
             If profile = &H1D80S Then
                 'trunking closing joint in the 2nd drawing
-                _bn = "PUSH+TRANSX" : dummy1 = 500 : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
-                _bn = "ROTY" : dummy3 = Nothing : dummy2 = 90 : dummy1 = 0
-                UCS(_bn, dummy3, dummy2, dummy1)
-                _bn = "TRANSX" : dummy1 = -66 : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
-                dummy3 = 132 : InsertProfile(dummy3, begin, "")
-                _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-                UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("PUSH+TRANSX", 500, Nothing, Nothing)
+                UCS("ROTY", Nothing, 90, 0)
+                UCS("TRANSX", -66, Nothing, Nothing)
+                InsertProfile(132, begin, "")
+                UCS("POP", Nothing, Nothing, Nothing)
             End If
             ' Drops to base level for the second pass. The +188 after the loop undoes this.
-            _bn = "TRANSZ" : dummy1 = -188 : dummy2 = Nothing : dummy3 = Nothing
-            UCS(_bn, dummy1, dummy2, dummy3)
+            UCS("TRANSZ", -188, Nothing, Nothing)
             ' For series &H1800 and &H1A00, the base-level pass runs as code 5639 (series &H1600).
             ' That series is not in the plug-in list, so the base-level copy gets no plug-in
             ' points.
@@ -1266,8 +1247,7 @@ Module Cat_KT
         Loop
 
         'second  height
-        _bn = "TRANSZ" : dummy3 = 188 : dummy2 = Nothing : dummy1 = Nothing
-        UCS(_bn, dummy3, dummy2, dummy1)
+        UCS("TRANSZ", 188, Nothing, Nothing)
 
         ' Restores the rating and the code that the doubled run changed.
         CurrentRun(2) = rating
