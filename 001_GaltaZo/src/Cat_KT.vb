@@ -1260,11 +1260,10 @@ Module Cat_KT
     ''' with its original lengths.
     ''' </summary>
     Public Sub KT__Elbow3D_()
-        Dim series, refL1, height, refL2 As Short
+        Dim series, refL1, height As Short
         Dim pBar, path As Object
-        Dim _bn As String
         Dim profile, newdouble As Short
-        Dim dummy1, dummy2, dummy3 As Object
+        Dim dummy1 As Object
 
         pBar = KVar
         profile = pBar(0) And &H7E00S
@@ -1281,9 +1280,7 @@ Module Cat_KT
 
         'prepare elbows 2500 used by TapO's  outside 2500ED
         If newdouble > 0S Then
-            _bn = "PUSH+TRANSZ"
-            dummy1 = 188 : dummy2 = Nothing : dummy3 = Nothing
-            UCS(_bn, dummy1, dummy2, dummy3)
+            UCS("PUSH+TRANSZ", 188, Nothing, Nothing)
             ' The raised pass has its staggered lengths moved by +188.
             Call KT_ajust_L123(pBar, 188S)
         End If
@@ -1294,27 +1291,25 @@ Module Cat_KT
 
             'draws first profile for 11000 series
             If profile = &H2C00S Then
-                _bn = "PUSH" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-                UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("PUSH", Nothing, Nothing, Nothing)
             End If
 
-            ' refL2 = 1 picks the first path segment; 2 below picks the second.
-            refL2 = 1S : path = GetPathFromParams(pBar, refL1, refL1, refL2)
+            ' The last argument 1 picks the first path segment; 2 below picks the second.
+            path = GetPathFromParams(pBar, refL1, refL1, 1S)
             InsertProfile(path, False, "")
 
-            _bn = "TRANSX" : dummy1 = refL1 : dummy2 = Nothing : dummy3 = Nothing
-            UCS(_bn, dummy1, dummy2, dummy3)
+            dummy1 = refL1
+            UCS("TRANSX", dummy1, Nothing, Nothing)
             refL1 = dummy1
             KT_End3D(newdouble)
 
             'second profile of the elbow
             If profile = &H2C00S Then
-                _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-                UCS(_bn, dummy3, dummy2, dummy1)
-                refL2 = 2S : path = GetPathFromParams(pBar, refL1, refL1, refL2)
+                UCS("POP", Nothing, Nothing, Nothing)
+                path = GetPathFromParams(pBar, refL1, refL1, 2S)
                 InsertProfile(path, False, "")
-                _bn = "TRANSX" : dummy1 = refL1 : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
+                dummy1 = refL1
+                UCS("TRANSX", dummy1, Nothing, Nothing)
                 refL1 = dummy1
                 KT_End3D(newdouble)
             End If
@@ -1322,18 +1317,15 @@ Module Cat_KT
             If newdouble <= 0S Then Exit Sub
             If newdouble <> 1S Then Exit Do
             'end of drawing
-            _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-            UCS(_bn, dummy3, dummy2, dummy1)
-            _bn = "TRANSZ" : dummy1 = -188 : dummy2 = Nothing : dummy3 = Nothing
-            UCS(_bn, dummy1, dummy2, dummy3)
+            UCS("POP", Nothing, Nothing, Nothing)
+            UCS("TRANSZ", -188, Nothing, Nothing)
             ' −376 removes the +188 and applies −188 for the base-level pass.
             Call KT_ajust_L123(pBar, -376S)
             newdouble = 2S
         Loop
 
         'height link elbow2
-        _bn = "TRANSZ" : dummy3 = 188 : dummy2 = Nothing : dummy1 = Nothing
-        UCS(_bn, dummy3, dummy2, dummy1)
+        UCS("TRANSZ", 188, Nothing, Nothing)
         ' Brings the lengths back to their original values.
         Call KT_ajust_L123(pBar, 188S)
 
