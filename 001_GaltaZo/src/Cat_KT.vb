@@ -1395,13 +1395,13 @@ Module Cat_KT
         Dim bar() As Short
         Dim clamp(2) As Short
         Dim pos(2) As Double
-        Dim box, _bn As String
+        Dim box As String
         Dim series, coeff, direction, polarity, oldRating, rating As Short
         Dim refL1, height, start1, upstraight, offset, j As Short
         Dim chainbox As Short
         Dim end_sub, rotate As Boolean
         Dim objBR As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
-        Dim dummy1, dummy2, dummy3 As Object
+        Dim dummy1, dummy3 As Object
 
         '3D process
         params = KVar
@@ -1420,9 +1420,7 @@ Module Cat_KT
         End If
 
         If chainbox > 0S Then
-            _bn = "PUSH+TRANSZ"
-            dummy1 = 188 : dummy2 = Nothing : dummy3 = Nothing
-            UCS(_bn, dummy1, dummy2, dummy3)
+            UCS("PUSH+TRANSZ", 188, Nothing, Nothing)
             Call KT_ajust_L123(params, 188S)
         End If
 
@@ -1547,94 +1545,79 @@ Module Cat_KT
                     path = GetPathFromParams(params, refL1, offset, 1S)
                     InsertProfile(path, False, "")
                     If offset > 0S Then
-                        _bn = "TRANSX" : dummy3 = offset : dummy2 = Nothing : dummy1 = Nothing
-                        UCS(_bn, dummy3, dummy2, dummy1)
+                        dummy3 = offset
+                        UCS("TRANSX", dummy3, Nothing, Nothing)
                         offset = dummy3
                     End If
                 ElseIf chainbox = 0S Or chainbox = 1S Then
                     If chainbox = 1S Then
-                        _bn = "TRANSZ" : dummy1 = -188 : dummy2 = Nothing : dummy3 = Nothing
-                        UCS(_bn, dummy1, dummy2, dummy3)
+                        UCS("TRANSZ", -188, Nothing, Nothing)
                     End If
                     Call Insert("devsnap1", PT000, 30.0F, 180.0F)
                     If chainbox = 1S Then
-                        _bn = "TRANSZ" : dummy3 = 188 : dummy2 = Nothing : dummy1 = Nothing
-                        UCS(_bn, dummy3, dummy2, dummy1)
+                        UCS("TRANSZ", 188, Nothing, Nothing)
                     End If
                 End If
             Else
                 If start1 > 0S Then
                     'displace to the furthest socket
                     If series <> 512 And series <> 1024 Then
-                        _bn = "TRANSX" : dummy1 = -start1 : dummy2 = Nothing : dummy3 = Nothing
-                        UCS(_bn, dummy1, dummy2, dummy3)
+                        UCS("TRANSX", -start1, Nothing, Nothing)
                     End If
 
                     'displace to the next straight
-                    _bn = "PUSH+TRANSX" : dummy3 = start1 : dummy2 = Nothing : dummy1 = Nothing
-                    UCS(_bn, dummy3, dummy2, dummy1)
+                    dummy3 = start1
+                    UCS("PUSH+TRANSX", dummy3, Nothing, Nothing)
                     start1 = dummy3
 
                     If upstraight > 0S Then
                         'upstraights
                         Select Case coeff
                             Case 96, 224
-                                _bn = "ROTZ" : dummy1 = Nothing : dummy2 = 90 : dummy3 = Nothing
-                                UCS(_bn, dummy1, dummy2, dummy3)
+                                UCS("ROTZ", Nothing, 90, Nothing)
                             Case 128, 256
-                                _bn = "ROTZ" : dummy3 = Nothing : dummy2 = -90 : dummy1 = Nothing
-                                UCS(_bn, dummy3, dummy2, dummy1)
+                                UCS("ROTZ", Nothing, -90, Nothing)
                             Case 192, 320
-                                _bn = "ROTY" : dummy1 = Nothing : dummy2 = -90 : dummy3 = Nothing
-                                UCS(_bn, dummy1, dummy2, dummy3)
+                                UCS("ROTY", Nothing, -90, Nothing)
                             Case 160, 288
-                                _bn = "ROTY" : dummy3 = Nothing : dummy2 = 90 : dummy1 = Nothing
-                                UCS(_bn, dummy3, dummy2, dummy1)
+                                UCS("ROTY", Nothing, 90, Nothing)
                         End Select
 
-                        _bn = "TRANSX" : dummy1 = upstraight : dummy2 = Nothing : dummy3 = Nothing
-                        UCS(_bn, dummy1, dummy2, dummy3)
+                        dummy1 = upstraight
+                        UCS("TRANSX", dummy1, Nothing, Nothing)
                         upstraight = dummy1
                     End If
-                    _bn = "ROTZ" : dummy3 = Nothing : dummy2 = 180 : dummy1 = 0
-                    UCS(_bn, dummy3, dummy2, dummy1)
+                    UCS("ROTZ", Nothing, 180, 0)
 
                     'main connection
                     KT_Begin3D(refL1, height, False, chainbox)
 
-                    _bn = "POPUSH" : dummy1 = Nothing : dummy2 = Nothing : dummy3 = Nothing
-                    UCS(_bn, dummy1, dummy2, dummy3)
+                    UCS("POPUSH", Nothing, Nothing, Nothing)
                     end_sub = True
 
-                    _bn = "PUSH" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-                    UCS(_bn, dummy3, dummy2, dummy1)
+                    UCS("PUSH", Nothing, Nothing, Nothing)
 
                     If series = 1536 Then offset = 0 Else offset = clamp(0)
                     If offset > 0S Then
-                        _bn = "TRANSX" : dummy1 = offset : dummy2 = Nothing : dummy3 = Nothing
-                        UCS(_bn, dummy1, dummy2, dummy3)
+                        dummy1 = offset
+                        UCS("TRANSX", dummy1, Nothing, Nothing)
                         offset = dummy1
                     End If
                     path = GetPathFromParams(params, offset, refL1, 1S)
                     InsertProfile(path, False, "")
-                    _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-                    UCS(_bn, dummy3, dummy2, dummy1)
+                    UCS("POP", Nothing, Nothing, Nothing)
                 ElseIf chainbox = 0S Or chainbox = 1S Then
-                    _bn = "PUSH" : dummy1 = Nothing : dummy2 = Nothing : dummy3 = Nothing
-                    UCS(_bn, dummy1, dummy2, dummy3)
+                    UCS("PUSH", Nothing, Nothing, Nothing)
                     end_sub = True
                     If chainbox = 1S Then
-                        _bn = "TRANSZ" : dummy3 = -188 : dummy2 = Nothing : dummy1 = Nothing
-                        UCS(_bn, dummy3, dummy2, dummy1)
+                        UCS("TRANSZ", -188, Nothing, Nothing)
                     End If
                     Call Insert("devsnap2", PT000, 30.0F, 0.0F)
                     If chainbox = 1S Then
-                        _bn = "TRANSZ" : dummy1 = 188 : dummy2 = Nothing : dummy3 = Nothing
-                        UCS(_bn, dummy1, dummy2, dummy3)
+                        UCS("TRANSZ", 188, Nothing, Nothing)
                     End If
                 End If
-                _bn = "ROTZ" : dummy3 = Nothing : dummy2 = 180 : dummy1 = 0
-                UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("ROTZ", Nothing, 180, 0)
             End If
 
             ' Only series 512, 1024 and 1536 set clamp(1), so the box series skip the bars.
@@ -1642,67 +1625,51 @@ Module Cat_KT
                 'short bars are activated
                 If direction = 2S Then
                     'downtapoff
-                    _bn = "PUSH+ROTX" : dummy1 = Nothing : dummy2 = 180 : dummy3 = Nothing
-                    UCS(_bn, dummy1, dummy2, dummy3)
+                    UCS("PUSH+ROTX", Nothing, 180, Nothing)
                 End If
 
                 If series = 1536 Then
                     'Flexible
                     offset = 4
                     If Not end_sub Then
-                        _bn = "PUSH" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-                        UCS(_bn, dummy3, dummy2, dummy1)
+                        UCS("PUSH", Nothing, Nothing, Nothing)
                         end_sub = True
                     End If
                     Select Case coeff
                         Case 96, 128 'verticals
-                            _bn = "TRANSX" : dummy1 = clamp(1) / 2 : dummy2 = Nothing : dummy3 = Nothing
-                            UCS(_bn, dummy1, dummy2, dummy3)
-                            _bn = "ROTZ" : dummy3 = Nothing : dummy2 = 90 : dummy1 = 0
-                            UCS(_bn, dummy3, dummy2, dummy1)
+                            UCS("TRANSX", clamp(1) / 2, Nothing, Nothing)
+                            UCS("ROTZ", Nothing, 90, 0)
                             If coeff = 96 Then
-                                _bn = "ROTY" : dummy1 = Nothing : dummy2 = 90 : dummy3 = 0
-                                UCS(_bn, dummy1, dummy2, dummy3)
+                                UCS("ROTY", Nothing, 90, 0)
                             Else
-                                _bn = "ROTY" : dummy3 = Nothing : dummy2 = -90 : dummy1 = 0
-                                UCS(_bn, dummy3, dummy2, dummy1)
+                                UCS("ROTY", Nothing, -90, 0)
                             End If
-                            _bn = "TRANSX" : dummy1 = clamp(0) / 2 : dummy2 = Nothing : dummy3 = Nothing
-                            UCS(_bn, dummy1, dummy2, dummy3)
+                            UCS("TRANSX", clamp(0) / 2, Nothing, Nothing)
                         Case 160, 192
-                            _bn = "TRANSX" : dummy3 = clamp(0) : dummy2 = Nothing : dummy1 = Nothing
-                            UCS(_bn, dummy3, dummy2, dummy1)
+                            dummy3 = clamp(0)
+                            UCS("TRANSX", dummy3, Nothing, Nothing)
                             clamp(0) = dummy3
                             If coeff = 160 Then
-                                _bn = "ROTX" : dummy1 = Nothing : dummy2 = 90 : dummy3 = 0
-                                UCS(_bn, dummy1, dummy2, dummy3)
+                                UCS("ROTX", Nothing, 90, 0)
                             Else
-                                _bn = "ROTX" : dummy3 = Nothing : dummy2 = -90 : dummy1 = 0
-                                UCS(_bn, dummy3, dummy2, dummy1)
+                                UCS("ROTX", Nothing, -90, 0)
                             End If
 
                             'adjust a piece for Tris-HTS
                             If FindParam(216S, params, refp3, refp4) Then
-                                _bn = "TRANSY" : dummy1 = -refp3 : dummy2 = Nothing : dummy3 = Nothing
-                                UCS(_bn, dummy1, dummy2, dummy3)
+                                UCS("TRANSY", -refp3, Nothing, Nothing)
                             End If
                         Case 224
-                            _bn = "TRANSX" : dummy3 = clamp(2) / 2 : dummy2 = Nothing : dummy1 = Nothing
-                            UCS(_bn, dummy3, dummy2, dummy1)
-                            _bn = "ROTY" : dummy1 = Nothing : dummy2 = -90 : dummy3 = 0
-                            UCS(_bn, dummy1, dummy2, dummy3)
-                            _bn = "TRANSY" : dummy3 = 100 : dummy2 = Nothing : dummy1 = Nothing
-                            UCS(_bn, dummy3, dummy2, dummy1)
+                            UCS("TRANSX", clamp(2) / 2, Nothing, Nothing)
+                            UCS("ROTY", Nothing, -90, 0)
+                            UCS("TRANSY", 100, Nothing, Nothing)
                             If Not FindParam(215S, params, refp3, refp4) Then refp3 = 2
                             If refp3 = 2 Then
-                                _bn = "ROTY" : dummy1 = Nothing : dummy2 = 180 : dummy3 = 0
-                                UCS(_bn, dummy1, dummy2, dummy3)
+                                UCS("ROTY", Nothing, 180, 0)
                             Else
-                                _bn = "ROTX" : dummy3 = Nothing : dummy2 = 180 : dummy1 = Nothing
-                                UCS(_bn, dummy3, dummy2, dummy1)
+                                UCS("ROTX", Nothing, 180, Nothing)
                             End If
-                            _bn = "TRANSX" : dummy1 = clamp(0) / 2 : dummy2 = Nothing : dummy3 = Nothing
-                            UCS(_bn, dummy1, dummy2, dummy3)
+                            UCS("TRANSX", clamp(0) / 2, Nothing, Nothing)
                     End Select
                 Else
                     offset = 0
@@ -1722,10 +1689,9 @@ Module Cat_KT
                         ' Comparisons bind tighter than Xor, so this combines three booleans, like
                         ' the line above.
                         If direction = 1 Xor coeff = 128 Xor chainbox = 2 Then
-                            _bn = "ROTY" : dummy3 = Nothing : dummy2 = 180 : dummy1 = Nothing
-                            UCS(_bn, dummy3, dummy2, dummy1)
-                            _bn = "TRANSX" : dummy1 = clamp(0) : dummy2 = Nothing : dummy3 = Nothing
-                            UCS(_bn, dummy1, dummy2, dummy3)
+                            UCS("ROTY", Nothing, 180, Nothing)
+                            dummy1 = clamp(0)
+                            UCS("TRANSX", dummy1, Nothing, Nothing)
                             clamp(0) = dummy1
                         End If
                         bar(0) = 66 : offset = offset Or 16
@@ -1737,18 +1703,14 @@ Module Cat_KT
                 ' The base-level pass of a doubled flexible vertical adds a second set of bars.
                 If series = 1536 And (coeff = 96 Or coeff = 128) And chainbox = 2 Then
                     'DOWNTAPOFF 2500 version furter
-                    _bn = "TRANSX" : dummy2 = 66 : dummy3 = Nothing : dummy1 = Nothing
-                    UCS(_bn, dummy2, dummy3, dummy1)
+                    UCS("TRANSX", 66, Nothing, Nothing)
                     If (coeff = 96) Xor (direction = 2) Then
-                        _bn = "ROTY" : dummy1 = Nothing : dummy3 = -90 : dummy2 = Nothing
-                        UCS(_bn, dummy1, dummy3, dummy2)
+                        UCS("ROTY", Nothing, -90, Nothing)
                     Else
-                        _bn = "ROTY" : dummy2 = Nothing : dummy3 = 90 : dummy1 = Nothing
-                        UCS(_bn, dummy2, dummy3, dummy1)
+                        UCS("ROTY", Nothing, 90, Nothing)
                     End If
 
-                    _bn = "TRANSX" : dummy1 = bar(1) / 2 : dummy3 = Nothing : dummy2 = Nothing
-                    UCS(_bn, dummy1, dummy3, dummy2)
+                    UCS("TRANSX", bar(1) / 2, Nothing, Nothing)
                     ' With clamp(2) 140 and bar(1) 6 this gives (140 − 6)/2 + 150 = 217.
                     bar(0) = (clamp(2) - bar(1)) / 2 + 150
                     clamp(0) = 0 : clamp(1) = 0
@@ -1759,8 +1721,7 @@ Module Cat_KT
                 End If
 
                 If direction = 2S Then
-                    _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-                    UCS(_bn, dummy3, dummy2, dummy1)
+                    UCS("POP", Nothing, Nothing, Nothing)
                 End If
             End If
 
@@ -1778,16 +1739,14 @@ Module Cat_KT
                 End If
 
                 If rotate Then
-                    _bn = "ROTX" : dummy1 = Nothing : dummy2 = 180 : dummy3 = 0
-                    UCS(_bn, dummy1, dummy2, dummy3)
+                    UCS("ROTX", Nothing, 180, 0)
                 End If
 
                 objBR = Insert(box, PT000, 1.0F, 0.0F)
 
                 If rotate Then
                     'restore
-                    _bn = "ROTX" : dummy3 = Nothing : dummy2 = -180 : dummy1 = 0
-                    UCS(_bn, dummy3, dummy2, dummy1)
+                    UCS("ROTX", Nothing, -180, 0)
                 End If
 
                 ' Only KT_close is exploded.
@@ -1815,25 +1774,21 @@ Module Cat_KT
             End If
 
             If end_sub Then
-                _bn = "POP" : dummy1 = Nothing : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
+                UCS("POP", Nothing, Nothing, Nothing)
             End If
             'end of part
             If chainbox <= 0S Then Exit Sub
             If chainbox <> 1S Then Exit Do
             'end of drawing
-            _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-            UCS(_bn, dummy3, dummy2, dummy1)
-            _bn = "TRANSZ" : dummy1 = -188 : dummy2 = Nothing : dummy3 = Nothing
-            UCS(_bn, dummy1, dummy2, dummy3)
+            UCS("POP", Nothing, Nothing, Nothing)
+            UCS("TRANSZ", -188, Nothing, Nothing)
             ' Same −376 step as in KT__Elbow3D_.
             Call KT_ajust_L123(params, -376S)
             chainbox = 2S
         Loop
 
         'second height in the drawing mode
-        _bn = "TRANSZ" : dummy3 = 188 : dummy2 = Nothing : dummy1 = Nothing
-        UCS(_bn, dummy3, dummy2, dummy1)
+        UCS("TRANSZ", 188, Nothing, Nothing)
         ' Restores the original lengths, so the +188, −376 and +188 cancel out.
         Call KT_ajust_L123(params, 188S)
         CurrentRun(2) = oldRating
