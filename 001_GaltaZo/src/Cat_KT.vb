@@ -1804,8 +1804,6 @@ Module Cat_KT
     Public Sub KT__Insert3D_()
         Dim params As Object
         Dim serie, series, chainbox As Short
-        Dim _bn As String
-        Dim dummy1, dummy2, dummy3 As Object
 
         params = KVar
         serie = params(0) And &H7E00S
@@ -1823,9 +1821,7 @@ Module Cat_KT
         'elbows for 2500 used by TapO's  outside 2500 ED
         If chainbox > 0 Then
             If serie = 20992S Or serie = 22528S Then
-                _bn = "PUSH+TRANSZ"
-                dummy1 = 188 : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
+                UCS("PUSH+TRANSZ", 188, Nothing, Nothing)
             Else
                 chainbox = 2S
             End If
@@ -1835,16 +1831,13 @@ Module Cat_KT
 
         If chainbox > 0 Then
             If chainbox = 1S Then
-                _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-                UCS(_bn, dummy3, dummy2, dummy1)
-                _bn = "TRANSZ" : dummy1 = -188 : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
+                UCS("POP", Nothing, Nothing, Nothing)
+                UCS("TRANSZ", -188, Nothing, Nothing)
                 ' Reloads the saved params so the second Insert3D gets the same input as the
                 ' first.
                 KVar = params
                 Insert3D()
-                _bn = "TRANSZ" : dummy3 = 188 : dummy2 = Nothing : dummy1 = Nothing
-                UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("TRANSZ", 188, Nothing, Nothing)
             End If
             CurrentRun(2) = series
         End If
@@ -1861,14 +1854,13 @@ Module Cat_KT
     ''' along the part. For code 23553, inserts the fixing with its derived block and reference.
     ''' </summary>
     Public Sub KT__FinishDev_()
-        Dim refp, refp1, _series As Short
+        Dim refp, _series As Short
         Dim param, dev As Object
-        Dim _bn As String
         Dim true_box As Boolean
         Dim series, d1, d2, d3, decal As Short
         Dim Refpu, refFind As Object
         Dim Refpu2, Refpu3 As String
-        Dim dummy1, dummy2, dummy3 As Object
+        Dim dummy1 As Object
 
         param = KVar
         _series = param(0)
@@ -1895,13 +1887,12 @@ Module Cat_KT
             If ((series = 10752S Or series = 11776S Or series = 12288S) And d1 >= 450S) Then decal = 320S
             If (series = 512S Or series = 1024S) And (param(0) And 31S) = 2S And d1 >= 450S Then decal = 320S
             If decal > 0 Then
-                _bn = "PUSH+TRANSX" : dummy1 = decal : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
+                dummy1 = decal
+                UCS("PUSH+TRANSX", dummy1, Nothing, Nothing)
                 decal = dummy1
                 refp = 23041S : dev = {refp}
                 If FindUdev(refp, dev) = 0 Then InsertDev3D(dev, true_box) 'central cover
-                _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing
-                UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("POP", Nothing, Nothing, Nothing)
             End If
 
             decal = 0S
@@ -1911,12 +1902,11 @@ Module Cat_KT
             If (series = 512S) And (param(0) And 31S) = 1S And d1 >= 450S Then decal = 320S
 
             If decal > 0S Then
-                _bn = "PUSH" : dummy1 = Nothing : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
-                refp = 0S : refp1 = 1S : dummy1 = GetPathFromParams(param, refp, decal, refp1) : UCSProfile(dummy1)
+                UCS("PUSH", Nothing, Nothing, Nothing)
+                UCSProfile(GetPathFromParams(param, 0S, decal, 1S))
                 refp = 23041S : dev = {refp}
                 If FindUdev(refp, dev) = 0 Then InsertDev3D(dev, true_box) 'central cover
-                _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing : UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("POP", Nothing, Nothing, Nothing)
             End If
 
             ' Central cover: a 4000 straight gets one at 2000 (three covers in all), while a 1500
@@ -1931,12 +1921,11 @@ Module Cat_KT
             If (series = 12288S) And d1 >= 450S Then decal = d2 - 248
             If (series = 12288S) And d1 < 450S Then decal = 248S
             If decal > 0 Then
-                _bn = "PUSH" : dummy1 = Nothing : dummy2 = Nothing : dummy3 = Nothing
-                UCS(_bn, dummy1, dummy2, dummy3)
-                refp1 = 0S : refp = 0S : dummy1 = GetPathFromParams(param, refp1, decal, refp) : UCSProfile(dummy1)
+                UCS("PUSH", Nothing, Nothing, Nothing)
+                UCSProfile(GetPathFromParams(param, 0S, decal, 0S))
                 refp = 23041S : dev = {refp}
                 If FindUdev(refp, dev) = 0 Then InsertDev3D(dev, true_box) 'central cover
-                _bn = "POP" : dummy3 = Nothing : dummy2 = Nothing : dummy1 = Nothing : UCS(_bn, dummy3, dummy2, dummy1)
+                UCS("POP", Nothing, Nothing, Nothing)
             End If
 
         ElseIf _series = 23553S Then
