@@ -89,15 +89,15 @@ Module Cat_KT
     End Sub
 
     Public Sub KTA_Options_()
-        Dim rating, str As Short
+        Dim rating, polarity As Short
         If VarType(KVar) = VariantType.Short Then
             rating = KVar
         End If
         If VarType(KVar2) = VariantType.Short Then
-            str = KVar2
+            polarity = KVar2
         End If
-        ' Option 5 is offered only for KTA 2500 with str 6 to 8; str comes from KVar2.
-        If rating = 2500 And str >= 6 And str <= 8 Then
+        ' Option 5 is offered only for KTA 2500 with polarity 6 to 8; polarity comes from KVar2.
+        If rating = 2500 And polarity >= 6 And polarity <= 8 Then
             KVar = {1S, 5S}
         Else
             KVar = {1S}
@@ -117,16 +117,16 @@ Module Cat_KT
     End Sub
 
     ''' <summary>
-    ''' Feed-unit table for the rating in KVar and str in KVar2, with 12 values per record.
+    ''' Feed-unit table for the rating in KVar and polarity in KVar2, with 12 values per record.
     ''' </summary>
     Public Sub KTA_Alims_()
-        Dim depth, rating, str, i, box, arm As Short
+        Dim depth, rating, polarity, i, box, arm As Short
 
         If VarType(KVar) = VariantType.Short Then
             rating = KVar
         End If
         If VarType(KVar2) = VariantType.Short Then
-            str = KVar2
+            polarity = KVar2
         End If
         ' Rating 2500 gives i 360, box 260 and arm 594. An unlisted rating leaves i at 0, so box
         ' is −100 and arm 234.
@@ -199,7 +199,7 @@ Module Cat_KT
         ' Codes 2146 to 2241 masked with &H7E00 give series 2048, codes 4257 to 4354 give 4096,
         ' and codes 5123 to 5126 give 5120. The CurrentRun(1) test still sees KTC when called from
         ' KTC_Alims_, so these groups always get −1 there.
-        If rating <> 2500 Or (str <> 6 And str <> 7 And str <> 8) Or CurrentRun(1) <> "KTA" Then
+        If rating <> 2500 Or (polarity <> 6 And polarity <> 7 And polarity <> 8) Or CurrentRun(1) <> "KTA" Then
             Modif(2048S, -1S)   'simplified for all series
             Modif(4096S, -1S)
             Modif(5120S, -1S)
@@ -225,14 +225,14 @@ Module Cat_KT
     ''' to 0; a missing property leaves it False.
     ''' </summary>
     Public Sub KTA_Straights_()
-        Dim rating, str As Short
+        Dim rating, polarity As Short
         Dim propVal As Object
         Dim edStep As Boolean
         If VarType(KVar) = VariantType.Short Then
             rating = KVar
         End If
         If VarType(KVar2) = VariantType.Short Then
-            str = KVar2
+            polarity = KVar2
         End If
         If GetProp(CurrentRun(0), "KT_ED_STEP", propVal) AndAlso propVal = 0 Then
             edStep = True
@@ -259,16 +259,16 @@ Module Cat_KT
         ' 9 is the record width of the table above.
         Modif(KVar, 1, 9)
         'exception for tubes
-        If (rating < 1000 Or rating > 3200 Or str = 6 Or str = 8) Then Modif(7328S, -1S)
-        If (rating < 1000 Or rating > 1600 Or str = 6 Or str = 8) Then Modif(7360S, -1S)
-        ' 7264 and 7296 are kept only for str 4, or str 6 at 2500.
-        If (str <> 4 And (str <> 6 Or rating <> 2500)) Then
+        If (rating < 1000 Or rating > 3200 Or polarity = 6 Or polarity = 8) Then Modif(7328S, -1S)
+        If (rating < 1000 Or rating > 1600 Or polarity = 6 Or polarity = 8) Then Modif(7360S, -1S)
+        ' 7264 and 7296 are kept only for polarity 4, or polarity 6 at 2500.
+        If (polarity <> 4 And (polarity <> 6 Or rating <> 2500)) Then
             'in200 for 2500 only (Ampleo)
             Modif(7264S, -1S)
             Modif(7296S, -1S)
         End If
         Modif(7232S, -1S)   'in400
-        If rating <> 2500 Or (str <> 6 And str <> 7 And str <> 8) Or CurrentRun(1) <> "KTA" Then
+        If rating <> 2500 Or (polarity <> 6 And polarity <> 7 And polarity <> 8) Or CurrentRun(1) <> "KTA" Then
             Modif(7392S, -1S)   'corner furniture ended
             Modif(7424S, -1S)
             Modif(8800S, 8723S)
@@ -280,7 +280,7 @@ Module Cat_KT
         If edStep Then
             Modif(6848S, -1S)
         End If
-        If rating = 3200 And str = 6 And CurrentRun(1) = "KTA" And Not edStep Then
+        If rating = 3200 And polarity = 6 And CurrentRun(1) = "KTA" And Not edStep Then
             'trunking 3' ED only
             Modif(6144S, -1S)
             Modif(6656S, 0, 1)
