@@ -675,184 +675,184 @@ Module Cat_KT
     ''' 3000, no 201 or 208 and ampleo off gives "KTA2500ED6302".
     ''' </summary>
     Public Sub KT__FinishRef_()
-        Dim ref1, ref3 As String
+        Dim ref, fill As String
         Dim propVal, params, found As Object
-        Dim rating, temp, length, ref5 As Short
+        Dim rating, polarity, length, ref5 As Short
         Dim ampleo, pair As Boolean
         ' KVar brings the template and KVar2 the part parameters. KVar is cleared at once because
         ' TxtRating reads KVar as a profile table after Execute, so nothing from the caller can be
         ' kept there.
-        ref1 = KVar
+        ref = KVar
         params = KVar2
         KVar = ""
 
         rating = CurrentRun(2)
-        temp = CurrentRun(3)
+        polarity = CurrentRun(3)
         If GetProp(CurrentRun(0), "KT_ED_STEP", propVal) Then
             ampleo = (propVal = 0)
         End If
 
-        If Right(ref1, 3) = "(G)" Then
-            ref1 = Replace(ref1, "(G)", "_g")
+        If Right(ref, 3) = "(G)" Then
+            ref = Replace(ref, "(G)", "_g")
         End If
         ' The "_g" is dropped here and only remembered in pair. "G" is appended at the end only if
         ' CurrentRun(4) is 5 and no rule below has cleared pair.
-        pair = (Right(ref1, 2) = "_g")
+        pair = (Right(ref, 2) = "_g")
         If pair Then
-            ref1 = Left(ref1, Len(ref1) - 2)
+            ref = Left(ref, Len(ref) - 2)
         End If
-        If Mid(ref1, 3, 1) = "?" Then
+        If Mid(ref, 3, 1) = "?" Then
             ' Only the last letter of the series is used, so "KTA" turns "KT???" into "KTA??".
-            ref1 = Left(ref1, 2) & Right(CurrentRun(1), 1) & Mid(ref1, 4)
+            ref = Left(ref, 2) & Right(CurrentRun(1), 1) & Mid(ref, 4)
         End If
 
         'common filter, in 2500 in all series
-        If temp = 8S And Mid(ref1, 6, 2) <> "EH" And (ampleo Or Mid(ref1, 6, 2) <> "ED") Then temp = 6S
+        If polarity = 8S And Mid(ref, 6, 2) <> "EH" And (ampleo Or Mid(ref, 6, 2) <> "ED") Then polarity = 6S
         'in all series cdt ARN003 only up to 1250A
-        If (temp = 5S Or temp = 7S) And Mid(ref1, 6, 3) = "YA4" Then ref1 = Left(ref1, 7) & Format(temp, "0") & Mid(ref1, 9)
+        If (polarity = 5S Or polarity = 7S) And Mid(ref, 6, 3) = "YA4" Then ref = Left(ref, 7) & Format(polarity, "0") & Mid(ref, 9)
         ' Codes of series 4096 (bits &H7E00) carry 1 for polarity 7 and 0 for every other polarity
         ' in place of the polarity digit.
         If (params(0) And &H7E00S) = 4096S Then
-            If temp = 7S Then
-                temp = 1S
+            If polarity = 7S Then
+                polarity = 1S
             Else
-                temp = 0S
+                polarity = 0S
             End If
         End If
         ' This runs after the rules above, so the digit already reflects the 8-to-6 and series
         ' 4096 substitutions.
-        If Mid(ref1, 8, 1) = "?" Then ref1 = Left(ref1, 7) & Format(temp, "0") & Mid(ref1, 9)
+        If Mid(ref, 8, 1) = "?" Then ref = Left(ref, 7) & Format(polarity, "0") & Mid(ref, 9)
 
         'param 200 8 bits depends of series ratings =>last filter type
-        If Mid(ref1, 9, 2) = "ll" And FindParam(200S, params, propVal, found) Then
+        If Mid(ref, 9, 2) = "ll" And FindParam(200S, params, propVal, found) Then
             'standards
             length = propVal
             ' length keeps parameter 200 because each FindParam below overwrites propVal.
             If FindParam(201S, params, propVal, found) Then 'KT with A
                 If FindParam(208S, params, propVal, found) Then 'AJ
-                    ref3 = "B"
-                    If propVal = 2 Then ref3 = "D" 'CX only
-                    If propVal = 3 Then ref3 = "E" 'rated plug
+                    fill = "B"
+                    If propVal = 2 Then fill = "D" 'CX only
+                    If propVal = 3 Then fill = "E" 'rated plug
                 Else
-                    ref3 = "A"
+                    fill = "A"
                 End If
                 ' Parameter 6, when present, overrides whatever letter was chosen above with "C".
                 If FindParam(6S, params, propVal, found) Then  'length > 1000? sheet with long system
-                    ref3 = "C"
+                    fill = "C"
                 End If
             Else
                 ' A length of exactly 2000 never uses the bracket codes and falls through to the
                 ' plain two-digit code.
                 If FindParam(208S, params, propVal, found) And (length <> 2000S) Then
                     'in A with ending with option AJ
-                    If Mid(ref1, 6, 2) = "ED" Then
+                    If Mid(ref, 6, 2) = "ED" Then
                         'in all series F alwaysrated filter
                         If ampleo Then
                             ' Brackets are tested from widest to narrowest, so the last true test
                             ' wins. 3200 gives "4A" and 2800 gives "3A". Above 4000 none is set
                             ' and only "SP" is written.
-                            If length <= 4000S Then ref3 = "4B"
-                            If length <= 3500S Then ref3 = "4A"
-                            If length <= 3000S Then ref3 = "3A"
-                            ref3 = ref3 & "SP"
+                            If length <= 4000S Then fill = "4B"
+                            If length <= 3500S Then fill = "4A"
+                            If length <= 3000S Then fill = "3A"
+                            fill = fill & "SP"
                         Else
-                            If length <= 3000S Then ref3 = "30" Else ref3 = "35"
+                            If length <= 3000S Then fill = "30" Else fill = "35"
                         End If
                     Else
                         'in A only ratings are available versus current
-                        If length <= 4000S Then ref3 = "4F"
-                        If length <= 3500S Then ref3 = "3E"
-                        If length <= 3000S Then ref3 = "3D"
-                        If length <= 2500S Then ref3 = "2C"
-                        If length <= 2000S Then ref3 = "2B"
-                        If length <= 1500S Then ref3 = "1A"
+                        If length <= 4000S Then fill = "4F"
+                        If length <= 3500S Then fill = "3E"
+                        If length <= 3000S Then fill = "3D"
+                        If length <= 2500S Then fill = "2C"
+                        If length <= 2000S Then fill = "2B"
+                        If length <= 1500S Then fill = "1A"
                     End If
                 Else
                     ' The length in hundreds as two digits: 3000 gives "30" and 800 gives "08".
-                    ref3 = Left(Format(length \ 100, "00"), 2)
+                    fill = Left(Format(length \ 100, "00"), 2)
                     ' 480 is &H1E0 and 160 is &HA0, so this tests the coefficient bits of the
                     ' code. Only a 4000 EH with that coefficient becomes "44".
-                    If length = 4000S And Mid(ref1, 6, 2) = "EH" And (params(0) And 480S) = 160S Then
-                        ref3 = "44"
+                    If length = 4000S And Mid(ref, 6, 2) = "EH" And (params(0) And 480S) = 160S Then
+                        fill = "44"
                     End If
                 End If
 
-                If Mid(ref1, 6, 2) = "ED" Then
+                If Mid(ref, 6, 2) = "ED" Then
                     ' Only the codes 20, 30, 35 and 40 keep the pairing and get a third digit.
                     ' With ampleo on, ED articles never pair.
-                    If ampleo Or (ref3 <> "20" And ref3 <> "40" And ref3 <> "30" And ref3 <> "35") Then
+                    If ampleo Or (fill <> "20" And fill <> "40" And fill <> "30" And fill <> "35") Then
                         pair = False
                     ElseIf length = 4000S And (params(0) And 480S) = 160S Then
-                        ref3 = ref3 & "4"
+                        fill = fill & "4"
                     ElseIf (length = 2000S Or (length >= 2500S And length <= 3500S)) And (params(0) And 480S) = 192S Then
-                        ref3 = ref3 & "1"
-                    ElseIf ref3 = "30" Then
-                        ref3 = ref3 & "2"
+                        fill = fill & "1"
+                    ElseIf fill = "30" Then
+                        fill = fill & "2"
                     Else
-                        ref3 = ref3 & "3"
+                        fill = fill & "3"
                     End If
                     ' Only ED8 codes ending 403, 404 or 201 keep polarity 8; the rest are written
                     ' as ED6. String.Replace changes every "ED8" in the reference.
-                    If Mid(ref1, 8, 1) = "8" And ref3 <> "403" And ref3 <> "404" And ref3 <> "201" Then
-                        ref1 = ref1.Replace("ED8", "ED6")
+                    If Mid(ref, 8, 1) = "8" And fill <> "403" And fill <> "404" And fill <> "201" Then
+                        ref = ref.Replace("ED8", "ED6")
                     End If
                 End If
             End If
-            ' ref3 replaces "ll" at 9-10 and may be two to five characters long, so everything
+            ' fill replaces "ll" at 9-10 and may be two to five characters long, so everything
             ' after it shifts.
-            ref1 = Left(ref1, 8) & ref3 & Mid(ref1, 11)
+            ref = Left(ref, 8) & fill & Mid(ref, 11)
         End If
 
         'tubes
-        If Mid(ref1, 9, 2) = "0x" Then
+        If Mid(ref, 9, 2) = "0x" Then
             ' For tubes, parameter 208 selects variant 2 and cancels the pairing; otherwise
             ' variant 1.
             If FindParam(208S, params, propVal, found) Then
-                ref3 = "2"
+                fill = "2"
                 pair = False
             Else
-                ref3 = "1"
+                fill = "1"
             End If
-            ref1 = Left(ref1, 8) & ref3 & Mid(ref1, 11)
+            ref = Left(ref, 8) & fill & Mid(ref, 11)
         End If
         ref5 = -1S
-        If Mid(ref1, 4, 2) = "??" Then
+        If Mid(ref, 4, 2) = "??" Then
             ' For "??", KTB references take the profile text (TxtRating 1) and others the rating
             ' itself (TxtRating 0). "?!" takes the grouped profile size (TxtRating 2).
-            If Left(ref1, 3) = "KTB" Then ref5 = 1S Else ref5 = 0S
+            If Left(ref, 3) = "KTB" Then ref5 = 1S Else ref5 = 0S
         End If
-        If Mid(ref1, 4, 2) = "?!" Then ref5 = 2S
+        If Mid(ref, 4, 2) = "?!" Then ref5 = 2S
         ' Every position tested above (6 to 11) assumes the two-character rating placeholder at
         ' 4-5. From this line on the rating is four characters long, so later positions sit two
         ' further on. Keep the position tests before this substitution.
-        If ref5 >= 0S Then ref1 = Left(ref1, 3) & TxtRating(ref5) & Mid(ref1, 6)
-        If Right(ref1, 4) = "_inv" Then
-            ref1 = Left(ref1, Len(ref1) - 4)
+        If ref5 >= 0S Then ref = Left(ref, 3) & TxtRating(ref5) & Mid(ref, 6)
+        If Right(ref, 4) = "_inv" Then
+            ref = Left(ref, Len(ref) - 4)
             ' A trailing "_inv" is stripped and recorded as parameter 212 = 1 in params. That is
             ' why params is handed back through KVar2.
             UpdateParam(212S, params, 1, 0)
         End If
         If (params(0) And &H7E00S) = 5120S Then
             'Ampleo
-            If Left(ref1, 7) = "KTA2500" Then
+            If Left(ref, 7) = "KTA2500" Then
                 'metallic system: there isn't ED6 article codes for 2500 !
-                ref1 = "KTC3200" & Mid(ref1, 8)
+                ref = "KTC3200" & Mid(ref, 8)
             End If
             ' Position 11 is counted after the rating has grown to four characters. "KT???ES??"
             ' becomes "KTA2500ES6?" for KTA 2500 with polarity 6, so the last "?" is the eleventh
             ' character.
-            If Mid(ref1, 11, 1) = "?" Then
+            If Mid(ref, 11, 1) = "?" Then
                 'arm reading on record side
                 ref5 = params(0) And &H1FS
                 ' The low five bits of the code are the direction. Directions 4 and 6 give "2",
                 ' the same split KT__Alim3D_ uses to pick the KT_ES2 box.
-                If ref5 = 4S Or ref5 = 6S Then ref3 = "2" Else ref3 = "1"
-                ref1 = Left(ref1, 10) & ref3 & Mid(ref1, 12)
+                If ref5 = 4S Or ref5 = 6S Then fill = "2" Else fill = "1"
+                ref = Left(ref, 10) & fill & Mid(ref, 12)
             End If
         End If
         ' pair may have been cleared above by the ED and tube rules.
-        If CurrentRun(4) = 5S And pair Then ref1 = ref1 & "G"
-        KVar = ref1
+        If CurrentRun(4) = 5S And pair Then ref = ref & "G"
+        KVar = ref
         KVar2 = params
     End Sub
 
