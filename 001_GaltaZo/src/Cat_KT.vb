@@ -876,11 +876,11 @@ Module Cat_KT
     ''' </summary>
     Private Function TxtRating(ByRef k As Short) As String
         Dim rating, i, profile As Short
-        Dim ref4 As String
+        Dim txt As String
 
         rating = CurrentRun(2)
         If k < 1 Then
-            ref4 = Format(rating, "0000")
+            txt = Format(rating, "0000")
         Else
             ' KVar is replaced here. KT__FinishRef_ has already saved its input and sets KVar
             ' again only at its end.
@@ -909,9 +909,9 @@ Module Cat_KT
                     profile = 230S
                 End If
             End If
-            ref4 = Format(profile, "0000")
+            txt = Format(profile, "0000")
         End If
-        TxtRating = ref4
+        TxtRating = txt
     End Function
 
     '***************************************************************************************************************
@@ -1339,44 +1339,44 @@ Module Cat_KT
     ''' 201; 202 is written only when positive.
     ''' </summary>
     Private Sub KT_ajust_L123(ByRef params As Object, ByVal ajust As Short)
-        Dim profile As Short
-        Dim temp As Short
+        Dim series As Short
+        Dim coeff As Short
         Dim L1, L2, L3 As Short
         Dim temp1 As Object
         Dim temp2 As Object
 
         'shift lengths if connexion rule 1-2-1-3
-        profile = params(0) And &H7E00S
-        temp = params(0) And &H1E0S
+        series = params(0) And &H7E00S
+        coeff = params(0) And &H1E0S
 
-        If profile = &H2A00S Or profile = &H2E00S Or profile = &H3000S Or profile = &H400S Then
+        If series = &H2A00S Or series = &H2E00S Or series = &H3000S Or series = &H400S Then
             If FindParam(200S, params, temp1, temp2) Then L1 = temp1
             If FindParam(201S, params, temp1, temp2) Then L2 = temp1
             If FindParam(202S, params, temp1, temp2) Then L3 = temp1
-            If profile = &H400S Then
+            If series = &H400S Then
                 'staggered L1 for upward offset (rule 2-2-3)
-                If temp = &HA0S Then
+                If coeff = &HA0S Then
                     L1 = L1 - ajust : L2 = L2 - ajust
                 End If
-                If temp = &HC0S Then
+                If coeff = &HC0S Then
                     L1 = L1 + ajust : L2 = L2 + ajust
                 End If
-            ElseIf profile = &H2A00S Or profile = &H2E00S Then
+            ElseIf series = &H2A00S Or series = &H2E00S Then
                 'staggered 2 lengths from dir change (rule 2-1-2-2)
-                If temp = &H60S Then
+                If coeff = &H60S Then
                     L1 = L1 - ajust
-                    If profile = &H2A00S Then L2 = L2 - ajust Else L3 = L3 + ajust
+                    If series = &H2A00S Then L2 = L2 - ajust Else L3 = L3 + ajust
                 End If
-                If temp = &H80S Then
+                If coeff = &H80S Then
                     L1 = L1 + ajust
-                    If profile = &H2A00S Then L2 = L2 + ajust Else L3 = L3 - ajust
+                    If series = &H2A00S Then L2 = L2 + ajust Else L3 = L3 - ajust
                 End If
-            ElseIf profile = &H3000S Then
+            ElseIf series = &H3000S Then
                 'staggered 2 rounded lengths from ES (rule 2-1-2-3)
-                If temp = &HA0S Or temp = &HE0S Then L2 = L2 - ajust : L3 = L3 - ajust
-                If temp = &HC0S Or temp = &H100S Then L2 = L2 + ajust : L3 = L3 + ajust
-                If temp = &H120S Or temp = &H140S Then L1 = L1 - ajust : L2 = L2 - ajust
-                If temp = &H160S Or temp = &H180S Then L1 = L1 + ajust : L2 = L2 + ajust
+                If coeff = &HA0S Or coeff = &HE0S Then L2 = L2 - ajust : L3 = L3 - ajust
+                If coeff = &HC0S Or coeff = &H100S Then L2 = L2 + ajust : L3 = L3 + ajust
+                If coeff = &H120S Or coeff = &H140S Then L1 = L1 - ajust : L2 = L2 - ajust
+                If coeff = &H160S Or coeff = &H180S Then L1 = L1 + ajust : L2 = L2 + ajust
             End If
             UpdateParam(200S, params, L1, 0)
             UpdateParam(201S, params, L2, 0)
