@@ -997,7 +997,7 @@ Module Cat_KT
     ''' loop.
     ''' </summary>
     Public Sub KT__Straight3D_()
-        Dim rating, series, refL1, height, profile As Short
+        Dim rating, series, retract, height, code As Short
         Dim p2 As String
         Dim qty, llBar, j As Short
         Dim pBar, refp3, refp4 As Object
@@ -1032,13 +1032,13 @@ Module Cat_KT
         Do
 
             'initializations
-            profile = pBar(0)
+            code = pBar(0)
             ampleo = False
             begin = False
             ' Codes 7264 to 7295 (the TN straight of KTA_Straights_) are drawn as two mirrored
             ' halves. A positive parameter 218 sets begin, which switches the start snap to
             ' devsnap2.
-            If (profile And &H7FE0) = 7264 Then
+            If (code And &H7FE0) = 7264 Then
                 'AMPLEO
                 ampleo = True
                 If FindParam(218S, pBar, refp3, refp4) Then
@@ -1047,23 +1047,23 @@ Module Cat_KT
             End If
 
             'Link with elements : x=0 at the middle of couple bars
-            KT_Begin3D(refL1, height, Not begin, olddouble)
+            KT_Begin3D(retract, height, Not begin, olddouble)
 
             'Length
             FindParam(200S, pBar, refp3, refp4)
             qty = refp3
-            series = profile And &H7E00S
+            series = code And &H7E00S
             ' Series &H1C00 (the 7200 to 7552 codes) are built from a centre piece plus two half
             ' profiles. Every other series, and the &H180 member 7552, gets one profile of qty
             ' minus both retracts: qty 3000 with a retract of 60 gives 2880.
-            If series <> &H1C00S Or (profile And &H1E0S) = &H180S Then
-                InsertProfile(qty - refL1 - refL1, False, "")
+            If series <> &H1C00S Or (code And &H1E0S) = &H180S Then
+                InsertProfile(qty - retract - retract, False, "")
             Else
                 'One couple bars only
-                pos(0) = qty / 2 - refL1 : pos(1) = 0 : pos(2) = 0
+                pos(0) = qty / 2 - retract : pos(1) = 0 : pos(2) = 0
                 llBar = 0S
                 p2 = CurrentRun(1)
-                Select Case profile And &H1E0S
+                Select Case code And &H1E0S
                     ' The "_AJ" suffix, matching the _AJ_Profiles table names, is in place only
                     ' during this insert. It is undone from p2 right after.
                     Case &H40S : _bn = "KT_aaj" : CurrentRun(1) = CurrentRun(1) + "_AJ" 'end of a
@@ -1074,7 +1074,7 @@ Module Cat_KT
                     Case &HC0S : _bn = "KT_apl1600" : KVar = 450
                     ' Here llBar is first the insertion angle: 7393 is turned 180°, while 7394
                     ' (direction 2) is not.
-                    Case &HE0S : _bn = "KT_arl2500" : KVar = 450 : If (profile And &H1FS) <> 2S Then llBar = 180S
+                    Case &HE0S : _bn = "KT_arl2500" : KVar = 450 : If (code And &H1FS) <> 2S Then llBar = 180S
                     Case &H100S : _bn = "KT_agk2500" : KVar = 145
                     Case Else : _bn = "KT_adb"
                 End Select
@@ -1087,7 +1087,7 @@ Module Cat_KT
                 ' where set above; for the other pieces it is KVar as it stands after the insert.
                 ' Each half profile is qty/2 minus retract minus llBar: 3000/2 − 60 − 450 = 990.
                 llBar = KVar
-                InsertProfile(qty / 2 - refL1 - llBar, begin, "")
+                InsertProfile(qty / 2 - retract - llBar, begin, "")
                 'redresses symmetrially
                 UCS("TRANSX", llBar + llBar, Nothing, Nothing)
                 ' The second half is drawn from the far end, turned 180°, with its own KT_Begin3D
@@ -1097,20 +1097,20 @@ Module Cat_KT
                     'symmetrical set of 2 couples of bars
                     UCS("TRANSX", qty / 2 - llBar, Nothing, Nothing)
                     UCS("ROTZ", Nothing, 180, 0)
-                    KT_Begin3D(refL1, height, Not begin, olddouble)
-                    InsertProfile(qty / 2 - refL1 - llBar, begin, "")
+                    KT_Begin3D(retract, height, Not begin, olddouble)
+                    InsertProfile(qty / 2 - retract - llBar, begin, "")
                     UCS("ROTZ", Nothing, 180, 0)
                     'reset
-                    UCS("TRANSX", qty / 2 - refL1 - llBar, Nothing, Nothing)
+                    UCS("TRANSX", qty / 2 - retract - llBar, Nothing, Nothing)
                 Else
-                    InsertProfile(qty / 2 - refL1 - llBar, begin, "")
+                    InsertProfile(qty / 2 - retract - llBar, begin, "")
                 End If
             End If
 
             'displace to the next third
-            dummy1 = refL1
+            dummy1 = retract
             UCS("TRANSX", dummy1, Nothing, Nothing)
-            refL1 = dummy1
+            retract = dummy1
 
             'undercoatings
             refp3 = Nothing
@@ -1118,7 +1118,7 @@ Module Cat_KT
             ' Only series &H1800, &H1A00 and &H2200 get plug-in points. refp3 holds pairs of (one
             ' side, other side), each placed at X = −value; a 0 leaves that side empty.
             If series = &H1800S Or series = &H1A00S Or series = &H2200S Then 'strippers
-                If (profile And &H1E0S) = &H40S Then
+                If (code And &H1E0S) = &H40S Then
                     ' The &H40 coefficient gets one point at qty − 500, plus qty − 2500 for a
                     ' length of 4000.
                     If qty = 4000 Then
@@ -1142,7 +1142,7 @@ Module Cat_KT
                             ' For 4000 this gives 3550, 2670 and 1790, all on one side.
                             refp3 = {qty - 450, 0, qty - 1330, 0, qty - 2210, 0}
                         End If
-                        If (profile And &H1E0S) = &HA0S Then 'exception AMPLEO
+                        If (code And &H1E0S) = &HA0S Then 'exception AMPLEO
                             If series = &H2200S Then
                                 refp3 = {qty - 400, 0, qty - 1200, 0, qty - 2000, 0, qty - 2800, 0}
                             ElseIf Not edStep Then
@@ -1160,7 +1160,7 @@ Module Cat_KT
                         If Not edStep And (series = &H1800S Or series = &H1A00S) Then
                             ' The &HC0 coefficient at 2000 or 2500 to 3500 gets a single point at
                             ' qty − 450. Other codes of length 2000 keep the list above.
-                            If (profile And &H1E0S) = &HC0S And (qty = 2000 Or (qty >= 2500 And qty <= 3500)) Then
+                            If (code And &H1E0S) = &HC0S And (qty = 2000 Or (qty >= 2500 And qty <= 3500)) Then
                                 refp3 = {qty - 450, 0}
                             ElseIf qty <> 2000 Then
                                 If series = &H1A00S And qty >= 2500 And qty <= 3000 Then
@@ -1179,7 +1179,7 @@ Module Cat_KT
                 UCS("PUSH+ROTX", Nothing, -90, 0)
                 ' The &H40 coefficient uses KT_plugb. Only KT_plug sets sub2, which shifts the
                 ' plugsnap 13 outward on each side.
-                If (profile And &H1E0S) = 64S Then
+                If (code And &H1E0S) = 64S Then
                     p2 = "KT_plugb"
                 Else
                     p2 = "KT_plug"
@@ -1227,7 +1227,7 @@ Module Cat_KT
             UCS("POP", Nothing, Nothing, Nothing)
             ' Only code 7552 itself gets this closing piece. It is 132 long and shifted back 66,
             ' so after the 90° turn about Y it is centred on the point 500 along the run.
-            If profile = &H1D80S Then
+            If code = &H1D80S Then
                 'trunking closing joint in the 2nd drawing
                 UCS("PUSH+TRANSX", 500, Nothing, Nothing)
                 UCS("ROTY", Nothing, 90, 0)
@@ -1255,25 +1255,24 @@ Module Cat_KT
     End Sub
 
     ''' <summary>
-    ''' Here "series" holds the rating and "profile" the series bits. Doubled ratings are handled as
-    ''' in KT__Straight3D_. The length shifts of +188, −376 and +188 sum to zero, so pBar leaves
-    ''' with its original lengths.
+    ''' Doubled ratings are handled as in KT__Straight3D_. The length shifts of +188, −376 and +188
+    ''' sum to zero, so pBar leaves with its original lengths.
     ''' </summary>
     Public Sub KT__Elbow3D_()
-        Dim series, refL1, height As Short
+        Dim rating, retract, height As Short
         Dim pBar, path As Object
-        Dim profile, newdouble As Short
+        Dim series, newdouble As Short
         Dim dummy1 As Object
 
         pBar = KVar
-        profile = pBar(0) And &H7E00S
+        series = pBar(0) And &H7E00S
         'checks for 5000 A
-        series = CurrentRun(2)
-        If CurrentRun(1) = "KTA" And series = 5000 Then
+        rating = CurrentRun(2)
+        If CurrentRun(1) = "KTA" And rating = 5000 Then
             CurrentRun(2) = 2500
             newdouble = 1S
         End If
-        If CurrentRun(1) = "KTC" And series = 6300 Then
+        If CurrentRun(1) = "KTC" And rating = 6300 Then
             CurrentRun(2) = 3200
             newdouble = 1S
         End If
@@ -1287,30 +1286,30 @@ Module Cat_KT
 
         Do
             'starts x=0 at the profile beginning/middle of the plug sockets
-            KT_Begin3D(refL1, height, True, newdouble)
+            KT_Begin3D(retract, height, True, newdouble)
 
             'draws first profile for 11000 series
-            If profile = &H2C00S Then
+            If series = &H2C00S Then
                 UCS("PUSH", Nothing, Nothing, Nothing)
             End If
 
             ' The last argument 1 picks the first path segment; 2 below picks the second.
-            path = GetPathFromParams(pBar, refL1, refL1, 1S)
+            path = GetPathFromParams(pBar, retract, retract, 1S)
             InsertProfile(path, False, "")
 
-            dummy1 = refL1
+            dummy1 = retract
             UCS("TRANSX", dummy1, Nothing, Nothing)
-            refL1 = dummy1
+            retract = dummy1
             KT_End3D(newdouble)
 
             'second profile of the elbow
-            If profile = &H2C00S Then
+            If series = &H2C00S Then
                 UCS("POP", Nothing, Nothing, Nothing)
-                path = GetPathFromParams(pBar, refL1, refL1, 2S)
+                path = GetPathFromParams(pBar, retract, retract, 2S)
                 InsertProfile(path, False, "")
-                dummy1 = refL1
+                dummy1 = retract
                 UCS("TRANSX", dummy1, Nothing, Nothing)
-                refL1 = dummy1
+                retract = dummy1
                 KT_End3D(newdouble)
             End If
 
@@ -1329,7 +1328,7 @@ Module Cat_KT
         ' Brings the lengths back to their original values.
         Call KT_ajust_L123(pBar, 188S)
 
-        CurrentRun(2) = series
+        CurrentRun(2) = rating
     End Sub
     ''' <summary>
     ''' Shifts parameters 200 to 202 by ajust for series &amp;H2A00, &amp;H2E00, &amp;H3000 and
@@ -1397,7 +1396,7 @@ Module Cat_KT
         Dim pos(2) As Double
         Dim box As String
         Dim series, coeff, direction, polarity, oldRating, rating As Short
-        Dim refL1, height, start1, upstraight, offset, j As Short
+        Dim retract, height, start1, upstraight, offset, j As Short
         Dim chainbox As Short
         Dim end_sub, rotate As Boolean
         Dim objBR As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
@@ -1539,10 +1538,10 @@ Module Cat_KT
             If FindParam(201S, params, refp3, refp4) Then upstraight = refp3 Else upstraight = 0S
             If direction <> 1S Then
                 If start1 > 0S Then
-                    KT_Begin3D(refL1, height, True, chainbox)
+                    KT_Begin3D(retract, height, True, chainbox)
                     ' Series 1536 takes no clamp offset.
                     If series = 1536 Then offset = 0 Else offset = clamp(0)
-                    path = GetPathFromParams(params, refL1, offset, 1S)
+                    path = GetPathFromParams(params, retract, offset, 1S)
                     InsertProfile(path, False, "")
                     If offset > 0S Then
                         dummy3 = offset
@@ -1590,7 +1589,7 @@ Module Cat_KT
                     UCS("ROTZ", Nothing, 180, 0)
 
                     'main connection
-                    KT_Begin3D(refL1, height, False, chainbox)
+                    KT_Begin3D(retract, height, False, chainbox)
 
                     UCS("POPUSH", Nothing, Nothing, Nothing)
                     end_sub = True
@@ -1603,7 +1602,7 @@ Module Cat_KT
                         UCS("TRANSX", dummy1, Nothing, Nothing)
                         offset = dummy1
                     End If
-                    path = GetPathFromParams(params, offset, refL1, 1S)
+                    path = GetPathFromParams(params, offset, retract, 1S)
                     InsertProfile(path, False, "")
                     UCS("POP", Nothing, Nothing, Nothing)
                 ElseIf chainbox = 0S Or chainbox = 1S Then
@@ -1803,24 +1802,24 @@ Module Cat_KT
     ''' </summary>
     Public Sub KT__Insert3D_()
         Dim params As Object
-        Dim serie, series, chainbox As Short
+        Dim series, rating, chainbox As Short
 
         params = KVar
-        serie = params(0) And &H7E00S
+        series = params(0) And &H7E00S
         'checks for 5000 A
-        series = CurrentRun(2)
-        If CurrentRun(1) = "KTA" And series = 5000 Then
+        rating = CurrentRun(2)
+        If CurrentRun(1) = "KTA" And rating = 5000 Then
             CurrentRun(2) = 2500
             chainbox = 1S
         End If
-        If CurrentRun(1) = "KTC" And series = 6300 Then
+        If CurrentRun(1) = "KTC" And rating = 6300 Then
             CurrentRun(2) = 3200
             chainbox = 1S
         End If
 
         'elbows for 2500 used by TapO's  outside 2500 ED
         If chainbox > 0 Then
-            If serie = 20992S Or serie = 22528S Then
+            If series = 20992S Or series = 22528S Then
                 UCS("PUSH+TRANSZ", 188, Nothing, Nothing)
             Else
                 chainbox = 2S
@@ -1839,7 +1838,7 @@ Module Cat_KT
                 Insert3D()
                 UCS("TRANSZ", 188, Nothing, Nothing)
             End If
-            CurrentRun(2) = series
+            CurrentRun(2) = rating
         End If
 
     End Sub
@@ -1854,7 +1853,7 @@ Module Cat_KT
     ''' along the part. For code 23553, inserts the fixing with its derived block and reference.
     ''' </summary>
     Public Sub KT__FinishDev_()
-        Dim refp, _series As Short
+        Dim refp, code As Short
         Dim param, dev As Object
         Dim true_box As Boolean
         Dim series, d1, d2, d3, decal As Short
@@ -1863,8 +1862,8 @@ Module Cat_KT
         Dim dummy1 As Object
 
         param = KVar
-        _series = param(0)
-        series = _series And &H7E00S
+        code = param(0)
+        series = code And &H7E00S
 
         true_box = False
 
@@ -1928,7 +1927,7 @@ Module Cat_KT
                 UCS("POP", Nothing, Nothing, Nothing)
             End If
 
-        ElseIf _series = 23553S Then
+        ElseIf code = 23553S Then
             'Standard case
             FindParam(209S, param, Refpu, refFind)
             Refpu2 = Refpu
