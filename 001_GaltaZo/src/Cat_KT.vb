@@ -1947,15 +1947,15 @@ Module Cat_KT
     ''' <summary>
     ''' KVar holds the finished reference (series letters at 8-9, version digit at 11), then d1,
     ''' chain, d2, typegroup, d3 and d6 to d11. For example, "KTA2500ED6302" gives series "ED". The
-    ''' fixing code is returned in KVar, and ref3 stays unset when no rule applies.
+    ''' fixing code is returned in KVar, and fixing stays unset when no rule applies.
     ''' </summary>
     Public Sub KT__Supports_()
         Dim series, typegroup As String
         Dim chain As String
         Dim d1, d2, d3, d4 As Short
         Dim d6, d7, d8, d9, d10, d11 As Short
-        Dim ref3, ref4 As String
-        Dim refp4, dummy_x, dummy_y, y As Short
+        Dim fixing, dirLetter As String
+        Dim versionDigit, free1, free2, y As Short
 
         series = Mid(KVar(0), 8, 2) 'System distinction
         d1 = KVar(1)
@@ -1987,20 +1987,20 @@ Module Cat_KT
                 ' thirds. Format rounds, so 4000 gives "S1333" and "S2667".
                 If Math.Abs(d11) >= 45 Then
                     If d1 <= 3000S Then
-                        ref3 = "S" & Format(d1 / 2, "0000") & strADD
+                        fixing = "S" & Format(d1 / 2, "0000") & strADD
                     Else
-                        ref3 = "S" & Format(d1 / 3, "0000") & strADD & "S" & Format(d1 - (d1 / 3), "0000") & strADD
+                        fixing = "S" & Format(d1 / 3, "0000") & strADD & "S" & Format(d1 - (d1 / 3), "0000") & strADD
                     End If
                 Else
                     ' Otherwise, up to 800 there is one support at mid-length. Longer runs get
                     ' supports 300 from each end, plus one in the middle past 2800: 2000 gives
                     ' "S0300" and "S1700", and 3000 gives "S0300", "S1500" and "S2700".
                     If d1 <= 800S Then
-                        ref3 = "S" & Format(d1 / 2, "0000") & strADD
+                        fixing = "S" & Format(d1 / 2, "0000") & strADD
                     ElseIf d1 <= 2800S Then
-                        ref3 = "S0300" & strADD & "S" & Format(d1 - 300, "0000") & strADD
+                        fixing = "S0300" & strADD & "S" & Format(d1 - 300, "0000") & strADD
                     Else
-                        ref3 = "S0300" & strADD & "S" & Format(d1 / 2, "0000") & strADD & "S" & Format(d1 - 300, "0000") & strADD
+                        fixing = "S0300" & strADD & "S" & Format(d1 / 2, "0000") & strADD & "S" & Format(d1 - 300, "0000") & strADD
                     End If
                 End If
             Else
@@ -2011,7 +2011,7 @@ Module Cat_KT
                     Else
                         d4 = 700S
                     End If
-                    ref3 = "S" & Format(d4, "0000") & strADD
+                    fixing = "S" & Format(d4, "0000") & strADD
                 End If
             End If
         End If
@@ -2020,14 +2020,14 @@ Module Cat_KT
         If (series = "SL" Or series = "PL" Or series = "RL") And (d1 > 0S) Then
             If Math.Abs(d8) < 10 Then
                 strADD = "+ Dlr"
-                ref3 = "Bcwh R0090R0090S0350" & strADD & "Bcwh S0350" & strADD
+                fixing = "Bcwh R0090R0090S0350" & strADD & "Bcwh S0350" & strADD
             End If
         End If
 
         'unique trapeze horizontal for DB ?
         If series = "DB" And d1 > 0S Then
             If Math.Abs(d8) < 10 Then
-                ref3 = "Bcwh R0090R0090S0200" & strADD
+                fixing = "Bcwh R0090R0090S0200" & strADD
             End If
         End If
 
@@ -2037,142 +2037,142 @@ Module Cat_KT
                 If series = "LP" Then
                     ' A Short takes the rounded result of the division. d1 800 with d6 200 gives
                     ' 700, and so "S0600".
-                    dummy_x = d1 - d6 / 2
-                    dummy_y = d2 - d6 / 2
-                    If dummy_x > 500S Then
-                        ref3 = "S" & Format(dummy_x - 100, "0000") & strADD
-                    ElseIf dummy_y <= 500S And (dummy_y > 330S Or dummy_x > 330S) Then
-                        ref3 = "S" & Format(d1, "0000")
+                    free1 = d1 - d6 / 2
+                    free2 = d2 - d6 / 2
+                    If free1 > 500S Then
+                        fixing = "S" & Format(free1 - 100, "0000") & strADD
+                    ElseIf free2 <= 500S And (free2 > 330S Or free1 > 330S) Then
+                        fixing = "S" & Format(d1, "0000")
                         If Left(chain, 1) = "R" Then
-                            ref3 = ref3 & ">UDLR"
+                            fixing = fixing & ">UDLR"
                         Else
-                            ref3 = ref3 & "<UDLR"
+                            fixing = fixing & "<UDLR"
                         End If
                     End If
-                    If dummy_y > 500S Then
-                        ref3 = ref3 & "S" & Format(d1, "0000") & chain & "S" & Format(d6 / 2 + 100, "0000") & strADD
+                    If free2 > 500S Then
+                        fixing = fixing & "S" & Format(d1, "0000") & chain & "S" & Format(d6 / 2 + 100, "0000") & strADD
                     End If
                 Else
                     'for standard and CF6
-                    dummy_x = d1 - d7 / 2
-                    dummy_y = d2 - d7 / 2
+                    free1 = d1 - d7 / 2
+                    free2 = d2 - d7 / 2
                     ' A d7 above 204 always brings the first support, whatever the distances.
-                    If dummy_x > 350S Or dummy_y > 350S Or d7 > 204S Then
-                        ref3 = "S" & Format(d1, "0000")
+                    If free1 > 350S Or free2 > 350S Or d7 > 204S Then
+                        fixing = "S" & Format(d1, "0000")
                         If Left(chain, 1) = "U" Then
-                            ref3 = ref3 & "^UDLR"
+                            fixing = fixing & "^UDLR"
                         Else
-                            ref3 = ref3 & "vUDLR"
+                            fixing = fixing & "vUDLR"
                         End If
                     End If
 
-                    If dummy_x > 350S Then
-                        ref3 = ref3 & "S0300" & strADD
+                    If free1 > 350S Then
+                        fixing = fixing & "S0300" & strADD
                     End If
 
-                    If dummy_y > 350S Then
-                        ref3 = ref3 & "S" & Format(d1, "0000") & chain & "S" & Format(d2 - 300, "0000") & strADD
+                    If free2 > 350S Then
+                        fixing = fixing & "S" & Format(d1, "0000") & chain & "S" & Format(d2 - 300, "0000") & strADD
                     End If
                 End If
             Else
                 'much more complicated...
                 If series = "LP" Then
-                    dummy_x = d1 - d6 / 2
-                    dummy_y = d2 - d6 / 2
-                    ' A d9 of −10 or below puts the first support 30 short of dummy_x.
+                    free1 = d1 - d6 / 2
+                    free2 = d2 - d6 / 2
+                    ' A d9 of −10 or below puts the first support 30 short of free1.
                     If d9 <= -10 Then
                         'first nut the center of hole
-                        ref3 = "S" & Format(dummy_x - 30, "0000") & strADD
-                        If dummy_x > 400S Then ref3 = ref3 & "S0300" & strADD  'second nut at straight 300
+                        fixing = "S" & Format(free1 - 30, "0000") & strADD
+                        If free1 > 400S Then fixing = fixing & "S0300" & strADD  'second nut at straight 300
                     Else
                         'first and second unit only
                         If d8 >= 10 Then
-                            ref3 = "S" & Format(d1, "0000") & chain & "S" & Format(d6 / 2 + 30, "0000") & strADD
-                            If dummy_y > 400S Then ref3 = ref3 & "S" & Format(d1, "0000") & chain & "S" & Format(d2 - 300, "0000") & strADD
+                            fixing = "S" & Format(d1, "0000") & chain & "S" & Format(d6 / 2 + 30, "0000") & strADD
+                            If free2 > 400S Then fixing = fixing & "S" & Format(d1, "0000") & chain & "S" & Format(d2 - 300, "0000") & strADD
                         End If
                     End If
                     ' A d9 of 10 or more replaces anything built above with a single-unit code.
                     If d9 >= 10 Then
                         'first unit only
-                        ref3 = "S" & Format(d1, "0000")
+                        fixing = "S" & Format(d1, "0000")
                         If Left(chain, 1) = "R" Then
-                            ref3 = ref3 & "+udL "
+                            fixing = fixing & "+udL "
                         Else
-                            ref3 = ref3 & "+ud R"
+                            fixing = fixing & "+ud R"
                         End If
-                        If dummy_x > 350S Then ref3 = ref3 & "S0300" & strADD 'second unit only
+                        If free1 > 350S Then fixing = fixing & "S0300" & strADD 'second unit only
                     ElseIf d8 <= -10 Then
                         'second unit only
-                        ref3 = "S" & Format(d1, "0000") & chain
+                        fixing = "S" & Format(d1, "0000") & chain
                         If Left(chain, 1) = "R" Then
-                            ref3 = ref3 & "+udL "
+                            fixing = fixing & "+udL "
                         Else
-                            ref3 = ref3 & "+ud R"
+                            fixing = fixing & "+ud R"
                         End If
-                        If dummy_y > 350S Then ref3 = ref3 & "S" & Format(d1, "0000") & chain & "S" & Format(d2 - 300, "0000") & strADD
+                        If free2 > 350S Then fixing = fixing & "S" & Format(d1, "0000") & chain & "S" & Format(d2 - 300, "0000") & strADD
                     End If
                 Else
-                    dummy_x = d1 - d7 / 2
-                    dummy_y = d2 - d7 / 2
-                    If d9 <= -10 And dummy_x > 350S Then
-                        ref3 = "S" & Format(dummy_x - 100, "0000") & strADD
-                    ElseIf d8 >= 10 And dummy_y > 350S Then
-                        ref3 = "S" & Format(d1, "0000") & chain & "S" & Format(d7 / 2 + 100, "0000") & strADD
+                    free1 = d1 - d7 / 2
+                    free2 = d2 - d7 / 2
+                    If d9 <= -10 And free1 > 350S Then
+                        fixing = "S" & Format(free1 - 100, "0000") & strADD
+                    ElseIf d8 >= 10 And free2 > 350S Then
+                        fixing = "S" & Format(d1, "0000") & chain & "S" & Format(d7 / 2 + 100, "0000") & strADD
                     Else
-                        ref3 = "S" & Format(d1, "0000")
-                        If d8 <= -10 Or d8 > 10 Then ref3 = ref3 & chain
-                        If Left(chain, 1) = "U" Then ref3 = ref3 & "+ Dlr" Else ref3 = ref3 & "+U lr"
+                        fixing = "S" & Format(d1, "0000")
+                        If d8 <= -10 Or d8 > 10 Then fixing = fixing & chain
+                        If Left(chain, 1) = "U" Then fixing = fixing & "+ Dlr" Else fixing = fixing & "+U lr"
                     End If
                 End If
             End If
         End If
 
         If series = "TC" And d1 > 0S And d2 > 0S And d3 > 0S Then
-            ref3 = "S" & Format(d1, "0000")
+            fixing = "S" & Format(d1, "0000")
             If Math.Abs(d8) < 10 And Math.Abs(d9) < 10 Then
                 If Left(chain, 1) = "U" Then
-                    ref3 = ref3 & "^ DLR"
+                    fixing = fixing & "^ DLR"
                 Else
-                    ref3 = ref3 & "vU LR"
+                    fixing = fixing & "vU LR"
                 End If
             Else
                 If Left(chain, 1) = "U" Then
-                    ref3 = ref3 & "+ Dlr"
+                    fixing = fixing & "+ Dlr"
                 Else
-                    ref3 = ref3 & "+U lr"
+                    fixing = fixing & "+U lr"
                 End If
             End If
         End If
 
         If (series = "ZP" Or series = "ZC" Or series = "CP") And d1 > 0S And d2 > 0S And d3 > 0S Then
-            ref3 = "S" & Format(d1, "0000")
+            fixing = "S" & Format(d1, "0000")
             If (Math.Abs(d9) >= 10) Or d8 <= -10 Or d10 >= 10 Then
                 'case for central fixation combined with periphery fixation
-                If d9 <= -10 Or (d9 < 10 And d10 >= 10) Then ref3 = ref3 & chain & "S" & Format(d2, "0000") : ref4 = typegroup Else ref4 = chain
+                If d9 <= -10 Or (d9 < 10 And d10 >= 10) Then fixing = fixing & chain & "S" & Format(d2, "0000") : dirLetter = typegroup Else dirLetter = chain
                 ' The one-line "Else If" nests: chain is appended only when d9 lies between −10
                 ' and 10 and d8 is −10 or below.
-                If d9 <= -10 Then ref3 = ref3 & typegroup Else If (d9 < 10 And d8 <= -10) Then ref3 = ref3 & chain
-                ref4 = Left(ref4, 1)
-                If ref4 = "U" Then ref3 = ref3 & "+ Dlr"
-                If ref4 = "D" Then ref3 = ref3 & "+U lr"
-                If ref4 = "R" Then ref3 = ref3 & "+udL "
-                If ref4 = "L" Then ref3 = ref3 & "+ud R"
+                If d9 <= -10 Then fixing = fixing & typegroup Else If (d9 < 10 And d8 <= -10) Then fixing = fixing & chain
+                dirLetter = Left(dirLetter, 1)
+                If dirLetter = "U" Then fixing = fixing & "+ Dlr"
+                If dirLetter = "D" Then fixing = fixing & "+U lr"
+                If dirLetter = "R" Then fixing = fixing & "+udL "
+                If dirLetter = "L" Then fixing = fixing & "+ud R"
             Else
-                ref3 = ref3 & chain & "S" & Format(d2 / 2, "0000")
+                fixing = fixing & chain & "S" & Format(d2 / 2, "0000")
                 y = d2
                 If series = "ZP" Then y = y - d6
                 If series = "ZC" Then y = y - d7
                 ' y is d2 less the profile width for ZP and ZC. At 50 or less, a direction code
                 ' from the first letter of chain replaces strADD.
                 If y <= 50S Then
-                    ref4 = Left(chain, 1)
-                    If ref4 = "U" Then ref3 = ref3 & "^RDUL"
-                    If ref4 = "D" Then ref3 = ref3 & "vRDUL"
-                    If ref4 = "R" Then ref3 = ref3 & ">RDUL"
-                    If ref4 = "L" Then ref3 = ref3 & "<RDUL"
+                    dirLetter = Left(chain, 1)
+                    If dirLetter = "U" Then fixing = fixing & "^RDUL"
+                    If dirLetter = "D" Then fixing = fixing & "vRDUL"
+                    If dirLetter = "R" Then fixing = fixing & ">RDUL"
+                    If dirLetter = "L" Then fixing = fixing & "<RDUL"
 
                 Else
-                    ref3 = ref3 & strADD
+                    fixing = fixing & strADD
                 End If
             End If
         End If
@@ -2185,60 +2185,60 @@ Module Cat_KT
                 If Math.Abs(d8) < 10 Then
                     If Math.Abs(d11) >= 45 Then
                         ' For |d11| of 45 or more, d1 of 400 or less gets no support.
-                        If d1 > 400S Then ref3 = "S" & Format(d1 - 100, "0000") & strADD
+                        If d1 > 400S Then fixing = "S" & Format(d1 - 100, "0000") & strADD
                     Else
                         ' d1 300 gives "S0240".
                         If d1 > 350S Then
-                            ref3 = "S0300" & strADD
+                            fixing = "S0300" & strADD
                         Else
-                            ref3 = "S" & Format(d1 - 60, "0000") & strADD
+                            fixing = "S" & Format(d1 - 60, "0000") & strADD
                         End If
                     End If
                 End If
             Else
                 'type 3 4 5 6
-                ref4 = Left(chain, 1)
+                dirLetter = Left(chain, 1)
                 If Math.Abs(d8) < 10 And Math.Abs(d9) < 10 Then
-                    ref3 = "S" & Format(d1, "0000")
-                    If ref4 = "U" Then ref3 = ref3 & "^UDLR"
-                    If ref4 = "D" Then ref3 = ref3 & "vUDLR"
-                    If ref4 = "R" Then ref3 = ref3 & ">UDLR"
-                    If ref4 = "L" Then ref3 = ref3 & "<UDLR"
+                    fixing = "S" & Format(d1, "0000")
+                    If dirLetter = "U" Then fixing = fixing & "^UDLR"
+                    If dirLetter = "D" Then fixing = fixing & "vUDLR"
+                    If dirLetter = "R" Then fixing = fixing & ">UDLR"
+                    If dirLetter = "L" Then fixing = fixing & "<UDLR"
                 Else
-                    If (ref4 = "R" Or ref4 = "L") And (d8 > 10 Or d9 < -10) Then
+                    If (dirLetter = "R" Or dirLetter = "L") And (d8 > 10 Or d9 < -10) Then
                         If d8 > 10 Then
-                            ref3 = "S" & Format(d1, "0000") & chain & "S" & Format(d6 / 2 + 30, "0000") & strADD
+                            fixing = "S" & Format(d1, "0000") & chain & "S" & Format(d6 / 2 + 30, "0000") & strADD
                         Else
-                            ref3 = "S" & Format(d1 - d6 / 2 - 30, "0000") & strADD
+                            fixing = "S" & Format(d1 - d6 / 2 - 30, "0000") & strADD
                         End If
                     Else
-                        ref3 = "S" & Format(d1, "0000")
-                        If (d8 > 10 Or d8 < -10) Then ref3 = ref3 & chain
-                        If ref4 = "U" Then ref3 = ref3 & "+ Dlr"
-                        If ref4 = "D" Then ref3 = ref3 & "+U lr"
-                        If ref4 = "R" Then ref3 = ref3 & "+udL "
-                        If ref4 = "L" Then ref3 = ref3 & "+ud R"
+                        fixing = "S" & Format(d1, "0000")
+                        If (d8 > 10 Or d8 < -10) Then fixing = fixing & chain
+                        If dirLetter = "U" Then fixing = fixing & "+ Dlr"
+                        If dirLetter = "D" Then fixing = fixing & "+U lr"
+                        If dirLetter = "R" Then fixing = fixing & "+udL "
+                        If dirLetter = "L" Then fixing = fixing & "+ud R"
                     End If
                 End If
             End If
         End If
 
         If series = "EL" And d1 > 0S Then
-            refp4 = Val(Mid(KVar(0), 11, 1)) 'version
+            versionDigit = Val(Mid(KVar(0), 11, 1)) 'version
             ' Versions 1 and 2 get anchors and 3 and 4 nails. Any other version, such as 5, leaves
-            ' ref3 unset.
-            If refp4 = 1S Or refp4 = 2S Then
+            ' fixing unset.
+            If versionDigit = 1S Or versionDigit = 2S Then
                 'Expansion Bolts - Anchors with hole
-                If refp4 = 1S Then strADD = "+U LR" Else strADD = "+ DLR"
-                ref3 = "Bcwh R0090R0090S0427" & strADD & "Bcwh S0207" & strADD
-            ElseIf refp4 = 3S Or refp4 = 4S Then
+                If versionDigit = 1S Then strADD = "+U LR" Else strADD = "+ DLR"
+                fixing = "Bcwh R0090R0090S0427" & strADD & "Bcwh S0207" & strADD
+            ElseIf versionDigit = 3S Or versionDigit = 4S Then
                 'Hammer in Nail
                 strADD = "+U LR"
-                ref3 = "U0090Bcwh S0430" & strADD & "U0090Bcwh R0090R0090S0430" & strADD
+                fixing = "U0090Bcwh S0430" & strADD & "U0090Bcwh R0090R0090S0430" & strADD
             End If
         End If
 
-        KVar = ref3
+        KVar = fixing
 
     End Sub
 
