@@ -1858,7 +1858,7 @@ Module Cat_KT
         Dim true_box As Boolean
         Dim series, d1, d2, d3, decal As Short
         Dim Refpu, refFind As Object
-        Dim Refpu2, Refpu3 As String
+        Dim block, ref As String
         Dim dummy1 As Object
 
         param = KVar
@@ -1930,15 +1930,15 @@ Module Cat_KT
         ElseIf code = 23553S Then
             'Standard case
             FindParam(209S, param, Refpu, refFind)
-            Refpu2 = Refpu
+            block = Refpu
             ' Both names derive from the stored pair. A 209 value like "KT_fixV1600" becomes
             ' "KT_fixB1600", and a 210 value like "KTB0164ZA51" becomes "KTB0164ZA52".
             ' String.Replace changes every occurrence, not only the suffix.
-            Refpu2 = Refpu2.Replace("fixV", "fixB")
+            block = block.Replace("fixV", "fixB")
             FindParam(210S, param, Refpu, refFind)
-            Refpu3 = Refpu
-            Refpu3 = Refpu3.Replace("51", "52")
-            dev = {23552S, 209S, Refpu2, 0, 210S, Refpu3, 0}
+            ref = Refpu
+            ref = ref.Replace("51", "52")
+            dev = {23552S, 209S, block, 0, 210S, ref, 0}
             InsertDev3D(dev, true_box)
         End If
 
