@@ -1002,7 +1002,7 @@ Module Cat_KT
         Dim qty, llBar, j As Short
         Dim pBar, refp3, refp4 As Object
         Dim objBR As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
-        Dim _bn As String
+        Dim block As String
         Dim begin, ampleo, sub2, edStep As Boolean
         Dim oldseries, olddouble As Short
         Dim pos(2) As Double
@@ -1066,22 +1066,22 @@ Module Cat_KT
                 Select Case code And &H1E0S
                     ' The "_AJ" suffix, matching the _AJ_Profiles table names, is in place only
                     ' during this insert. It is undone from p2 right after.
-                    Case &H40S : _bn = "KT_aaj" : CurrentRun(1) = CurrentRun(1) + "_AJ" 'end of a
-                    Case &H60S : _bn = "KT_atn"
-                    Case &H80S : _bn = "KT_atp"
-                    Case &HA0S : _bn = "KT_asl2500" : KVar = 450 '3C or 3B
-                        If (CurrentRun(2) > 2500) Then _bn = "KT_asl3200"
-                    Case &HC0S : _bn = "KT_apl1600" : KVar = 450
+                    Case &H40S : block = "KT_aaj" : CurrentRun(1) = CurrentRun(1) + "_AJ" 'end of a
+                    Case &H60S : block = "KT_atn"
+                    Case &H80S : block = "KT_atp"
+                    Case &HA0S : block = "KT_asl2500" : KVar = 450 '3C or 3B
+                        If (CurrentRun(2) > 2500) Then block = "KT_asl3200"
+                    Case &HC0S : block = "KT_apl1600" : KVar = 450
                     ' Here llBar is first the insertion angle: 7393 is turned 180°, while 7394
                     ' (direction 2) is not.
-                    Case &HE0S : _bn = "KT_arl2500" : KVar = 450 : If (code And &H1FS) <> 2S Then llBar = 180S
-                    Case &H100S : _bn = "KT_agk2500" : KVar = 145
-                    Case Else : _bn = "KT_adb"
+                    Case &HE0S : block = "KT_arl2500" : KVar = 450 : If (code And &H1FS) <> 2S Then llBar = 180S
+                    Case &H100S : block = "KT_agk2500" : KVar = 145
+                    Case Else : block = "KT_adb"
                 End Select
-                objBR = Insert(_bn, pos, 1.0F, llBar)
+                objBR = Insert(block, pos, 1.0F, llBar)
                 ' Blocks whose names end in "0" (the asl, apl, arl and agk pieces) are inserted
                 ' without ExplodeStretch. Only aaj, atn, atp and adb are stretched.
-                If Not (objBR Is Nothing) And Right(_bn, 1) <> "0" Then ExplodeStretch(objBR, True, False, "0")
+                If Not (objBR Is Nothing) And Right(block, 1) <> "0" Then ExplodeStretch(objBR, True, False, "0")
                 CurrentRun(1) = p2
                 ' llBar is now reused as the half-length of the centre piece. It is 450 or 145
                 ' where set above; for the other pieces it is KVar as it stands after the insert.
