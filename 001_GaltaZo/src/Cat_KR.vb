@@ -680,19 +680,15 @@ Module Cat_KR
     ''' </summary>
     Public Sub KR_Begin3D(ByRef retract As Short, ByRef height As Short, ByVal begin As Boolean, ByVal binv As Boolean)
         Dim c1x As AcadBlockReference
-        Dim s As String
 
         If begin Then binv = Not binv
         If binv Then
-            s = "devsnap1"
-            Call Insert(s, PT000, 50, 180)
+            Call Insert("devsnap1", PT000, 50, 180)
         Else
-            s = "devsnap2"
-            Call Insert(s, PT000, 50, 180)
+            Call Insert("devsnap2", PT000, 50, 180)
         End If
 
-        s = "KR_ending"
-        c1x = Insert(s, PT000, 1, 0)
+        c1x = Insert("KR_ending", PT000, 1, 0)
         Call Dev_3D.ExplodeStretch(c1x, True, False, "0")
         retract = KVar
         height = KVar2(1)
@@ -704,17 +700,13 @@ Module Cat_KR
     ''' </summary>
     Public Sub KR_End3D(ByVal binv As Boolean)
         Dim c1x As AcadBlockReference
-        Dim s As String
 
-        s = "KR_ending"
-        c1x = Insert(s, PT000, 1, 180)
+        c1x = Insert("KR_ending", PT000, 1, 180)
         Call Dev_3D.ExplodeStretch(c1x, True, True, "0")
         If binv Then
-            s = "devsnap1"
-            Call Insert(s, PT000, 50, 0)
+            Call Insert("devsnap1", PT000, 50, 0)
         Else
-            s = "devsnap2"
-            Call Insert(s, PT000, 50, 0)
+            Call Insert("devsnap2", PT000, 50, 0)
         End If
 
     End Sub
@@ -835,7 +827,6 @@ Module Cat_KR
         Dim p44 As Object
         Dim Param_p3, bIsOriginal As Boolean
         Dim c1x As AcadBlockReference
-        Dim s3Param As String
         Dim z_Param(2) As Double
 
         v12 = KVar
@@ -892,8 +883,7 @@ Module Cat_KR
                 If p22 = &H20 Then 'rotate 180 degrees to make elbow correct
                     Call UCS("ROTX", , 180)
                 End If
-                s3Param = "KR_td"
-                c1x = Insert(s3Param, z_Param, 1, 0)
+                c1x = Insert("KR_td", z_Param, 1, 0)
                 Call Dev_3D.ExplodeStretch(c1x, True, False, "!W")
             End If
         End If
