@@ -823,7 +823,7 @@ Module Cat_KR
         Dim p12, p13 As Short
         Dim p22, p31, p33 As Short
         Dim v12 As Object
-        Dim p41, p42, p51 As Object
+        Dim p41, p51 As Object
         Dim p44 As Object
         Dim Param_p3, bIsOriginal As Boolean
         Dim c1x As AcadBlockReference
@@ -873,7 +873,7 @@ Module Cat_KR
                         Exit For
                     End If
                 Next
-                FindParam(202, v12, p41, p42)
+                FindParam(202, v12, p41, p44)
                 ' The KR_td insert is placed from parameter 202 and the middle profile value. For
                 ' example, a middle value of 100 gives a y shift of (100 − 150) / 2 = −25. An
                 ' unlisted rating leaves p33 at 0.
