@@ -17,18 +17,18 @@ Module Cat_KR
     ''' example, 800 gets 110 instead of 90.
     ''' </summary>
     Public Sub KRA_Profiles_()
-        Dim P25 As Short
+        Dim nMiddle As Short
         ' Only exact polarity 5 gives 120; 41 and 42 get 100.
         If CurrentRun(3) = 5 Then
-            P25 = 120
-        Else : P25 = 100
+            nMiddle = 120
+        Else : nMiddle = 100
         End If
         If bZF Then
-            KVar = {800, P25, 110, 1000, P25, 130, 1250, P25, 190, 1600, P25, 230, 2000, P25, 270, 2500, P25, 380, 3200, P25, 460, _
-                4000, P25, 540}
+            KVar = {800, nMiddle, 110, 1000, nMiddle, 130, 1250, nMiddle, 190, 1600, nMiddle, 230, 2000, nMiddle, 270, 2500, nMiddle, 380, 3200, nMiddle, 460, _
+                4000, nMiddle, 540}
         Else
-            KVar = {800, 90, 90, 1000, P25, 110, 1250, P25, 130, 1600, P25, 190, 2000, P25, 230, 2500, P25, 270, 3200, P25, 380, _
-                4000, P25, 460, 5000, P25, 540}
+            KVar = {800, 90, 90, 1000, nMiddle, 110, 1250, nMiddle, 130, 1600, nMiddle, 190, 2000, nMiddle, 230, 2500, nMiddle, 270, 3200, nMiddle, 380, _
+                4000, nMiddle, 460, 5000, nMiddle, 540}
         End If
     End Sub
     ''' <summary>
@@ -36,15 +36,15 @@ Module Cat_KR
     ''' its KRA equivalent.
     ''' </summary>
     Public Sub KRC_Profiles_()
-        Dim P25 As Short
+        Dim nMiddle As Short
         If CurrentRun(3) = 5 Then
-            P25 = 120
-        Else : P25 = 100
+            nMiddle = 120
+        Else : nMiddle = 100
         End If
         If bZF Then
-            KVar = {1000, P25, 110, 1350, P25, 130, 1600, P25, 190, 2000, P25, 230, 2500, P25, 270, 3200, P25, 380, 4000, P25, 460, 5000, P25, 540}
+            KVar = {1000, nMiddle, 110, 1350, nMiddle, 130, 1600, nMiddle, 190, 2000, nMiddle, 230, 2500, nMiddle, 270, 3200, nMiddle, 380, 4000, nMiddle, 460, 5000, nMiddle, 540}
         Else
-            KVar = {1000, 90, 90, 1350, P25, 110, 1600, P25, 130, 2000, P25, 190, 2500, P25, 230, 3200, P25, 270, 4000, P25, 380, 5000, P25, 460, 6300, P25, 540}
+            KVar = {1000, 90, 90, 1350, nMiddle, 110, 1600, nMiddle, 130, 2000, nMiddle, 190, 2500, nMiddle, 230, 3200, nMiddle, 270, 4000, nMiddle, 380, 5000, nMiddle, 460, 6300, nMiddle, 540}
         End If
     End Sub
 
@@ -56,10 +56,10 @@ Module Cat_KR
     ''' gives 480 and 5 gives 580.
     ''' </summary>
     Public Sub KRA_FLNG_Profiles_()
-        Dim p31 As Short = CurrentRun(3)
-        If p31 >= 40 Then p31 = 4
-        Dim P32 As Short = p31 * 100 + 80
-        KVar = {800, P32, 170, 1000, P32, 190, 1250, P32, 210, 1600, P32, 270, 2000, P32, 310, 2500, P32, 350, 3200, P32, 460, 4000, P32, 540, 5000, P32, 620}
+        Dim nPolarity As Short = CurrentRun(3)
+        If nPolarity >= 40 Then nPolarity = 4
+        Dim nMiddle As Short = nPolarity * 100 + 80
+        KVar = {800, nMiddle, 170, 1000, nMiddle, 190, 1250, nMiddle, 210, 1600, nMiddle, 270, 2000, nMiddle, 310, 2500, nMiddle, 350, 3200, nMiddle, 460, 4000, nMiddle, 540, 5000, nMiddle, 620}
     End Sub
     Public Sub KRC_FLNG_Profiles_()
         ' Only the rating column (every third entry from index 0) is overwritten. The nine KRA
@@ -80,22 +80,22 @@ Module Cat_KR
         KVar = {314, 540}
     End Sub
     Public Sub KRA_DB_Profiles_()
-        Dim P31 As Short = CurrentRun(3)
-        If P31 >= 40 Then P31 = 4
-        Dim P32 As Short
-        If P31 = 5 Then
-            P32 = 314
+        Dim nPolarity As Short = CurrentRun(3)
+        If nPolarity >= 40 Then nPolarity = 4
+        Dim nMiddle As Short
+        If nPolarity = 5 Then
+            nMiddle = 314
         Else
-            P32 = 269
+            nMiddle = 269
         End If
-        KVar = {800, P32, 120, 1000, P32, 140, 1250, P32, 155, 1600, P32, 220, 2000, P32, 260, 2500, P32, 300, 3200, P32, 406, _
-            4000, P32, 490, 5000, P32, 566}
+        KVar = {800, nMiddle, 120, 1000, nMiddle, 140, 1250, nMiddle, 155, 1600, nMiddle, 220, 2000, nMiddle, 260, 2500, nMiddle, 300, 3200, nMiddle, 406, _
+            4000, nMiddle, 490, 5000, nMiddle, 566}
         ' Index 18 is the 3200 row and index 21 the 4000 row. Polarity 4 gives {3200, 255, 425}.
         ' Polarity 5 also gives {3200, 300, 425} and {4000, 286, 505}.
-        If P31 = 4 Then
+        If nPolarity = 4 Then
             KVar(19) = 255 : KVar(20) = 425
         End If
-        If P31 = 5 Then
+        If nPolarity = 5 Then
             KVar(19) = 300 : KVar(20) = 425 : KVar(22) = 286 : KVar(23) = 505
         End If
 
@@ -159,11 +159,11 @@ Module Cat_KR
     End Sub
 
     Public Sub KRA_Alims_()
-        Dim nLevel As Short
-        ' If KVar2 is not a Short, p32 stays 0, so all three Modif calls below run.
-        If VarType(KVar) = VariantType.Short Then nLevel = KVar
-        Dim p32 As Short
-        If VarType(KVar2) = VariantType.Short Then p32 = KVar2
+        Dim nRating As Short
+        ' If KVar2 is not a Short, nPolarity stays 0, so all three Modif calls below run.
+        If VarType(KVar) = VariantType.Short Then nRating = KVar
+        Dim nPolarity As Short
+        If VarType(KVar2) = VariantType.Short Then nPolarity = KVar2
         ' Each row has 12 values, with the code in the second column. The width passed to Modif
         ' must change with the row layout.
         KVar = {1224, 609S, 300, 300, 500, 0, 0, 0, 115, 1, 800, 1S, _
@@ -210,9 +210,9 @@ Module Cat_KR
                 1229, 4322S, 600, 0, 0, 0, 0, 0, 0, 0, 0, 1S, _
                 1220, 3584S, 0, 0, 0, 0, 0, 0, 0, 0, 0, 1S}
         Modif(KVar, 1, 12)
-        If p32 <> 3 And p32 <> 41 And p32 <> 42 Then Modif(4256S, -1S, 0)
-        If p32 <> 4 And p32 <> 5 Then Modif(4288S, -1S, 0)
-        If p32 <> 5 Then Modif(4320S, -1S, 0)
+        If nPolarity <> 3 And nPolarity <> 41 And nPolarity <> 42 Then Modif(4256S, -1S, 0)
+        If nPolarity <> 4 And nPolarity <> 5 Then Modif(4288S, -1S, 0)
+        If nPolarity <> 5 Then Modif(4320S, -1S, 0)
     End Sub
     Public Sub KRC_Alims_()
         ' KRC ratings are mapped to the KRA rating one step lower, and the KRA tables are reused.
@@ -225,9 +225,9 @@ Module Cat_KR
     ''' A rating that is not listed, including a KRC rating mapped to 0, leaves KVar unchanged.
     ''' </summary>
     Public Sub KRA_Bars_()
-        Dim v1 As Short
-        If VarType(KVar) = VariantType.Short Then v1 = KVar
-        Select Case v1
+        Dim nRating As Short
+        If VarType(KVar) = VariantType.Short Then nRating = KVar
+        Select Case nRating
             Case 800
                 KVar = {60, 6, 60, 6, 50, 10, 40, 12}
             Case 1000
@@ -254,11 +254,11 @@ Module Cat_KR
     End Sub
 
     Public Sub KRA_Straights_()
-        Dim p11 As Short
-        If VarType(KVar) = VariantType.Short Then p11 = KVar
-        Dim p42 As Short
-        If VarType(KVar2) = VariantType.Short Then p42 = KVar2
-        If p42 >= 40 Then p42 = 4
+        Dim nRating As Short
+        If VarType(KVar) = VariantType.Short Then nRating = KVar
+        Dim nPolarity As Short
+        If VarType(KVar2) = VariantType.Short Then nPolarity = KVar2
+        If nPolarity >= 40 Then nPolarity = 4
         ' Each row has 9 values, which matches the width passed to Modif.
         KVar = {1010, 5639S, 0, 0, 0, 0, 300, 3000, 1S, _
             1010, 5638S, 0, 0, 0, 0, 500, 3000, 1S, _
@@ -269,8 +269,8 @@ Module Cat_KR
             1014, 7521S, 1000, 0, 0, 0, 0, 0, 1S, _
             1014, 7522S, 1000, 0, 0, 0, 0, 0, 1S}
         Modif(KVar, 1, 9)
-        If p42 <> 4 And p42 <> 5 Then Modif(7264S, -1S, 0)
-        If p11 = 5000 Then
+        If nPolarity <> 4 And nPolarity <> 5 Then Modif(7264S, -1S, 0)
+        If nRating = 5000 Then
             Modif(5638S, -1S, 0)
             Modif(7520S, -1S, 0)
         End If
@@ -288,13 +288,13 @@ Module Cat_KR
         Dim lShort As Short
         Dim lMax2 As Short
 
-        Dim p11 As Short
-        If VarType(KVar) = VariantType.Short Then p11 = KVar
-        Dim p42 As Short
-        If VarType(KVar2) = VariantType.Short Then p42 = KVar2
-        If p42 >= 40 Then p42 = 4
+        Dim nRating As Short
+        If VarType(KVar) = VariantType.Short Then nRating = KVar
+        Dim nPolarity As Short
+        If VarType(KVar2) = VariantType.Short Then nPolarity = KVar2
+        If nPolarity >= 40 Then nPolarity = 4
         ' Ratings up to 2500, and a non-Short input read as 0, take the smaller geometry set.
-        If p11 <= 2500 Then
+        If nRating <= 2500 Then
             rInner = 350
             lLeg = 1150
             lMax1 = 1000
@@ -310,7 +310,7 @@ Module Cat_KR
             lMax2 = 2000
         End If
         Dim dOffset As Short
-        Select Case p11
+        Select Case nRating
             Case 800
                 dOffset = 90
             Case 1000
@@ -332,7 +332,7 @@ Module Cat_KR
         End Select
         ' Polarity 5 adds 10 to every offset except 800. For example, 1000 gives 115, and an
         ' unlisted rating stays 0.
-        If dOffset > 90 And p42 = 5 Then dOffset = dOffset + 10
+        If dOffset > 90 And nPolarity = 5 Then dOffset = dOffset + 10
 
         ' Each row has 15 values, which matches the width passed to Modif.
         KVar = {1111, 10821S, 300, 300, 1200, 300, 300, 1200, 0, 0, 0, 0, 1000, 1500, 1S, _
@@ -360,7 +360,7 @@ Module Cat_KR
                 1114, 12618S, 0, rInner, lMid, 0, dOffset, lMid, 0, 300, 700, 0, 0, lMax2, 1S, _
                 1114, 12585S, 0, rInner, lMid, 0, dOffset, lMid, 0, 300, 700, 0, 0, lMax2, 1S}
         Modif(KVar, 1, 15)
-        If p11 = 5000 Then
+        If nRating = 5000 Then
             Modif(10756S, -1S, 0)
             Modif(10753S, -1S, 0)
         End If
