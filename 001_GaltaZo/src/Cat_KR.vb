@@ -408,184 +408,184 @@ Module Cat_KR
     ''' <summary>
     ''' Input is a reference template in KVar and a parameter array in KVar2. The output is the
     ''' finished reference in KVar and the parameter array, possibly updated, in KVar2. TxtRating
-    ''' reads the profile list back through KVar, so the inputs are copied to s1 and v12 first and
-    ''' KVar is written only at the end.
+    ''' reads the profile list back through KVar, so the inputs are copied to sReference and vParams
+    ''' first and KVar is written only at the end.
     ''' </summary>
     Public Sub KR__FinishRef_()
-        Dim s1 As String = KVar
-        Dim r11 As String
+        Dim sReference As String = KVar
+        Dim sText As String
         Dim vValue As Object
-        Dim v12 As Object = KVar2
-        Dim ip12 As Short
+        Dim vParams As Object = KVar2
+        Dim nCode As Short
         KVar = ""
-        Dim p21 As Object
+        Dim vValue2 As Object
         Dim wOneItem As Short
-        Dim p31 As Short = CurrentRun(2)
-        Dim p42 As Short = CurrentRun(3)
-        If p42 >= 40 Then p42 = 4
+        Dim nRating As Short = CurrentRun(2)
+        Dim nPolarity As Short = CurrentRun(3)
+        If nPolarity >= 40 Then nPolarity = 4
         ' Character 3 becomes the last letter of the run name, and character 8 becomes the
         ' polarity digit, with 41 and 42 folded to 4. For example, "KR???ET?ll" on run KRA with
         ' polarity 5 becomes "KRA??ET5ll". KRB templates already hold B at position 3 and keep it.
-        If Mid(s1, 3, 1) = "?" Then s1 = Left(s1, 2) & Right(CurrentRun(1), 1) & Mid(s1, 4)
-        If Mid(s1, 8, 1) = "?" Then s1 = Left(s1, 7) & Format(p42, "0") & Mid(s1, 9)
+        If Mid(sReference, 3, 1) = "?" Then sReference = Left(sReference, 2) & Right(CurrentRun(1), 1) & Mid(sReference, 4)
+        If Mid(sReference, 8, 1) = "?" Then sReference = Left(sReference, 7) & Format(nPolarity, "0") & Mid(sReference, 9)
         ' The "ll" pair is replaced from parameter 200, the length. If parameter 201 exists, the
         ' pair becomes a single elbow letter, so the result is one character shorter than the
         ' template.
-        If Mid(s1, 9, 2) = "ll" And FindParam(200, v12, vValue, p21) Then
+        If Mid(sReference, 9, 2) = "ll" And FindParam(200, vParams, vValue, vValue2) Then
             'elbow straight
-            ip12 = vValue
-            ' A nonzero p21 whose size is below the length caps the length used for the code.
-            If p21 <> 0 And Math.Abs(p21) < ip12 Then ip12 = Math.Abs(p21)
-            If FindParam(201, v12, vValue, p21) Then 'additonal length
-                ip12 += vValue
-                If FindParam(208, v12, vValue, p21) Then 'final elbow type
+            nCode = vValue
+            ' A nonzero vValue2 whose size is below the length caps the length used for the code.
+            If vValue2 <> 0 And Math.Abs(vValue2) < nCode Then nCode = Math.Abs(vValue2)
+            If FindParam(201, vParams, vValue, vValue2) Then 'additonal length
+                nCode += vValue
+                If FindParam(208, vParams, vValue, vValue2) Then 'final elbow type
                     ' The combined length is compared with a limit. The limit is 2000 for TC and
                     ' TD, 1500 for FC, and 1500 for LC above 2500 on KRA or above 3200 on KRC;
                     ' otherwise it is 1000. Up to the limit gives "B", above it gives "C", and
                     ' without parameter 208 the letter is "A".
                     Dim lmax As Short = 1000
-                    r11 = Mid(s1, 6, 2)
+                    sText = Mid(sReference, 6, 2)
                     If CurrentRun(1) = "KRA" Then
-                        ' p21 is reused here as a Boolean for the high-rating test.
-                        p21 = p31 > 2500
+                        ' vValue2 is reused here as a Boolean for the high-rating test.
+                        vValue2 = nRating > 2500
                     Else
-                        p21 = p31 > 3200
+                        vValue2 = nRating > 3200
                     End If
-                    If (r11 = "LC" And p21) Or r11 = "FC" Then lmax = 1500
-                    If r11 = "TC" Or r11 = "TD" Then lmax = 2000
-                    If ip12 <= lmax Then
-                        r11 = "B"
-                    Else : r11 = "C"
+                    If (sText = "LC" And vValue2) Or sText = "FC" Then lmax = 1500
+                    If sText = "TC" Or sText = "TD" Then lmax = 2000
+                    If nCode <= lmax Then
+                        sText = "B"
+                    Else : sText = "C"
                     End If
-                Else : r11 = "A"
+                Else : sText = "A"
                 End If
             Else
                 ' The length is rounded up to the next 500 step, so 1800 becomes "20".
-                If FindParam(208, v12, vValue, p21) Then 'bend degrees
-                    If ip12 <= 3000 Then r11 = "30"
-                    If ip12 <= 2500 Then r11 = "25"
-                    If ip12 <= 2000 Then r11 = "20"
-                    If ip12 <= 1500 Then r11 = "15"
-                    If ip12 <= 1000 Then r11 = "10"
+                If FindParam(208, vParams, vValue, vValue2) Then 'bend degrees
+                    If nCode <= 3000 Then sText = "30"
+                    If nCode <= 2500 Then sText = "25"
+                    If nCode <= 2000 Then sText = "20"
+                    If nCode <= 1500 Then sText = "15"
+                    If nCode <= 1000 Then sText = "10"
                 Else
                     ' Otherwise the length is written in hundreds with two digits, so 950 becomes
                     ' "09" and 1250 becomes "12".
-                    r11 = Left(Format(ip12 \ 100, "00"), 2)
+                    sText = Left(Format(nCode \ 100, "00"), 2)
                 End If
             End If
-            s1 = Left(s1, 8) & r11 & Mid(s1, 11)
+            sReference = Left(sReference, 8) & sText & Mid(sReference, 11)
         End If
-        If Mid(s1, 9, 2) = "0x" Then
+        If Mid(sReference, 9, 2) = "0x" Then
             'type_BYTE
-            vValue = (v12(0) And &H7E00)
+            vValue = (vParams(0) And &H7E00)
             ' Bits &H1E0 of the code are divided by 32 and reduced by 2. For example, &HC0 gives 6
             ' - 2 = 4. The result is the single digit written at position 9.
-            ip12 = CShort(v12(0) And &H1E0) / 32 - 2
-            If ip12 = 1 And (vValue = &H200 Or vValue = &H600) Then
-                If FindParam(208, v12, vValue, p21) Then 'bend degrees
-                    ip12 = 2
+            nCode = CShort(vParams(0) And &H1E0) / 32 - 2
+            If nCode = 1 And (vValue = &H200 Or vValue = &H600) Then
+                If FindParam(208, vParams, vValue, vValue2) Then 'bend degrees
+                    nCode = 2
                 End If
             End If
-            If (vValue = &H200 And ip12 = 7) Or (vValue = &H600 And ip12 = 4) Then
+            If (vValue = &H200 And nCode = 7) Or (vValue = &H600 And nCode = 4) Then
                 ' The parameter id depends on polarity: 206 for 3, 207 for 4 and 219 for 5.
                 ' Parameter 204 minus that value, plus parameter 221, above 1100 raises the digit
                 ' by one.
-                If p42 = 5 Then wOneItem = 219 Else wOneItem = 206 + p42 - 3
-                If FindParam(wOneItem, v12, vValue, p21) Then wOneItem = vValue
-                If FindParam(204, v12, vValue, p21) Then wOneItem = vValue - wOneItem
-                If FindParam(221, v12, vValue, p21) Then wOneItem = wOneItem + vValue
-                If wOneItem > 1100 Then ip12 += 1
+                If nPolarity = 5 Then wOneItem = 219 Else wOneItem = 206 + nPolarity - 3
+                If FindParam(wOneItem, vParams, vValue, vValue2) Then wOneItem = vValue
+                If FindParam(204, vParams, vValue, vValue2) Then wOneItem = vValue - wOneItem
+                If FindParam(221, vParams, vValue, vValue2) Then wOneItem = wOneItem + vValue
+                If wOneItem > 1100 Then nCode += 1
             End If
 
-            If ip12 = 8 And vValue = &H600 Then ip12 = 3
-            s1 = Left(s1, 8) & Format(ip12, "0") & Mid(s1, 11)
+            If nCode = 8 And vValue = &H600 Then nCode = 3
+            sReference = Left(sReference, 8) & Format(nCode, "0") & Mid(sReference, 11)
         End If
 
-        ' ip12 selects the rating text. -1 means none. 0 means the rating for "??". 1 means the
+        ' nCode selects the rating text. -1 means none. 0 means the rating for "??". 1 means the
         ' third profile column for KRB. 2 means the next rating for "!!".
-        ip12 = -1
-        If Mid(s1, 4, 2) = "??" Then
-            If Left(s1, 3) = "KRB" Then
-                ip12 = 1 '?? is Byte 1
+        nCode = -1
+        If Mid(sReference, 4, 2) = "??" Then
+            If Left(sReference, 3) = "KRB" Then
+                nCode = 1 '?? is Byte 1
             Else
-                ip12 = 0 '?? is Byte 0
+                nCode = 0 '?? is Byte 0
             End If
         End If
-        If Mid(s1, 4, 2) = "!!" Then ip12 = 2
-        If ip12 >= 0 Then
+        If Mid(sReference, 4, 2) = "!!" Then nCode = 2
+        If nCode >= 0 Then
             ' bZF is raised only for F-type templates other than FA, so that the profile lookup
             ' inside TxtRating uses the shifted table. It is lowered again at once so it does not
             ' leak into later calls.
-            If Mid(s1, 6, 1) = "F" And Mid(s1, 7, 1) <> "A" Then
+            If Mid(sReference, 6, 1) = "F" And Mid(sReference, 7, 1) <> "A" Then
                 bZF = True
             End If
             ' Two placeholder characters are replaced by four digits, which moves every later
             ' position right by two. For example, "KRA??ET5B" becomes "KRA1000ET5B", so the type
             ' code sits at positions 8-9 for KR__Supports_.
-            s1 = Left(s1, 3) & TxtRating(ip12) & Mid(s1, 6)
+            sReference = Left(sReference, 3) & TxtRating(nCode) & Mid(sReference, 6)
             ' For KRB, a remaining "?" at position 11 replaces everything from position 10 with
             ' the middle column divided by 10. For example, "KRB0190FM??" with a middle value of
             ' 100 gives "KRB0190FM10".
-            If ip12 = 1 And Mid(s1, 11, 1) = "?" Then s1 = Left(s1, 9) & TxtRating(10)
+            If nCode = 1 And Mid(sReference, 11, 1) = "?" Then sReference = Left(sReference, 9) & TxtRating(10)
             bZF = False
         End If
 
 
         ' The "_inv" suffix is not part of the reference. It only sets parameter 212 to 1.
-        If Right(s1, 4) = "_inv" Then
-            s1 = Left(s1, Len(s1) - 4)
-            UpdateParam(212, v12, 1, 0) 'invert elbows
+        If Right(sReference, 4) = "_inv" Then
+            sReference = Left(sReference, Len(sReference) - 4)
+            UpdateParam(212, vParams, 1, 0) 'invert elbows
         End If
-        KVar = s1
-        KVar2 = v12
+        KVar = sReference
+        KVar2 = vParams
     End Sub
     Public Sub KR__FinishDim_()
-        Dim s1 As String = KVar
-        Dim v12 As Object = KVar2
-        Dim v21, v22 As Object
-        Dim s2 As String
-        Dim p11, p13, p14, lStartElement As Short
-        Dim pnt1 As Short = (v12(0) And &H7E00)
+        Dim sDim As String = KVar
+        Dim vParams As Object = KVar2
+        Dim vValue, vValue2 As Object
+        Dim sPart As String
+        Dim nPosEnd, p13, nVariant, lStartElement As Short
+        Dim nType As Short = (vParams(0) And &H7E00)
 
-        s1 = Replace(s1, "l=", "x=")
-        s1 = Replace(s1, "a=", "x=")
-        s1 = Replace(s1, "b=", "y=")
+        sDim = Replace(sDim, "l=", "x=")
+        sDim = Replace(sDim, "a=", "x=")
+        sDim = Replace(sDim, "b=", "y=")
 
         ' Each Replace keeps the string length, so the position of "c=" found before them stays
         ' valid. Example: "x=100,y=200,c=300" becomes "x=100,y=300,z=200". This relies on the z=
         ' entry coming before c= with one separator in front of it.
-        p11 = InStr(1, s1, "c=")
-        If p11 > 0 Then
-            s1 = Replace(s1, "y=", "z=")
-            s1 = Replace(s1, "c=", "y=")
-            p13 = InStr(1, s1, "z=")
-            s2 = Mid(s1, p13 - 1, p11 - p13)
-            s1 = Left(s1, p13 - 1) & Mid(s1, p11) & s2
+        nPosEnd = InStr(1, sDim, "c=")
+        If nPosEnd > 0 Then
+            sDim = Replace(sDim, "y=", "z=")
+            sDim = Replace(sDim, "c=", "y=")
+            p13 = InStr(1, sDim, "z=")
+            sPart = Mid(sDim, p13 - 1, nPosEnd - p13)
+            sDim = Left(sDim, p13 - 1) & Mid(sDim, nPosEnd) & sPart
         End If
 
         ' Type &H1400 rewrites the z= value as start element plus parameter 200. The start element
         ' uses the same offsets as pt1(2) in KR__Alim3D_, so the two must change together. For
         ' example, &HE0 with parameter 222 = 20, polarity 5 and length 500 gives z=660.
-        If pnt1 = &H200 Or pnt1 = &H600 Or pnt1 = &H1400 Then
-            s1 = Replace(s1, "x=", "z=")
-            If pnt1 = &H1400 Then
+        If nType = &H200 Or nType = &H600 Or nType = &H1400 Then
+            sDim = Replace(sDim, "x=", "z=")
+            If nType = &H1400 Then
                 p13 = CurrentRun(3)
                 If p13 >= 40 Then p13 = 4
-                p14 = (v12(0) And &H1E0)
-                If p14 = &HC0 Then
-                    If FindParam(221, v12, v21, v22) Then
-                    Else : v21 = 0
+                nVariant = (vParams(0) And &H1E0)
+                If nVariant = &HC0 Then
+                    If FindParam(221, vParams, vValue, vValue2) Then
+                    Else : vValue = 0
                     End If
-                    lStartElement = 85 + v21
-                ElseIf p14 = &HE0 Then
-                    If FindParam(222, v12, v21, v22) Then
-                    Else : v21 = 0
+                    lStartElement = 85 + vValue
+                ElseIf nVariant = &HE0 Then
+                    If FindParam(222, vParams, vValue, vValue2) Then
+                    Else : vValue = 0
                     End If
-                    lStartElement = 100 + v21
+                    lStartElement = 100 + vValue
                     If p13 = 5 Then lStartElement += 40
-                ElseIf p14 = &H100 Then
-                    If FindParam(222, v12, v21, v22) Then
-                    Else : v21 = 0
+                ElseIf nVariant = &H100 Then
+                    If FindParam(222, vParams, vValue, vValue2) Then
+                    Else : vValue = 0
                     End If
                     Call Execute("_Profiles")
                     ' If the run rating is not in the list, the first row's third value is used.
@@ -596,44 +596,44 @@ Module Cat_KR
                             Exit For
                         End If
                     Next
-                    lStartElement = lStartElement + v21 + 130 ' origin
+                    lStartElement = lStartElement + vValue + 130 ' origin
                     If lStartElement > 480 Then lStartElement = 480
                 End If
-                If lStartElement > 0 And FindParam(200, v12, v21, v22) Then
-                    lStartElement += v21
-                    p13 = InStr(1, s1, "z=")
-                    p11 = InStr(p13, s1, ",")
+                If lStartElement > 0 And FindParam(200, vParams, vValue, vValue2) Then
+                    lStartElement += vValue
+                    p13 = InStr(1, sDim, "z=")
+                    nPosEnd = InStr(p13, sDim, ",")
                     ' Only the z= value is replaced, up to the next comma. Anything after it is
                     ' kept.
-                    If p11 = 0 Then s2 = "" Else s2 = Mid(s1, p11)
-                    s1 = Left(s1, p13 + 1) & Format(lStartElement, "0") & s2
+                    If nPosEnd = 0 Then sPart = "" Else sPart = Mid(sDim, nPosEnd)
+                    sDim = Left(sDim, p13 + 1) & Format(lStartElement, "0") & sPart
                 End If
             End If
         End If
-        ' Replace can return Nothing for an empty input, so s1 is normalised before concatenation.
-        If s1 Is Nothing Then s1 = ""
+        ' Replace can return Nothing for an empty input, so sDim is normalised before concatenation.
+        If sDim Is Nothing Then sDim = ""
 
         ' Most parts get a polarity prefix, such as "n=3L+PE," for polarity 41. It uses the
         ' unfolded CurrentRun(3), so 41 and 42 keep their own labels, and any other value gives
         ' "?". &HE00 and the &H52xx–&H5Cxx accessory group have no prefix, except &H5201 and
         ' &H5C01.
-        s2 = "n="
-        If pnt1 = &HE00 Then s2 = ""
-        If (pnt1 = &H5200 Or pnt1 = &H5400 Or pnt1 = &H5600 Or pnt1 = &H5800 Or pnt1 = &H5A00 Or pnt1 = &H5C00) AndAlso _
-                    (v12(0) <> &H5201S And v12(0) <> &H5C01S) Then s2 = ""
-        If Not s2 = "" Then
+        sPart = "n="
+        If nType = &HE00 Then sPart = ""
+        If (nType = &H5200 Or nType = &H5400 Or nType = &H5600 Or nType = &H5800 Or nType = &H5A00 Or nType = &H5C00) AndAlso _
+                    (vParams(0) <> &H5201S And vParams(0) <> &H5C01S) Then sPart = ""
+        If Not sPart = "" Then
             Select Case CurrentRun(3)
-                Case 3 : s2 += "3L"
-                Case 41 : s2 += "3L+PE"
-                Case 42 : s2 += "3L+PEN"
-                Case 4 : s2 += "3L+N"
-                Case 5 : s2 += "3L+N+PE"
-                Case Else : s2 += "?"
+                Case 3 : sPart += "3L"
+                Case 41 : sPart += "3L+PE"
+                Case 42 : sPart += "3L+PEN"
+                Case 4 : sPart += "3L+N"
+                Case 5 : sPart += "3L+N+PE"
+                Case Else : sPart += "?"
             End Select
-            If s1 <> "" Then s2 += ","
-            s1 = s2 & s1
+            If sDim <> "" Then sPart += ","
+            sDim = sPart & sDim
         End If
-        KVar = s1
+        KVar = sDim
     End Sub
 
     ''' <summary>
@@ -645,28 +645,28 @@ Module Cat_KR
     Private Function TxtRating(ByRef k As Short) As String
         Dim s As String
 
-        Dim p2, n, lStartElement As Short
-        Dim p31 As Short = CurrentRun(2)
+        Dim nThird, n, nMiddle As Short
+        Dim nRating As Short = CurrentRun(2)
         If k < 1 Then
-            s = Format(p31, "0000")
+            s = Format(nRating, "0000")
         Else
             Call Execute("_Profiles")
-            p2 = KVar(2)
+            nThird = KVar(2)
             For n = UBound(KVar) - 2 To 0 Step -3
-                If p31 = KVar(n) Then
-                    lStartElement = KVar(n + 1)
-                    p2 = KVar(n + 2)
+                If nRating = KVar(n) Then
+                    nMiddle = KVar(n + 1)
+                    nThird = KVar(n + 2)
                     Exit For
                 End If
             Next
             If k = 2 Then
                 ' On the last row there is no next rating, so the row's own rating is kept. For
                 ' example, KRA 1250 gives "1600", and 5000 stays "5000".
-                If n + 3 <= UBound(KVar) Then p31 = KVar(n + 3)
-                s = Format(p31, "0000")
+                If n + 3 <= UBound(KVar) Then nRating = KVar(n + 3)
+                s = Format(nRating, "0000")
             ElseIf k = 1 Then
-                s = Format(p2, "0000")
-            Else : s = Format(lStartElement \ 10, "00")
+                s = Format(nThird, "0000")
+            Else : s = Format(nMiddle \ 10, "00")
             End If
         End If
         TxtRating = s
