@@ -679,7 +679,7 @@ Module Cat_KR
     ''' UCS is then moved by retract so the next profile starts after the end piece.
     ''' </summary>
     Public Sub KR_Begin3D(ByRef retract As Short, ByRef height As Short, ByVal begin As Boolean, ByVal binv As Boolean)
-        Dim c1x As AcadBlockReference
+        Dim objBR As AcadBlockReference
 
         If begin Then binv = Not binv
         If binv Then
@@ -688,8 +688,8 @@ Module Cat_KR
             Call Insert("devsnap2", PT000, 50, 180)
         End If
 
-        c1x = Insert("KR_ending", PT000, 1, 0)
-        Call Dev_3D.ExplodeStretch(c1x, True, False, "0")
+        objBR = Insert("KR_ending", PT000, 1, 0)
+        Call Dev_3D.ExplodeStretch(objBR, True, False, "0")
         retract = KVar
         height = KVar2(1)
         Call UCS("TRANSX", retract)
@@ -699,10 +699,10 @@ Module Cat_KR
     ''' This mirrors KR_Begin3D: the end piece is rotated 180 and the snap is rotated 0.
     ''' </summary>
     Public Sub KR_End3D(ByVal binv As Boolean)
-        Dim c1x As AcadBlockReference
+        Dim objBR As AcadBlockReference
 
-        c1x = Insert("KR_ending", PT000, 1, 180)
-        Call Dev_3D.ExplodeStretch(c1x, True, True, "0")
+        objBR = Insert("KR_ending", PT000, 1, 180)
+        Call Dev_3D.ExplodeStretch(objBR, True, True, "0")
         If binv Then
             Call Insert("devsnap1", PT000, 50, 0)
         Else
@@ -712,179 +712,179 @@ Module Cat_KR
     End Sub
 
     Public Sub KR__Straight3D_()
-        Dim p11 As Short
-        Dim v12 As Object
-        Dim p2x, p12, p41, p51, p31, height As Short
-        Dim p22, limit, lStartElement As Object
-        Dim c1x As AcadBlockReference
-        Dim b3Param As String
-        Dim s3Param As String
-        Dim sLetter As String
-        Dim z_Param(2) As Double
+        Dim nCode As Short
+        Dim vParams As Object
+        Dim retract, nLowBits, nLength, attRetract, nShift, height As Short
+        Dim vValue2, limit, vValue As Object
+        Dim objBR As AcadBlockReference
+        Dim sSuffix As String
+        Dim sBlock As String
+        Dim sRun As String
+        Dim pos(2) As Double
         Dim bIsOriginal As Boolean
-        Dim b2064 As Boolean, binv As Boolean
+        Dim bTurnBack As Boolean, binv As Boolean
 
-        v12 = KVar
-        p11 = v12(0)
+        vParams = KVar
+        nCode = vParams(0)
         bIsOriginal = False
-        If FindParam(218, v12, lStartElement, limit) Then
-            If lStartElement > 0 Then bIsOriginal = True
+        If FindParam(218, vParams, vValue, limit) Then
+            If vValue > 0 Then bIsOriginal = True
         End If
         binv = bIsOriginal
 
         ' Bits &H7E00 give the type, and the low 5 bits give the variant tested for the F profile.
-        Dim p13 As Integer = (p11 And &H7E00)
-        b2064 = False
-        p12 = p11 And &H1F
-        If p12 = 6 Or p11 = &H1D62 Then
+        Dim nType As Integer = (nCode And &H7E00)
+        bTurnBack = False
+        nLowBits = nCode And &H1F
+        If nLowBits = 6 Or nCode = &H1D62 Then
             bZF = True
         End If
-        FindParam(200, v12, lStartElement, p22)
-        p41 = lStartElement
+        FindParam(200, vParams, vValue, vValue2)
+        nLength = vValue
 
-        Call KR_Begin3D(p2x, height, True, bIsOriginal)
-        If Not p13 = &H1C00 Then
+        Call KR_Begin3D(retract, height, True, bIsOriginal)
+        If Not nType = &H1C00 Then
             If bZF Then
                 Call UCS("PUSH")
-                Call UCS("TRANSX", 150 - p2x)
+                Call UCS("TRANSX", 150 - retract)
                 ' The F profile is shortened by 150 at each end. PUSH and POP leave the main UCS
                 ' unchanged for the profile that follows.
-                Call Dev_3D.InsertProfile(p41 - 300, binv, "F")
+                Call Dev_3D.InsertProfile(nLength - 300, binv, "F")
                 Call UCS("POP")
             End If
             ' The straight is the length minus one retract at each end.
-            Call Dev_3D.InsertProfile(p41 - p2x - p2x, binv)
+            Call Dev_3D.InsertProfile(nLength - retract - retract, binv)
         Else
             ' The insert is centred; the UCS has already been moved by one retract. &H160 shifts
             ' it by +100 when the low bits are 1, otherwise by -100.
-            z_Param(0) = p41 / 2 - p2x
-            z_Param(1) = 0
-            z_Param(2) = 0
-            sLetter = CurrentRun(1)
-            Select Case p11 And &H1E0
+            pos(0) = nLength / 2 - retract
+            pos(1) = 0
+            pos(2) = 0
+            sRun = CurrentRun(1)
+            Select Case nCode And &H1E0
                 Case &H60
-                    s3Param = "KR_atn"
-                    b2064 = True
+                    sBlock = "KR_atn"
+                    bTurnBack = True
                 Case &H80
-                    s3Param = "KR_atp"
+                    sBlock = "KR_atp"
                 Case &H120
-                    s3Param = "KR_ato"
+                    sBlock = "KR_ato"
                 Case &H160
-                    s3Param = "KR_aru"
+                    sBlock = "KR_aru"
                     bZF = True
-                    If p12 = 1 Then p31 = 100 Else p31 = -100
+                    If nLowBits = 1 Then nShift = 100 Else nShift = -100
                 Case Else 'basic atenuator
-                    s3Param = "KR_adb"
-                    b3Param = "_DB"
+                    sBlock = "KR_adb"
+                    sSuffix = "_DB"
             End Select
-            z_Param(0) += p31
-            c1x = Insert(s3Param, z_Param, 1, 0)
-            If Not c1x Is Nothing And Not Right(s3Param, 1) = "0" Then
-                ' Only the default case sets b3Param, so the "_DB" suffix is present only while
+            pos(0) += nShift
+            objBR = Insert(sBlock, pos, 1, 0)
+            If Not objBR Is Nothing And Not Right(sBlock, 1) = "0" Then
+                ' Only the default case sets sSuffix, so the "_DB" suffix is present only while
                 ' this insert is exploded. The run name is restored afterwards in every case.
-                CurrentRun(1) = CurrentRun(1) + b3Param
-                Call Dev_3D.ExplodeStretch(c1x, True, False, "0")
+                CurrentRun(1) = CurrentRun(1) + sSuffix
+                Call Dev_3D.ExplodeStretch(objBR, True, False, "0")
                 CurrentRun(1) = Left(CurrentRun(1), 3)
             End If
-            CurrentRun(1) = sLetter
+            CurrentRun(1) = sRun
             ' For &H1D01 the first half is drawn without the F profile and the second half with
             ' it. For &H1D02 the F profile is cleared for the second half.
-            If p11 = &H1D01 Then bZF = False
-            ' p51 is taken from KVar as left by the insert and explode above. Example: length
-            ' 3000, retract 50, p51 100, shift 100 gives halves of 1450 and 1250 with 200 between,
-            ' which is 2900 = 3000 − 2 × 50.
-            p51 = KVar
-            limit = p41 / 2 - p2x - p51 + p31
+            If nCode = &H1D01 Then bZF = False
+            ' attRetract is taken from KVar as left by the insert and explode above. Example:
+            ' length 3000, retract 50, attRetract 100, shift 100 gives halves of 1450 and 1250
+            ' with 200 between, which is 2900 = 3000 − 2 × 50.
+            attRetract = KVar
+            limit = nLength / 2 - retract - attRetract + nShift
             Call Dev_3D.InsertProfile(limit, binv)
-            Call UCS("TRANSX", p51 + p51) 'move the coordinate system for next segment
-            If p11 = &H1D01 Then bZF = True
-            If p11 = &H1D02 Then bZF = False
-            If b2064 Then
+            Call UCS("TRANSX", attRetract + attRetract) 'move the coordinate system for next segment
+            If nCode = &H1D01 Then bZF = True
+            If nCode = &H1D02 Then bZF = False
+            If bTurnBack Then
                 'retract to go the other direction and add more straight
-                Call UCS("TRANSX", p41 / 2 - p51)
+                Call UCS("TRANSX", nLength / 2 - attRetract)
                 Call UCS("ROTZ", , 180, 0)
-                Call KR_Begin3D(p2x, height, True, bIsOriginal)
-                Call Dev_3D.InsertProfile(p41 / 2 - p2x - p51, binv)
+                Call KR_Begin3D(retract, height, True, bIsOriginal)
+                Call Dev_3D.InsertProfile(nLength / 2 - retract - attRetract, binv)
                 Call UCS("ROTZ", , 180, 0)
-                Call UCS("TRANSX", p41 / 2 - p2x - p51)
+                Call UCS("TRANSX", nLength / 2 - retract - attRetract)
             Else
-                Call Dev_3D.InsertProfile(p41 / 2 - p2x - p51 - p31, binv)
+                Call Dev_3D.InsertProfile(nLength / 2 - retract - attRetract - nShift, binv)
             End If
         End If
-        Call UCS("TRANSX", p2x)
-        ' With b2064 the second KR_Begin3D already drew the end piece, so no end piece is added
+        Call UCS("TRANSX", retract)
+        ' With bTurnBack the second KR_Begin3D already drew the end piece, so no end piece is added
         ' here.
-        If Not b2064 Then Call KR_End3D(bIsOriginal)
+        If Not bTurnBack Then Call KR_End3D(bIsOriginal)
         bZF = False
     End Sub
 
     Public Sub KR__Elbow3D_()
-        Dim p11 As Short
-        Dim p12, p13 As Short
-        Dim p22, p31, p33 As Short
-        Dim v12 As Object
-        Dim p41, p51 As Object
-        Dim p44 As Object
-        Dim Param_p3, bIsOriginal As Boolean
-        Dim c1x As AcadBlockReference
-        Dim z_Param(2) As Double
+        Dim nType As Short
+        Dim nLowBits, retract As Short
+        Dim nVariant, height, nMiddle As Short
+        Dim vParams As Object
+        Dim vValue, vPath As Object
+        Dim vValue2 As Object
+        Dim binv, bIsOriginal As Boolean
+        Dim objBR As AcadBlockReference
+        Dim pos(2) As Double
 
-        v12 = KVar
-        p11 = v12(0) And &H7E00
-        p22 = v12(0) And &H1E0
+        vParams = KVar
+        nType = vParams(0) And &H7E00
+        nVariant = vParams(0) And &H1E0
         bIsOriginal = False
-        If FindParam(218, v12, p41, p44) Then
-            If p41 > 0 Then
+        If FindParam(218, vParams, vValue, vValue2) Then
+            If vValue > 0 Then
                 bIsOriginal = True
             End If
         End If
-        Param_p3 = bIsOriginal
-        p12 = v12(0) And &H1F
+        binv = bIsOriginal
+        nLowBits = vParams(0) And &H1F
         ' Low bits 1 and 4 draw the extra F profile, trimmed by 150 at each end.
-        If p12 = 1 Or p12 = 4 Then
+        If nLowBits = 1 Or nLowBits = 4 Then
             bZF = True
         End If
-        Call KR_Begin3D(p13, p31, True, bIsOriginal)
+        Call KR_Begin3D(retract, height, True, bIsOriginal)
         If bZF Then
             Call UCS("PUSH")
-            Call UCS("TRANSX", 150 - p13)
-            p51 = Dev_3D.GetPathFromParams(v12, 150, 150, 1)
-            Call Dev_3D.InsertProfile(p51, Param_p3, "F")
+            Call UCS("TRANSX", 150 - retract)
+            vPath = Dev_3D.GetPathFromParams(vParams, 150, 150, 1)
+            Call Dev_3D.InsertProfile(vPath, binv, "F")
             Call UCS("POP")
         End If
         Call UCS("PUSH")
-        p51 = Dev_3D.GetPathFromParams(v12, p13, p13, 1)
-        Call Dev_3D.InsertProfile(p51, Param_p3)
-        Call UCS("TRANSX", p13)
+        vPath = Dev_3D.GetPathFromParams(vParams, retract, retract, 1)
+        Call Dev_3D.InsertProfile(vPath, binv)
+        Call UCS("TRANSX", retract)
         Call KR_End3D(bIsOriginal)
-        If p11 = &H2C00 Then
+        If nType = &H2C00 Then
             ' The UCS returns to the frame saved before the first leg and saves it again, so the
             ' second leg starts at the same point.
             Call UCS("POP+PUSH")
-            p51 = Dev_3D.GetPathFromParams(v12, p13, p13, 2)
-            Call Dev_3D.InsertProfile(p51, Param_p3)
-            Call UCS("TRANSX", p13)
+            vPath = Dev_3D.GetPathFromParams(vParams, retract, retract, 2)
+            Call Dev_3D.InsertProfile(vPath, binv)
+            Call UCS("TRANSX", retract)
             Call KR_End3D(bIsOriginal)
-            If p12 = 3 Then
+            If nLowBits = 3 Then
                 Call Execute("_Profiles")
                 For n As Integer = UBound(KVar) - 2 To 0 Step -3
                     If KVar(n) = CurrentRun(2) Then
-                        p33 = KVar(n + 1)
+                        nMiddle = KVar(n + 1)
                         Exit For
                     End If
                 Next
-                FindParam(202, v12, p41, p44)
+                FindParam(202, vParams, vValue, vValue2)
                 ' The KR_td insert is placed from parameter 202 and the middle profile value. For
                 ' example, a middle value of 100 gives a y shift of (100 − 150) / 2 = −25. An
-                ' unlisted rating leaves p33 at 0.
-                z_Param(0) = -p41 - p33 / 2
-                z_Param(1) = (p33 - 150) / 2
-                z_Param(2) = 0
-                If p22 = &H20 Then 'rotate 180 degrees to make elbow correct
+                ' unlisted rating leaves nMiddle at 0.
+                pos(0) = -vValue - nMiddle / 2
+                pos(1) = (nMiddle - 150) / 2
+                pos(2) = 0
+                If nVariant = &H20 Then 'rotate 180 degrees to make elbow correct
                     Call UCS("ROTX", , 180)
                 End If
-                c1x = Insert("KR_td", z_Param, 1, 0)
-                Call Dev_3D.ExplodeStretch(c1x, True, False, "!W")
+                objBR = Insert("KR_td", pos, 1, 0)
+                Call Dev_3D.ExplodeStretch(objBR, True, False, "!W")
             End If
         End If
         ' This pairs with the PUSH before the first leg and runs on both the one-leg and two-leg
