@@ -895,159 +895,159 @@ Module Cat_KR
     End Sub
 
     Public Sub KR__Alim3D_()
-        Dim p11, p12, p13 As Short
-        Dim v12 As Object
-        Dim p2x, p42 As Short
-        Dim p21, p22, p23, p31, p32, p33, p41, p43, p44 As Short
+        Dim nType, nVariant, nLowBits As Short
+        Dim vParams As Object
+        Dim retract, height As Short
+        Dim endRetract, nRating, nBarFlags, nPolarity, nKTRating, p33, nMiddle, nThird, nLength As Short
         Dim pt1(2) As Short
         Dim sngValue(4) As Double
-        Dim p3x, p4x As Object
-        Dim s1 As String
+        Dim vValue, vValue2 As Object
+        Dim sBlock As String
         Dim sngMathValue As Double
         Dim bFlip, bElbows As Boolean
         Dim bIsOriginal, bIsBarLess, bSide, bInv As Boolean
-        Dim c1x As AcadBlockReference
-        Dim s3Param As String
+        Dim objBR As AcadBlockReference
+        Dim sRun As String
 
-        v12 = KVar
+        vParams = KVar
         ' The code is split into three bit fields: type (&H7E00), variant (&H1E0) and low bits
         ' (&H1F).
-        p11 = v12(0) And &H7E00
-        p12 = v12(0) And &H1E0
-        p13 = v12(0) And &H1F
-        p22 = CurrentRun(2)
-        p31 = CurrentRun(3)
-        If p31 >= 40 Then p31 = 4
+        nType = vParams(0) And &H7E00
+        nVariant = vParams(0) And &H1E0
+        nLowBits = vParams(0) And &H1F
+        nRating = CurrentRun(2)
+        nPolarity = CurrentRun(3)
+        If nPolarity >= 40 Then nPolarity = 4
         bIsOriginal = False
-        If FindParam(218, v12, p3x, p4x) Then
-            If p3x > 0 Then
+        If FindParam(218, vParams, vValue, vValue2) Then
+            If vValue > 0 Then
                 bIsOriginal = True
             End If
         End If
         bElbows = bIsOriginal
         ' This path and the &H1000 path leave pt1(1) at 0, so the bar block below is skipped for
         ' them.
-        If p11 = &HE00 Then 'close branch
-            c1x = Insert("KR_close", PT000, 1, 0)
-            If Not c1x Is Nothing Then
-                Call Dev_3D.ExplodeStretch(c1x, True, False, "0")
+        If nType = &HE00 Then 'close branch
+            objBR = Insert("KR_close", PT000, 1, 0)
+            If Not objBR Is Nothing Then
+                Call Dev_3D.ExplodeStretch(objBR, True, False, "0")
             End If
-        ElseIf p11 = &H1000 Then 'control damper retract
+        ElseIf nType = &H1000 Then 'control damper retract
             pt1(0) = 0
             pt1(1) = 0
             If CurrentRun(1) = "KRC" Then
-                p32 = KRC2KRA(p22, True)
-            Else : p32 = p22
+                nKTRating = KRC2KRA(nRating, True)
+            Else : nKTRating = nRating
             End If
             ' The KT run gets the KRA-equivalent rating, with 5000 capped to 4000.
-            If p32 = 5000 Then p32 = 4000
-            p21 = 180
+            If nKTRating = 5000 Then nKTRating = 4000
+            endRetract = 180
         Else
-            If FindParam(220, v12, p3x, p4x) Then
-                sngValue(0) = p3x
+            If FindParam(220, vParams, vValue, vValue2) Then
+                sngValue(0) = vValue
             End If
-            If FindParam(222, v12, p3x, p4x) Then
-                sngValue(1) = p3x
+            If FindParam(222, vParams, vValue, vValue2) Then
+                sngValue(1) = vValue
             End If
-            If FindParam(221, v12, p3x, p4x) Then
-                sngValue(2) = p3x
+            If FindParam(221, vParams, vValue, vValue2) Then
+                sngValue(2) = vValue
             End If
             ' A value above 240 is halved, and sngValue(3) is set to −30. For example, 300 gives
             ' 150.
-            If p3x > 240 Then
+            If vValue > 240 Then
                 sngValue(2) = sngValue(2) / 2
                 sngValue(3) = -30
             End If
 
             Call Execute("_Profiles")
             For p33 = UBound(KVar) - 2 To 0 Step -3
-                If p22 = KVar(p33) Then
-                    p41 = KVar(p33 + 1)
-                    p43 = KVar(p33 + 2)
+                If nRating = KVar(p33) Then
+                    nMiddle = KVar(p33 + 1)
+                    nThird = KVar(p33 + 2)
                     Exit For
                 End If
             Next
             pt1(1) = -50
-            pt1(2) = p43
-            If Not FindParam(208, v12, p3x, p4x) Then
+            pt1(2) = nThird
+            If Not FindParam(208, vParams, vValue, vValue2) Then
                 bIsBarLess = True 'barless
-                If p11 = &H200 Or p11 = &H600 Then
-                    s1 = "KR_flng"
-                ElseIf p11 = &H800 Then
-                    s1 = "KR_cbl"
+                If nType = &H200 Or nType = &H600 Then
+                    sBlock = "KR_flng"
+                ElseIf nType = &H800 Then
+                    sBlock = "KR_cbl"
                     ' The cable box size follows the third profile column. For example, 190 gives
                     ' "KR_cbl800", and anything above 270 gives "KR_cbl900".
-                    If p43 <= 90 Then
-                        s1 = s1 & "400"
-                    ElseIf p43 <= 150 Then
-                        s1 = s1 & "600"
-                    ElseIf p43 <= 270 Then
-                        s1 = s1 & "800"
-                    Else : s1 = s1 & "900"
+                    If nThird <= 90 Then
+                        sBlock = sBlock & "400"
+                    ElseIf nThird <= 150 Then
+                        sBlock = sBlock & "600"
+                    ElseIf nThird <= 270 Then
+                        sBlock = sBlock & "800"
+                    Else : sBlock = sBlock & "900"
                     End If
                 End If
             End If
 
-            If p11 = &H200 Or p11 = &H800 Then
-                If p12 = &HA0 Then
-                    If p31 < 5 Then
+            If nType = &H200 Or nType = &H800 Then
+                If nVariant = &HA0 Then
+                    If nPolarity < 5 Then
                         sngMathValue = 85 + sngValue(1)
                     Else
                         sngMathValue = 125 + sngValue(1)
                     End If
-                ElseIf p12 = &H120 Then
-                    sngMathValue = p43 + 100
+                ElseIf nVariant = &H120 Then
+                    sngMathValue = nThird + 100
                     If sngMathValue > 370 Then sngMathValue = 370
                     ' Width is (polarity − 1) × 42 + (polarity − 2) × spacing + 80. For example,
                     ' polarity 4 with spacing 20 gives 126 + 40 + 80 = 246.
-                    pt1(2) = (p31 - 1) * 42 + (p31 - 2) * sngValue(1) + 80
+                    pt1(2) = (nPolarity - 1) * 42 + (nPolarity - 2) * sngValue(1) + 80
                 Else
                     sngMathValue = 156
                 End If
                 pt1(0) = sngMathValue
-                p21 = sngMathValue
-                bSide = p12 = &HA0 Or p12 = &H120
+                endRetract = sngMathValue
+                bSide = nVariant = &HA0 Or nVariant = &H120
             End If
-            If p11 = &H600 Then
-                If p12 = &H60 Then
+            If nType = &H600 Then
+                If nVariant = &H60 Then
                     If bIsBarLess Then
                         sngMathValue = 50
                     Else : sngMathValue = 80
                     End If
-                    pt1(0) = p41 + sngMathValue
+                    pt1(0) = nMiddle + sngMathValue
                 Else
-                    pt1(0) = p43 + 50
+                    pt1(0) = nThird + 50
 
-                    If p12 = &HA0 Then 'rear
+                    If nVariant = &HA0 Then 'rear
                         sngMathValue = sngValue(2) + 30
-                        pt1(2) = p41 + sngMathValue
+                        pt1(2) = nMiddle + sngMathValue
                     Else
-                        pt1(2) = (p31 - 1) * 36 + (p31 - 2) * sngValue(1) + 80
-                        sngMathValue = (p43 - p41) / 2
+                        pt1(2) = (nPolarity - 1) * 36 + (nPolarity - 2) * sngValue(1) + 80
+                        sngMathValue = (nThird - nMiddle) / 2
                     End If
                 End If
-                bSide = p12 = &HC0
+                bSide = nVariant = &HC0
             End If
 
-            If p11 = &H1400 Then
-                If p12 = &H100 Then
-                    pt1(0) = (p31 - 1) * 42 + (p31 - 2) * sngValue(1) + 80
-                    sngMathValue = p43 + sngValue(1) + 130
+            If nType = &H1400 Then
+                If nVariant = &H100 Then
+                    pt1(0) = (nPolarity - 1) * 42 + (nPolarity - 2) * sngValue(1) + 80
+                    sngMathValue = nThird + sngValue(1) + 130
                     ' This is the same cap of 480 used for the z= dimension in KR__FinishDim_.
                     If sngMathValue > 480 Then sngMathValue = 480
                     pt1(2) = sngMathValue
                 Else
-                    pt1(0) = p43 + 50
-                    If p12 = &HC0 Then
+                    pt1(0) = nThird + 50
+                    If nVariant = &HC0 Then
                         sngMathValue = 85 + sngValue(2)
                     Else
                         sngMathValue = 100 + sngValue(1)
-                        If p31 = 5 Then sngMathValue += 40
+                        If nPolarity = 5 Then sngMathValue += 40
                     End If
                     pt1(2) = sngMathValue
                 End If
-                bSide = p12 = &HE0 Or p12 = &H100
-                If p12 = &HE0 Then
+                bSide = nVariant = &HE0 Or nVariant = &H100
+                If nVariant = &HE0 Then
                     sngMathValue = 40
                 Else : sngMathValue = 30
                 End If
@@ -1057,7 +1057,7 @@ Module Cat_KR
                 Else
                     sngValue(4) = sngValue(2) / 2 + sngMathValue
                 End If
-                If p12 = &H100 Then sngValue(4) = -sngValue(4)
+                If nVariant = &H100 Then sngValue(4) = -sngValue(4)
             End If
 
             ' The bars are centred by half of the spacing that matches the side the bars face.
@@ -1069,31 +1069,31 @@ Module Cat_KR
             End If
         End If ' ctrl damper
 
-        If FindParam(200, v12, p3x, p4x) Then
-            p44 = p3x
-        Else : p44 = 0
+        If FindParam(200, vParams, vValue, vValue2) Then
+            nLength = vValue
+        Else : nLength = 0
         End If
         ' Low codes 1, 3, 4, 7 and 8 are drawn without flipping. All others are flipped.
-        bFlip = p13 <> 1 And p13 <> 3 And p13 <> 4 And p13 <> 7 And p13 <> 8
+        bFlip = nLowBits <> 1 And nLowBits <> 3 And nLowBits <> 4 And nLowBits <> 7 And nLowBits <> 8
         If bFlip Then
-            If p44 > 0 Then
-                Call KR_Begin3D(p2x, p42, True, bIsOriginal)
-                p3x = Dev_3D.GetPathFromParams(v12, p2x, p21, 1)
-                Call Dev_3D.InsertProfile(p3x, bElbows)
+            If nLength > 0 Then
+                Call KR_Begin3D(retract, height, True, bIsOriginal)
+                vValue = Dev_3D.GetPathFromParams(vParams, retract, endRetract, 1)
+                Call Dev_3D.InsertProfile(vValue, bElbows)
             Else
                 Insert("devsnap1", PT000, 50, 180)
             End If
         Else
             ' These types move out by the length first, then rotate 180 so the straight is drawn
             ' back toward the start.
-            If (p11 = &H1000 Or p11 = &H200) Then
-                UCS("TRANSX", p44, 0, 0)
+            If (nType = &H1000 Or nType = &H200) Then
+                UCS("TRANSX", nLength, 0, 0)
             End If
             UCS("ROTZ", , 180, 0)
-            If p44 > 0 Then
-                Call KR_Begin3D(p2x, p42, False, bIsOriginal)
-                p3x = Dev_3D.GetPathFromParams(v12, p21, p2x, 1)
-                Call Dev_3D.InsertProfile(p3x, Not bElbows)
+            If nLength > 0 Then
+                Call KR_Begin3D(retract, height, False, bIsOriginal)
+                vValue = Dev_3D.GetPathFromParams(vParams, endRetract, retract, 1)
+                Call Dev_3D.InsertProfile(vValue, Not bElbows)
             Else
                 Insert("devsnap2", PT000, 50, 180)
             End If
@@ -1103,106 +1103,106 @@ Module Cat_KR
             If bFlip Then
                 UCS("PUSH+ROTX", , 180)
             End If
-            p23 = 0
-            If p11 = &H200 Or p11 = &H800 Then
+            nBarFlags = 0
+            If nType = &H200 Or nType = &H800 Then
                 UCS("TRANSX", pt1(0))
-                If p12 = &H120 Then UCS("ROTX", , 90, 0)
+                If nVariant = &H120 Then UCS("ROTX", , 90, 0)
                 If Not bIsOriginal Then
                     UCS("ROTX", , 180, 0)
                 End If
             End If
-            If p11 = &H600 Then
+            If nType = &H600 Then
                 p33 = -pt1(1)
-                If FindParam(204, v12, p3x, p4x) Then p33 += p3x
+                If FindParam(204, vParams, vValue, vValue2) Then p33 += vValue
                 UCS("TRANSX", p33)
-                If p13 = 8 Or p13 = 10 Or p13 = 3 Or p13 = 6 Then 'rotate 90
+                If nLowBits = 8 Or nLowBits = 10 Or nLowBits = 3 Or nLowBits = 6 Then 'rotate 90
                     UCS("ROTZ", , 90, 0)
-                    p23 += 8
+                    nBarFlags += 8
                 Else
                     UCS("ROTZ", , -90, 0)
                     UCS("ROTX", , 180, 0)
                 End If
-                If p12 = &H60 Then
-                    UCS("TRANSX", pt1(0) - p41 / 2)
+                If nVariant = &H60 Then
+                    UCS("TRANSX", pt1(0) - nMiddle / 2)
                 Else
-                    sngMathValue = (pt1(2) - p41) / 2
-                    If p12 = &H140 Or p12 = &HC0 Then
+                    sngMathValue = (pt1(2) - nMiddle) / 2
+                    If nVariant = &H140 Or nVariant = &HC0 Then
                         sngMathValue = -sngMathValue
-                        ' This toggles bit 8 of p23 without touching bit 4.
-                        If p23 And 8 Then p23 -= 8 Else p23 += 8
+                        ' This toggles bit 8 of nBarFlags without touching bit 4.
+                        If nBarFlags And 8 Then nBarFlags -= 8 Else nBarFlags += 8
                     End If
-                    If Not p12 = &HC0 Then
+                    If Not nVariant = &HC0 Then
                         UCS("TRANSX", sngMathValue)
                     End If
-                    UCS("TRANSZ", pt1(0) - p43 / 2)
+                    UCS("TRANSZ", pt1(0) - nThird / 2)
                     UCS("ROTY", , 90, 0)
                 End If
                 If bIsOriginal Then
-                    If p23 And 8 Then p23 -= 8 Else p23 += 8
+                    If nBarFlags And 8 Then nBarFlags -= 8 Else nBarFlags += 8
                 End If
             End If
-            If p11 = &H1400 Then
+            If nType = &H1400 Then
                 UCS("TRANSX", pt1(2) / 2)
-                If Not p12 = &H100 Then
-                    If p13 = 3 Or p13 = 6 Then 'rotate 90
+                If Not nVariant = &H100 Then
+                    If nLowBits = 3 Or nLowBits = 6 Then 'rotate 90
                         UCS("ROTY", , 90, 0)
-                        p23 += 8
+                        nBarFlags += 8
                     Else
                         UCS("ROTY", , -90, 0)
                         UCS("ROTX", , 180, 0)
                     End If
-                    UCS("TRANSX", pt1(0) - p43 / 2)
+                    UCS("TRANSX", pt1(0) - nThird / 2)
                 Else
-                    If p13 = 8 Or p13 = 10 Then
+                    If nLowBits = 8 Or nLowBits = 10 Then
                         UCS("ROTY", , -90, 0)
                     Else
                         UCS("ROTY", , 90, 0)
                         UCS("ROTX", , 180, 0)
-                        p23 += 8
+                        nBarFlags += 8
                     End If
                     UCS("ROTZ", , 90, 0)
-                    UCS("TRANSX", pt1(0) - p41 / 2)
+                    UCS("TRANSX", pt1(0) - nMiddle / 2)
                 End If
                 If bIsOriginal Then
-                    If p23 And 8 Then p23 -= 8 Else p23 += 8
+                    If nBarFlags And 8 Then nBarFlags -= 8 Else nBarFlags += 8
                 End If
             End If
-            If bSide Then p23 += 4
-            Call Dev_3D.MakeBars(v12, pt1, sngValue, p23)
-            If Not s1 Is Nothing Then
-                c1x = Insert(s1, PT000, 1, 0)
+            If bSide Then nBarFlags += 4
+            Call Dev_3D.MakeBars(vParams, pt1, sngValue, nBarFlags)
+            If Not sBlock Is Nothing Then
+                objBR = Insert(sBlock, PT000, 1, 0)
                 ' The "_FLNG" suffix applies only while the flange or cable insert is exploded,
                 ' then the run name is trimmed back to its first three characters.
                 CurrentRun(1) += "_FLNG"
-                If Not c1x Is Nothing Then
-                    Call Dev_3D.ExplodeStretch(c1x, True, False, "0")
+                If Not objBR Is Nothing Then
+                    Call Dev_3D.ExplodeStretch(objBR, True, False, "0")
                 End If
                 CurrentRun(1) = Left(CurrentRun(1), 3)
             End If
             If bFlip Then Call UCS("POP")
         End If 'bars
-        If p11 = &H1000 Then
-            UCS("TRANSX", p21)
+        If nType = &H1000 Then
+            UCS("TRANSX", endRetract)
             UCS("PUSH+ROTZ", , 180, 0)
             ' The damper is handed to the KT catalogue with range KTA and the mapped rating. The
             ' run name and rating are restored straight afterwards.
-            s3Param = CurrentRun(1)
+            sRun = CurrentRun(1)
             CurrentRun(1) = "KTA"
-            CurrentRun(2) = p32
+            CurrentRun(2) = nKTRating
             bInv = bFlip
             If bIsOriginal Then bInv = Not bInv
-            Call Cat_KT.KT_Begin3D(p21, p42, bInv, 0)
-            CurrentRun(1) = s3Param
-            CurrentRun(2) = p22
+            Call Cat_KT.KT_Begin3D(endRetract, height, bInv, 0)
+            CurrentRun(1) = sRun
+            CurrentRun(2) = nRating
             Call UCS("POP")
         End If
     End Sub
 
     Public Sub KR__Insert3D_()
-        Dim s1 As Short = KVar(0)
+        Dim nCode As Short = KVar(0)
         ' Only these two accessory codes are drawn with the F profile, and the flag is cleared
         ' afterwards.
-        If s1 = &H5202 Or s1 = &H5C01 Then bZF = True
+        If nCode = &H5202 Or nCode = &H5C01 Then bZF = True
         Call Dev_3D.Insert3D()
         bZF = False
     End Sub
@@ -1211,21 +1211,21 @@ Module Cat_KR
     End Sub
 
     Public Sub KR__FinishDev_()
-        Dim s1 As Short
-        Dim v11 As Object = KVar
-        s1 = v11(0)
-        Dim vDev, p3, p4 As Object
+        Dim nCode As Short
+        Dim vParams As Object = KVar
+        nCode = vParams(0)
+        Dim vDev, vValue, vValue2 As Object
         Dim bIsOriginal As Boolean = False
-        If FindParam(218, v11, p3, p4) Then
-            If p3 > 0 Then
+        If FindParam(218, vParams, vValue, vValue2) Then
+            If vValue > 0 Then
                 bIsOriginal = True
             End If
         End If
         ' A &H5202 part also places a &H5C01 device, but only when FindUdev returns 0.
-        If s1 = &H5202 Then
-            s1 = &H5C01
-            vDev = {s1}
-            If FindUdev(s1, vDev) = 0 Then
+        If nCode = &H5202 Then
+            nCode = &H5C01
+            vDev = {nCode}
+            If FindUdev(nCode, vDev) = 0 Then
                 Dev_3D.InsertDev3D(vDev, bIsOriginal)
             End If
         End If
