@@ -1234,52 +1234,52 @@ Module Cat_KR
     Public Sub KR__Supports_()
         ' Characters 8-9 of the finished reference hold the type code, such as "ET" in
         ' "KRA1000ET5B".
-        Dim s2 As String = Mid(KVar(0), 8, 2)
-        Dim s1, tube1, sTube, sOut As String
-        Dim p31 As Short = KVar(1)
-        s1 = KVar(2)
-        Dim p33 As Short = KVar(3)
+        Dim sType As String = Mid(KVar(0), 8, 2)
+        Dim tube0, tube1, sTube, sOut As String
+        Dim nLen1 As Short = KVar(1)
+        tube0 = KVar(2)
+        Dim nLen2 As Short = KVar(3)
         tube1 = KVar(4)
         Dim p42 As Short = KVar(5)
-        Dim p43 As Short = KVar(6)
-        Dim p44 As Short = KVar(7)
-        Dim p45 As Short = KVar(8)
-        Dim p46 As Short = KVar(9)
+        Dim nWidth As Short = KVar(6)
+        Dim nHeight As Short = KVar(7)
+        Dim nSlope1 As Short = KVar(8)
+        Dim nSlope2 As Short = KVar(9)
         Dim pe0, pe1 As Short
         pe0 = KVar(10)
         pe1 = KVar(11)
-        Dim p32, p34, p35 As Short
+        Dim nInner1, nInner2, nInner3 As Short
         Dim sSuffix As String = "+UDLR"
-        If (s2 = "ET" Or s2 = "FT") And p31 > 0 Then
-            ' Values of p45 between −9 and 9 take the first branch; otherwise the sign decides.
-            If Math.Abs(p45) < 10 Then
+        If (sType = "ET" Or sType = "FT") And nLen1 > 0 Then
+            ' Values of nSlope1 between −9 and 9 take the first branch; otherwise the sign decides.
+            If Math.Abs(nSlope1) < 10 Then
                 ' A length above 500 and up to 1000 gets one support in the middle, so 800 gives
                 ' "S0400+UDLR". A length of 500 or less gets none, and sOut stays Nothing.
-                If p31 > 500 And p31 <= 1000 Then
-                    sOut = "S" & Format(p31 / 2, "0000") & sSuffix
-                ElseIf p31 > 1000 Then
-                    If p31 <= 2000 Then
+                If nLen1 > 500 And nLen1 <= 1000 Then
+                    sOut = "S" & Format(nLen1 / 2, "0000") & sSuffix
+                ElseIf nLen1 > 1000 Then
+                    If nLen1 <= 2000 Then
                         p42 = 250
                     Else
                         ' Above 2000 both supports move inward equally. For example, 3000 gives
                         ' supports at 750 and 2250.
-                        p42 = (p31 - 1500) / 2
+                        p42 = (nLen1 - 1500) / 2
                     End If
-                    sOut = "S" & Format(p42, "0000") & sSuffix & "S" & Format(p31 - p42, "0000") & sSuffix
+                    sOut = "S" & Format(p42, "0000") & sSuffix & "S" & Format(nLen1 - p42, "0000") & sSuffix
                 End If
             Else
-                If p31 >= 2000 Then
+                If nLen1 >= 2000 Then
                     ' Only runs of 2000 or more get a support, placed 700 from the end chosen by
-                    ' the sign of p45.
-                    If p45 > 0 Then p42 = p31 - 700 Else p42 = 700
+                    ' the sign of nSlope1.
+                    If nSlope1 > 0 Then p42 = nLen1 - 700 Else p42 = 700
                     sOut = "S" & Format(p42, "0000") & sSuffix
                 End If
             End If
         End If
-        If (s2 = "DB" Or s2 = "TN" Or s2 = "TP" Or s2 = "TO" Or s2 = "RU") And p31 > 0 Then
-            If Math.Abs(p45) < 10 Then
-                If s2 = "RU" Then
-                    p42 = p31 / 2
+        If (sType = "DB" Or sType = "TN" Or sType = "TP" Or sType = "TO" Or sType = "RU") And nLen1 > 0 Then
+            If Math.Abs(nSlope1) < 10 Then
+                If sType = "RU" Then
+                    p42 = nLen1 / 2
                     ' When entries 3 and 4 of KVar(12) differ by less than 1, entry 5 × 30 is
                     ' added to the middle position.
                     If Math.Abs(KVar(12)(3) - KVar(12)(4)) < 1 Then
@@ -1291,91 +1291,91 @@ Module Cat_KR
                 End If
             End If
         End If
-        If (s2 = "LP" Or s2 = "LC" Or s2 = "FP" Or s2 = "FC") And p31 > 0 And p33 > 0 Then
-            If Math.Abs(p45) < 10 And Math.Abs(p46) < 10 Then
-                If s2 = "LP" Or s2 = "FP" Then
+        If (sType = "LP" Or sType = "LC" Or sType = "FP" Or sType = "FC") And nLen1 > 0 And nLen2 > 0 Then
+            If Math.Abs(nSlope1) < 10 And Math.Abs(nSlope2) < 10 Then
+                If sType = "LP" Or sType = "FP" Then
                     ' Leg lengths are measured to the inner face by subtracting half the profile
                     ' width.
-                    p32 = p31 - p43 / 2
-                    p34 = p33 - p43 / 2
-                    If p32 > 300 Or p34 > 300 Or p44 > 190 Then
-                        sOut = "S" & Format(p31, "0000")
-                        If Left(s1, 1) = "R" Then sOut += ">UDLR" Else sOut += "<UDLR"
+                    nInner1 = nLen1 - nWidth / 2
+                    nInner2 = nLen2 - nWidth / 2
+                    If nInner1 > 300 Or nInner2 > 300 Or nHeight > 190 Then
+                        sOut = "S" & Format(nLen1, "0000")
+                        If Left(tube0, 1) = "R" Then sOut += ">UDLR" Else sOut += "<UDLR"
                     End If
-                    If p32 >= 800 Then sOut += "S0250" & sSuffix
-                    If p34 >= 800 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000") & sSuffix
+                    If nInner1 >= 800 Then sOut += "S0250" & sSuffix
+                    If nInner2 >= 800 Then sOut += "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nLen2 - 250, "0000") & sSuffix
                 Else
-                    p32 = p31 - p44 / 2
-                    p34 = p33 - p44 / 2
-                    If p32 > 350 Or p34 > 350 Or p44 > 190 Then
-                        sOut = "S" & Format(p31, "0000")
-                        If Left(s1, 1) = "U" Then sOut += "^UDLR" Else sOut += "vUDLR"
+                    nInner1 = nLen1 - nHeight / 2
+                    nInner2 = nLen2 - nHeight / 2
+                    If nInner1 > 350 Or nInner2 > 350 Or nHeight > 190 Then
+                        sOut = "S" & Format(nLen1, "0000")
+                        If Left(tube0, 1) = "U" Then sOut += "^UDLR" Else sOut += "vUDLR"
                     End If
-                    If p32 >= 700 Then sOut += "S0250" & sSuffix
-                    If p34 >= 700 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000") & sSuffix
+                    If nInner1 >= 700 Then sOut += "S0250" & sSuffix
+                    If nInner2 >= 700 Then sOut += "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nLen2 - 250, "0000") & sSuffix
                 End If
             Else
-                If s2 = "LP" Or s2 = "FP" Then
-                    p32 = p31 - p43 / 2
-                    p34 = p33 - p43 / 2
-                    If p46 <= -10 Then
-                        sOut = "S" & Format(p32 - 70, "0000") & sSuffix
-                        If p32 > 800 Then sOut += "S0250" & sSuffix
-                    ElseIf p45 >= 10 Then
-                        sOut = "S" & Format(p31, "0000") & s1 & "S" & Format(p43 / 2 + 70, "0000") & sSuffix
-                        If p34 > 800 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 300, "0000") & sSuffix
+                If sType = "LP" Or sType = "FP" Then
+                    nInner1 = nLen1 - nWidth / 2
+                    nInner2 = nLen2 - nWidth / 2
+                    If nSlope2 <= -10 Then
+                        sOut = "S" & Format(nInner1 - 70, "0000") & sSuffix
+                        If nInner1 > 800 Then sOut += "S0250" & sSuffix
+                    ElseIf nSlope1 >= 10 Then
+                        sOut = "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nWidth / 2 + 70, "0000") & sSuffix
+                        If nInner2 > 800 Then sOut += "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nLen2 - 300, "0000") & sSuffix
                     End If
-                    If p46 >= 10 Then
-                        sOut = "S" & Format(p31, "0000")
-                        If Left(s1, 1) = "R" Then sOut += "+udL " Else sOut += "+ud R"
-                        If p32 >= 800 Then sOut += "S0250" & sSuffix
-                    ElseIf p45 <= -10 Then
-                        sOut = "S" & Format(p31, "0000") & s1
-                        If Left(s1, 1) = "R" Then sOut += "+udL " Else sOut += "+ud R"
-                        If p34 >= 800 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000") & sSuffix
+                    If nSlope2 >= 10 Then
+                        sOut = "S" & Format(nLen1, "0000")
+                        If Left(tube0, 1) = "R" Then sOut += "+udL " Else sOut += "+ud R"
+                        If nInner1 >= 800 Then sOut += "S0250" & sSuffix
+                    ElseIf nSlope1 <= -10 Then
+                        sOut = "S" & Format(nLen1, "0000") & tube0
+                        If Left(tube0, 1) = "R" Then sOut += "+udL " Else sOut += "+ud R"
+                        If nInner2 >= 800 Then sOut += "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nLen2 - 250, "0000") & sSuffix
                     End If
                 Else
-                    p32 = p31 - p44 / 2
-                    p34 = p33 - p44 / 2
-                    If p46 <= -10 Then
-                        If p32 < 800 Then
-                            sOut = "S" & Format(p32 - 30, "0000") & sSuffix
-                        Else : sOut = "S0250" & sSuffix & "S" & Format(p32 - 70, "0000") & sSuffix
+                    nInner1 = nLen1 - nHeight / 2
+                    nInner2 = nLen2 - nHeight / 2
+                    If nSlope2 <= -10 Then
+                        If nInner1 < 800 Then
+                            sOut = "S" & Format(nInner1 - 30, "0000") & sSuffix
+                        Else : sOut = "S0250" & sSuffix & "S" & Format(nInner1 - 70, "0000") & sSuffix
                         End If
-                    ElseIf p45 >= 10 Then
-                        If p34 < 800 Then
-                            sOut = "S" & Format(p31, "0000") & s1 & "S" & Format(p44 / 2 + 30, "0000") & sSuffix
-                        Else : sOut = "S" & Format(p31, "0000") & s1 & "S" & Format(p44 / 2 + 70, "0000") & sSuffix & "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000")
+                    ElseIf nSlope1 >= 10 Then
+                        If nInner2 < 800 Then
+                            sOut = "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nHeight / 2 + 30, "0000") & sSuffix
+                        Else : sOut = "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nHeight / 2 + 70, "0000") & sSuffix & "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nLen2 - 250, "0000")
                         End If
                     End If
-                    If p46 >= 10 Then
-                        sOut = "S" & Format(p31, "0000")
-                        If Left(s1, 1) = "U" Then sOut += "+ Dlr" Else sOut += "+U lr"
-                        If p32 >= 700 Then sOut += "S0250" & sSuffix
-                    ElseIf p45 <= -10 Then
-                        sOut = "S" & Format(p31, "0000") & s1
-                        If Left(s1, 1) = "U" Then sOut += "+ Dlr" Else sOut += "+U lr"
-                        If p34 >= 700 Then sOut += "S" & Format(p31, "0000") & s1 & "S" & Format(p33 - 250, "0000") & sSuffix
+                    If nSlope2 >= 10 Then
+                        sOut = "S" & Format(nLen1, "0000")
+                        If Left(tube0, 1) = "U" Then sOut += "+ Dlr" Else sOut += "+U lr"
+                        If nInner1 >= 700 Then sOut += "S0250" & sSuffix
+                    ElseIf nSlope1 <= -10 Then
+                        sOut = "S" & Format(nLen1, "0000") & tube0
+                        If Left(tube0, 1) = "U" Then sOut += "+ Dlr" Else sOut += "+U lr"
+                        If nInner2 >= 700 Then sOut += "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nLen2 - 250, "0000") & sSuffix
                     End If
                 End If
             End If
         End If
-        If (s2 = "TC" Or s2 = "TD") And p31 > 0 And p33 > 0 And p42 > 0 Then
-            sTube = Left(s1, 1)
-            sOut = "S" & Format(p31, "0000")
-            If Math.Abs(p45) < 10 And Math.Abs(p46) < 10 Then
+        If (sType = "TC" Or sType = "TD") And nLen1 > 0 And nLen2 > 0 And p42 > 0 Then
+            sTube = Left(tube0, 1)
+            sOut = "S" & Format(nLen1, "0000")
+            If Math.Abs(nSlope1) < 10 And Math.Abs(nSlope2) < 10 Then
                 If sTube = "L" Then sOut += "+ D!R"
                 If sTube = "R" Then sOut += "+ DL "
                 If sTube = "U" Then sOut += "^ DLR"
                 If sTube = "D" Then sOut += "vU LR"
             Else
-                If p46 <= -10 Then
-                    If s2 = "TD" Then
-                        sOut = "S" & Format(p31 - p44 / 2 - 30, "0000") & sSuffix
+                If nSlope2 <= -10 Then
+                    If sType = "TD" Then
+                        sOut = "S" & Format(nLen1 - nHeight / 2 - 30, "0000") & sSuffix
                     Else
-                        sOut = "S" & Format(p31 + p44 / 2 + 70, "0000") & sSuffix
+                        sOut = "S" & Format(nLen1 + nHeight / 2 + 70, "0000") & sSuffix
                     End If
-                ElseIf p46 >= 10 Then
+                ElseIf nSlope2 >= 10 Then
                     If sTube = "U" Then sOut += "+ Dlr"
                     If sTube = "D" Then sOut += "+U lr"
                     If sTube = "R" Then sOut += "+udL "
@@ -1383,31 +1383,31 @@ Module Cat_KR
                 End If
             End If
         End If
-        If (s2 = "ZP" Or s2 = "ZC") And p31 > 0 And p33 > 0 And p42 > 0 Then
-            If s2 = "ZP" Then p34 = p33 - p43 Else p34 = p33 - p44
-            sOut = "S" & Format(p31, "0000")
-            If Math.Abs(p46) >= 10 Or p45 <= -10 Or pe0 >= 10 Then
-                If p46 <= -10 Or (Math.Abs(p46) < 10 And pe0 >= 10) Then
-                    sOut = sOut & s1 & "S" & Format(p33, "0000")
+        If (sType = "ZP" Or sType = "ZC") And nLen1 > 0 And nLen2 > 0 And p42 > 0 Then
+            If sType = "ZP" Then nInner2 = nLen2 - nWidth Else nInner2 = nLen2 - nHeight
+            sOut = "S" & Format(nLen1, "0000")
+            If Math.Abs(nSlope2) >= 10 Or nSlope1 <= -10 Or pe0 >= 10 Then
+                If nSlope2 <= -10 Or (Math.Abs(nSlope2) < 10 And pe0 >= 10) Then
+                    sOut = sOut & tube0 & "S" & Format(nLen2, "0000")
                     sTube = tube1
                 Else
-                    sTube = s1
+                    sTube = tube0
                 End If
-                If p46 <= -10 Then
+                If nSlope2 <= -10 Then
                     sOut = sOut & tube1
-                ElseIf Math.Abs(p46) < 10 And p45 <= -10 Then
-                    sOut = sOut & s1
+                ElseIf Math.Abs(nSlope2) < 10 And nSlope1 <= -10 Then
+                    sOut = sOut & tube0
                 End If
                 sTube = Left(sTube, 1)
                 If sTube = "U" Then sOut += "+ Dlr"
                 If sTube = "D" Then sOut += "+U lr"
                 If sTube = "R" Then sOut += "+udL "
                 If sTube = "L" Then sOut += "+ud R"
-                If Math.Abs(p46) < 10 And p34 < 0 Then sOut = Nothing
+                If Math.Abs(nSlope2) < 10 And nInner2 < 0 Then sOut = Nothing
             Else
-                sOut = sOut & s1 & "S" & Format(p33 / 2, "0000")
-                If p34 < 100 Then
-                    sTube = Left(s1, 1)
+                sOut = sOut & tube0 & "S" & Format(nLen2 / 2, "0000")
+                If nInner2 < 100 Then
+                    sTube = Left(tube0, 1)
                     If sTube = "U" Then sOut += "^RDUL"
                     If sTube = "D" Then sOut += "vRDUL"
                     If sTube = "R" Then sOut += ">RDUL"
@@ -1417,48 +1417,48 @@ Module Cat_KR
                 End If
             End If
         End If
-        If s2 = "CP" And p31 > 0 And p33 > 0 And p42 > 0 Then
-            p34 = p33 - p43 / 2 - p44 / 2
-            sTube = Left(s1, 1)
+        If sType = "CP" And nLen1 > 0 And nLen2 > 0 And p42 > 0 Then
+            nInner2 = nLen2 - nWidth / 2 - nHeight / 2
+            sTube = Left(tube0, 1)
             If sTube = "R" Or sTube = "L" Then
-                p32 = p31 - p43 / 2
-                p35 = p42 - p44 / 2
+                nInner1 = nLen1 - nWidth / 2
+                nInner3 = p42 - nHeight / 2
             Else
-                p32 = p31 - p44 / 2
-                p35 = p42 - p43 / 2
+                nInner1 = nLen1 - nHeight / 2
+                nInner3 = p42 - nWidth / 2
             End If
-            sOut = "S" & Format(p31, "0000")
-            If Math.Abs(p46) >= 10 Then
-                If p46 <= -10 Then
-                    sOut = sOut & s1 & "S" & Format(p33, "0000") & tube1
+            sOut = "S" & Format(nLen1, "0000")
+            If Math.Abs(nSlope2) >= 10 Then
+                If nSlope2 <= -10 Then
+                    sOut = sOut & tube0 & "S" & Format(nLen2, "0000") & tube1
                     sTube = Left(tube1, 1)
                 End If
                 If sTube = "U" Then sOut += "+ Dlr"
                 If sTube = "D" Then sOut += "+U lr"
                 If sTube = "R" Then sOut += "+udL "
                 If sTube = "L" Then sOut += "+ud R"
-                If p32 > 600 And (p35 <= 600 Or p46 <= -10) Then
+                If nInner1 > 600 And (nInner3 <= 600 Or nSlope2 <= -10) Then
                     sOut = sOut & "S0250" & sSuffix
-                ElseIf p35 > 600 Then
-                    sOut = sOut & "S" & Format(p31, "0000") & s1 & "S" & Format(p33, "0000") & tube1 & "S" & Format(p42 - 250, "0000") & sSuffix
+                ElseIf nInner3 > 600 Then
+                    sOut = sOut & "S" & Format(nLen1, "0000") & tube0 & "S" & Format(nLen2, "0000") & tube1 & "S" & Format(p42 - 250, "0000") & sSuffix
                 End If
-            ElseIf pe0 >= 10 Or (pe0 > -10 And p45 <= -10) Then
+            ElseIf pe0 >= 10 Or (pe0 > -10 And nSlope1 <= -10) Then
                 If pe0 >= 10 Then
-                    sOut = sOut & s1 & "S" & Format(p33, "0000")
+                    sOut = sOut & tube0 & "S" & Format(nLen2, "0000")
                     sTube = Left(tube1, 1)
                 Else
-                    sOut = sOut & s1
+                    sOut = sOut & tube0
                 End If
                 If sTube = "U" Then sOut += "+ Dlr"
                 If sTube = "D" Then sOut += "+U lr"
                 If sTube = "R" Then sOut += "+udL "
                 If sTube = "L" Then sOut += "+ud R"
-                If p34 > 400 Then
-                    sOut = sOut & "S" & Format(p31, "0000")
+                If nInner2 > 400 Then
+                    sOut = sOut & "S" & Format(nLen1, "0000")
                     If pe0 < 10 Then
-                        sOut = sOut & s1 & "S" & Format(p33, "0000")
+                        sOut = sOut & tube0 & "S" & Format(nLen2, "0000")
                         sTube = tube1
-                    Else : sTube = s1
+                    Else : sTube = tube0
                     End If
                     sTube = Left(sTube, 1)
                     If sTube = "U" Then sOut += "^UDLR"
@@ -1466,10 +1466,10 @@ Module Cat_KR
                     If sTube = "R" Then sOut += ">UDLR"
                     If sTube = "L" Then sOut += "<UDLR"
                 End If
-            ElseIf pe0 <= -10 Or (pe0 < 10 And p45 >= 10) Then
-                If p34 <= 50 Or p34 > 400 Then
+            ElseIf pe0 <= -10 Or (pe0 < 10 And nSlope1 >= 10) Then
+                If nInner2 <= 50 Or nInner2 > 400 Then
                     If pe0 > -10 Then
-                        sOut = sOut & s1 & "S" & Format(p33, "0000")
+                        sOut = sOut & tube0 & "S" & Format(nLen2, "0000")
                         sTube = Left(tube1, 1)
                     End If
                     If sTube = "U" Then sOut += "^UDLR"
@@ -1479,18 +1479,18 @@ Module Cat_KR
                 Else
                     sOut = Nothing
                 End If
-                If p34 > 50 Then
-                    sOut = sOut & "S" & Format(p31, "0000") & s1
+                If nInner2 > 50 Then
+                    sOut = sOut & "S" & Format(nLen1, "0000") & tube0
                     If pe0 <= -10 Then
-                        p34 = p34 + (p31 - p32 - 25)
+                        nInner2 = nInner2 + (nLen1 - nInner1 - 25)
                     Else
-                        p34 = (p31 - p32) + 25
+                        nInner2 = (nLen1 - nInner1) + 25
                     End If
-                    sOut = sOut & "S" & Format(p34, "0000") & sSuffix
+                    sOut = sOut & "S" & Format(nInner2, "0000") & sSuffix
                 End If
             End If
         End If
-        If s2 = "ER" And p31 > 0 Then
+        If sType = "ER" And nLen1 > 0 Then
             ' Position 11 holds the type digit written by KR__FinishRef_. Digits 6 to 8 add three
             ' 90-degree turns.
             p42 = Val(Mid(KVar(0), 11, 1))
@@ -1499,17 +1499,17 @@ Module Cat_KR
             Else
                 sTube = ""
             End If
-            If Math.Abs(p45) >= 10 Then
+            If Math.Abs(nSlope1) >= 10 Then
                 sTube += "U0090"
             End If
             sOut = sTube & "Blwh W0000" & "+  L " & sTube & "Brwh W0000" & "+   R"
         End If
-        If s2 = "EL" And p31 > 0 Then
-            If p31 >= 300 Then
+        If sType = "EL" And nLen1 > 0 Then
+            If nLen1 >= 300 Then
                 sOut = "S0250" & sSuffix
             End If
             sOut += "R0090"
-            If Math.Abs(p45) >= 10 Then
+            If Math.Abs(nSlope1) >= 10 Then
                 sOut += "U0090"
             End If
             sOut += "Blwh W0000" & "+  L "
