@@ -637,19 +637,19 @@ Module Cat_KS
    Public Sub KS__FinishRef_()
       Dim RefName1 As String = KVar
       Dim ValueA As String
-      Dim T4 As Object
-      Dim X2 As Object = KVar2
+      Dim ParamVal As Object
+      Dim Params As Object = KVar2
       KVar = ""
-      Dim Ve2 As Object
-      Dim Width As Short
+      Dim ParamVal2 As Object
+      Dim Length As Short
       Dim Profile As Short = CurrentRun(2)
       Dim Pole As Short = CurrentRun(3)
       Dim pDs, Wr As Short
-      Dim T3, Norm, Newstep0 As Boolean
-      Dim ValueB As Short
+      Dim MorePlugs, Norm, Newstep0 As Boolean
+      Dim FbLeg As Short
 
-      If GetProp(CurrentRun(0), "KS_STEP", T4) Then
-         Newstep0 = (T4 = 0)
+      If GetProp(CurrentRun(0), "KS_STEP", ParamVal) Then
+         Newstep0 = (ParamVal = 0)
       End If
 
       ' Norm is False only for the KSC range with a template whose third character is not "A". It
@@ -667,61 +667,61 @@ Module Cat_KS
       End If
 
       'Finished Element
-      If Right(RefName1, 2) = "ll" And FindParam(&HC8S, X2, T4, Ve2) Then
-         Width = CShort(T4)
+      If Right(RefName1, 2) = "ll" And FindParam(&HC8S, Params, ParamVal, ParamVal2) Then
+         Length = CShort(ParamVal)
 
          ' pDs points to the character before "ll". For "KSC??ED4ll" it is 8, so Mid(pDs - 2, 2)
          ' reads "ED".
          pDs = Len(RefName1) - 2
-         If FindParam(&HD0S, X2, T4, Ve2) Then
+         If FindParam(&HD0S, Params, ParamVal, ParamVal2) Then
             ValueA = "A"
          Else
             ' Only the first two digits of the length are kept: 3000 gives "30" and 800 gives
             ' "80".
-            ValueA = Left(Format(Width, "00"), 2)
+            ValueA = Left(Format(Length, "00"), 2)
 
             If Mid(RefName1, pDs - 2, 2) = "ED" Then
-               If Width = 3000 Or Width = 5000 Then
+               If Length = 3000 Or Length = 5000 Then
                   If Not Pole = 3 Then
-                     T3 = (X2(0) And &H1E0S) = &H80S
+                     MorePlugs = (Params(0) And &H1E0S) = &H80S
                   Else
-                     T3 = Profile <= 400
+                     MorePlugs = Profile <= 400
                   End If
                Else
-                  T3 = False
+                  MorePlugs = False
                End If
 
-               ' For example, 3000 with T3 set and a profile up to 400 gives "3012", so
+               ' For example, 3000 with MorePlugs set and a profile up to 400 gives "3012", so
                ' "KSC??ED4ll" ends as "KSC??ED43012".
-               If T3 Then
-                  If Width = 5000 Then
+               If MorePlugs Then
+                  If Length = 5000 Then
                      If Profile <= 400 Then ValueA = ValueA & "20" Else ValueA = ValueA & "18"
                   End If
-                  If Width = 3000 Then
+                  If Length = 3000 Then
                      If Profile <= 400 Then ValueA = ValueA & "12" Else ValueA = ValueA & "10"
                   End If
                Else
-                  If Width = 5000 Then ValueA = ValueA & "10"
-                  If Width = 3000 Then ValueA = ValueA & "6"
-                  If Width = 2000 Then
+                  If Length = 5000 Then ValueA = ValueA & "10"
+                  If Length = 3000 Then ValueA = ValueA & "6"
+                  If Length = 2000 Then
                      If Profile <= 400 Then ValueA = ValueA & "8" Else ValueA = ValueA & "6"
                      ' Writing "!" at position 5 makes the rating step below use class 3 instead
                      ' of the profile.
                      RefName1 = Left(RefName1, 4) & "!ED4" & Mid(RefName1, 9)
                   End If
-                  If Width = 1500 Then
+                  If Length = 1500 Then
                      If Profile <= 400 Then ValueA = ValueA & "6" Else ValueA = ValueA & "4"
                      RefName1 = Left(RefName1, 4) & "!ED4" & Mid(RefName1, 9)
                   End If
                   ' 800 replaces the whole suffix, so the reference reads "ED4081". The "ED408"
                   ' test further down relies on this.
-                  If Width = 800 Then ValueA = "081"
+                  If Length = 800 Then ValueA = "081"
                End If
             End If
 
             If Mid(RefName1, pDs - 2, 2) = "EV" Then
-               If Width = 2500 Then ValueA = ValueA & "4"
-               If Width = 2000 Or Width = 1500 Then ValueA = ValueA & "3"
+               If Length = 2500 Then ValueA = ValueA & "4"
+               If Length = 2000 Or Length = 1500 Then ValueA = ValueA & "3"
             End If
          End If
 
@@ -731,7 +731,7 @@ Module Cat_KS
 
       'Tap-Off
       If (RefName1.IndexOf("ET4A") > 0) And Not Newstep0 Then
-         If (X2(0) And &H1FS) = &H4S Then ValueA = "CM4A" Else ValueA = "ET43A"
+         If (Params(0) And &H1FS) = &H4S Then ValueA = "CM4A" Else ValueA = "ET43A"
          RefName1 = RefName1.Replace("ET4A", ValueA)
          RefName1 = RefName1.Replace("KS??t", "KS??!")
       End If
@@ -746,13 +746,13 @@ Module Cat_KS
          If ValueA = "v" Then pDs = 1
          If ValueA = "t" Then pDs = 2
          If ValueA = "!" Then pDs = 3
-         ' Width is set only by the "ll" branch above; otherwise it is 0 and this test fails.
-         If Mid(RefName1, 6, 3) = "ED3" And (Profile < 250) And (Width = 3000 Or Width = 5000) Then
+         ' Length is set only by the "ll" branch above; otherwise it is 0 and this test fails.
+         If Mid(RefName1, 6, 3) = "ED3" And (Profile < 250) And (Length = 3000 Or Length = 5000) Then
             pDs = 3
          End If
 
-         If FindParam(&HD0S, X2, T4, Ve2) Then
-            If Ve2 = 1 Then pDs = 1
+         If FindParam(&HD0S, Params, ParamVal, ParamVal2) Then
+            If ParamVal2 = 1 Then pDs = 1
             If Norm And ValueA = "t" Then pDs = 3
             If (Not Norm) And ((Mid(RefName1, 6, 2) = "ET") Or (Mid(RefName1, 6, 2) = "CM")) Then pDs = 4
          End If
@@ -774,69 +774,69 @@ Module Cat_KS
       ' parameter &HD4 is updated with 1 instead.
       If Right(RefName1, 4) = "_inv" Then
          RefName1 = Left(RefName1, Len(RefName1) - 4)
-         Call UpdateParam(&HD4S, X2, 1, 0)
+         Call UpdateParam(&HD4S, Params, 1, 0)
       End If
 
       If Right(RefName1, 1) = "a" Then
          ' pDs is the family field of the element code; &H2A00 is the family of the 1111
          ' direction-change rows.
-         pDs = X2(0) And &H7E00S
+         pDs = Params(0) And &H7E00S
          RefName1 = Left(RefName1, Len(RefName1) - 1)
 
          'Ratings
-         If (Not Newstep0) And FindParam(&HD0S, X2, T4, Ve2) Then
+         If (Not Newstep0) And FindParam(&HD0S, Params, ParamVal, ParamVal2) Then
             ' Wr is 250 up to profile 400 and 300 above. The digit stays "3" unless parameter &HC8
             ' or &HC9 (or &HC8 together with &HCA) equals Wr.
             If Profile <= 400 Then Wr = 250 Else Wr = 300
             ValueA = "3"
 
             If pDs = &H2A00S Then
-               If Norm And Not FindParam(6S, X2, T4, Ve2) Then
-                  If FindParam(&HC8S, X2, T4, Ve2) And (T4 = Wr) Then ValueA = "1"
-                  If FindParam(&HC9S, X2, T4, Ve2) And (T4 = Wr) Then ValueA = "2"
+               If Norm And Not FindParam(6S, Params, ParamVal, ParamVal2) Then
+                  If FindParam(&HC8S, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "1"
+                  If FindParam(&HC9S, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "2"
 
-                  T4 = X2(0) And &H1E0S
+                  ParamVal = Params(0) And &H1E0S
                   ' Kind &H40, or kind &H20 left at "3", gives DLR. Kind &H20 with a match gives
                   ' DLL and updates parameter &HD4 with Nothing.
-                  If (T4 = &H40S) Or ((T4 = &H20S) And (ValueA = "3")) Then
+                  If (ParamVal = &H40S) Or ((ParamVal = &H20S) And (ValueA = "3")) Then
                      RefName1 = RefName1.Replace("DLC", "DLR")
                   Else
-                     If T4 = &H20S Then
+                     If ParamVal = &H20S Then
                         RefName1 = RefName1.Replace("DLC", "DLL")
-                        Call UpdateParam(&HD4S, X2, Nothing, 0)
+                        Call UpdateParam(&HD4S, Params, Nothing, 0)
                      End If
                   End If
                End If
             Else
-               If FindParam(&HC8S, X2, T4, Ve2) And (T4 = Wr) _
-               Then If FindParam(&HCAS, X2, T4, Ve2) And (T4 = Wr) Then ValueA = "1"
+               If FindParam(&HC8S, Params, ParamVal, ParamVal2) And (ParamVal = Wr) _
+               Then If FindParam(&HCAS, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "1"
             End If
 
             RefName1 = RefName1 & ValueA
          End If
 
          'Ekscentar
-         ValueB = 0
-         If FindParam(&H80S, X2, T4, Ve2) Then
-            ValueB = 1
+         FbLeg = 0
+         If FindParam(&H80S, Params, ParamVal, ParamVal2) Then
+            FbLeg = 1
          Else
-            If FindParam(&H100S, X2, T4, Ve2) Then
-               ValueB = 2
+            If FindParam(&H100S, Params, ParamVal, ParamVal2) Then
+               FbLeg = 2
             Else
-               If FindParam(&H200S, X2, T4, Ve2) Then
-                  ValueB = 3
+               If FindParam(&H200S, Params, ParamVal, ParamVal2) Then
+                  FbLeg = 3
                End If
             End If
          End If
 
          ' The suffix is F or CF, else B, else A, else 0 or 01; the first parameter found wins.
-         If ValueB > 0 Then
+         If FbLeg > 0 Then
             If Newstep0 Then RefName1 = RefName1 & "CF" Else RefName1 = RefName1 & "F"
          Else
-            If FindParam(6S, X2, T4, Ve2) Then
+            If FindParam(6S, Params, ParamVal, ParamVal2) Then
                RefName1 = RefName1 & "B"
             Else
-               If FindParam(&HD0S, X2, T4, Ve2) Then
+               If FindParam(&HD0S, Params, ParamVal, ParamVal2) Then
                   RefName1 = RefName1 & "A"
                Else
                   If Newstep0 Or (Not (pDs = &H2A00S)) Then
@@ -850,8 +850,8 @@ Module Cat_KS
       End If
 
       'M-Observation
-      If (Not Newstep0) And Norm And FindParam(&H4000S, X2, T4, Ve2) Then
-         pDs = X2(0) And &H7E00S
+      If (Not Newstep0) And Norm And FindParam(&H4000S, Params, ParamVal, ParamVal2) Then
+         pDs = Params(0) And &H7E00S
          If pDs = &H2A00S And RefName1.IndexOf("DL") > 0 Then
             ValueA = Right(RefName1, 3)
             If ValueA = "41A" Or ValueA = "42A" Or ValueA = "43A" Or _
@@ -876,10 +876,10 @@ Module Cat_KS
       If RefName1 = "KSC250DLC4A" Or RefName1 = "KSC250DLE4A" Or RefName1 = "KSC250DLF4A" Then _
          RefName1 = RefName1.Replace("KSC250", "KSC400")
 
-      ' Both outputs are written back together, since X2 may have been changed by UpdateParam
+      ' Both outputs are written back together, since Params may have been changed by UpdateParam
       ' above.
       KVar = RefName1
-      KVar2 = X2
+      KVar2 = Params
 
    End Sub 'KS__FinishRef_
 
