@@ -890,7 +890,7 @@ Module Cat_KS
       Dim ValueA As String
       Dim StepVal As Object
       Dim X2 As Object
-      Dim pDs, T4, Full, Width As Short
+      Dim pDs, i, Full, Offset As Short
       Dim Newstep0 As Boolean
 
       If GetProp(CurrentRun(0), "KS_STEP", StepVal) Then
@@ -917,21 +917,21 @@ Module Cat_KS
             RefName1 = RefName1.Replace("7=a", "Xa=").Replace("7=b", "Xb=").Replace("7=c", "Xc=")
             RefName1 = RefName1.Replace("7=", "Xa=")
 
-            For T4 = 0 To 2
-               ValueA = Chr(65 + T4) & "="
+            For i = 0 To 2
+               ValueA = Chr(65 + i) & "="
                pDs = InStr(RefName1, ValueA)
                If pDs > 0 Then
                   ' Val reads the digits after "A=" and stops at the first character that is not
                   ' part of a number.
                   Full = CShort(Val(Mid(RefName1, pDs + 2)))
-                  ValueA = "X" & Chr(97 + T4) & "="
+                  ValueA = "X" & Chr(97 + i) & "="
                   pDs = InStr(RefName1, ValueA)
                   If pDs > 0 Then
-                     Width = CShort(Val(Mid(RefName1, pDs + 3)))
-                     ValueA = CStr(Width)
+                     Offset = CShort(Val(Mid(RefName1, pDs + 3)))
+                     ValueA = CStr(Offset)
                      pDs = pDs + 2 + ValueA.Length
-                     ValueA = CStr(Full - Width)
-                     RefName1 = Left(RefName1, pDs) & ",Y" & Chr(97 + T4) & "=" & ValueA & Mid(RefName1, pDs + 1)
+                     ValueA = CStr(Full - Offset)
+                     RefName1 = Left(RefName1, pDs) & ",Y" & Chr(97 + i) & "=" & ValueA & Mid(RefName1, pDs + 1)
                   End If
                End If
             Next
