@@ -1028,11 +1028,11 @@ Module Cat_KS
       Dim L As Short
       Dim Wv As Short
       Dim Retract As Short
-      Dim Wid As Short
-      Dim Ve2 As Object
-      Dim T4 As Object
-      Dim X2 As Object
-      Dim W As Short
+      Dim Length As Short
+      Dim ParamVal2 As Object
+      Dim Plugs As Object
+      Dim Params As Object
+      Dim ElemCode As Short
       Dim D As Short
       Dim Pls As Short
       Dim Cpr As AcadBlockReference
@@ -1043,27 +1043,27 @@ Module Cat_KS
       Dim Conc1 As Boolean
 
       CalcBars = CurrentRun(2) <= 400
-      X2 = KVar
-      W = X2(0)
-      Conc1 = (W And &H1E0S) = &H80S
+      Params = KVar
+      ElemCode = Params(0)
+      Conc1 = (ElemCode And &H1E0S) = &H80S
       Dim hm As Boolean
       hm = True
       KS_Begin3D(Retract, Wv, hm)
 
-      FindParam(&HC8S, X2, T4, Ve2)
-      Wid = T4
+      FindParam(&HC8S, Params, Plugs, ParamVal2)
+      Length = Plugs
       ' For example, a 3000 length with Retract 100 draws a 2800 profile.
-      L = Wid - Retract - Retract
+      L = Length - Retract - Retract
       hm = False
       InsertProfile((L), hm, "")
 
       UCS("TRANSX", Retract, Nothing, Nothing)
-      ' T4 is cleared so that a family or length without a plug list draws no plugs.
-      T4 = Nothing
+      ' Plugs is cleared so that a family or length without a plug list draws no plugs.
+      Plugs = Nothing
 
-      Select Case W And &H7E00S
+      Select Case ElemCode And &H7E00S
          Case &H1800S
-            Select Case Wid
+            Select Case Length
                Case 3000, 5000
                   If (CurrentRun(3) = 3S) And (CurrentRun(1) <> "KSC") Then Conc1 = CalcBars
 
@@ -1071,59 +1071,59 @@ Module Cat_KS
                      If CalcBars Then
                         ' Pairs of offsets: the first value of each pair places a plug on one side
                         ' and the second on the other side. A 0 means no plug on that side.
-                        T4 = New Object() {365, 135, 865, 635, 1365, 1135, 1865, 1635, 2365, 2135, _
+                        Plugs = New Object() {365, 135, 865, 635, 1365, 1135, 1865, 1635, 2365, 2135, _
                         2865, 2635, 3365, 3135, 3865, 3635, 4365, 4135, 4865, 4635}
 
                         ' Keeps the first 12 values (six pairs), all below 3000.
-                        If Wid = 3000 Then ReDim Preserve T4(11)
+                        If Length = 3000 Then ReDim Preserve Plugs(11)
                      Else
-                        If Wid = 5000 Then
-                           T4 = New Object() {500, 250, 1000, 750, 1500, 1250, 2000, 1750, 2750, _
+                        If Length = 5000 Then
+                           Plugs = New Object() {500, 250, 1000, 750, 1500, 1250, 2000, 1750, 2750, _
                            2250, 3250, 3000, 3750, 3500, 4250, 4000, 4750, 4500}
                         Else
-                           T4 = New Object() {500, 250, 1000, 750, 1750, 1250, 2250, 2000, 2750, 2500}
+                           Plugs = New Object() {500, 250, 1000, 750, 1750, 1250, 2250, 2000, 2750, 2500}
                         End If
                      End If
                   Else
                      If CalcBars Then
-                        T4 = New Object() {865, 135, 1865, 1135, 2865, 2135, 3865, 3135, 4865, 4135}
+                        Plugs = New Object() {865, 135, 1865, 1135, 2865, 2135, 3865, 3135, 4865, 4135}
                      Else
-                        T4 = New Object() {750, 250, 1750, 1250, 2750, 2250, 3750, 3250, 4750, 4250}
+                        Plugs = New Object() {750, 250, 1750, 1250, 2750, 2250, 3750, 3250, 4750, 4250}
                      End If
 
                      ' Keeps three pairs, the largest offset being 2865.
-                     If Wid = 3000 Then ReDim Preserve T4(5)
+                     If Length = 3000 Then ReDim Preserve Plugs(5)
                   End If
                Case 1500, 2000
                   If CalcBars Then
-                     T4 = New Object() {365, 135, 865, 635, 1365, 1135, 1865, 1635}
+                     Plugs = New Object() {365, 135, 865, 635, 1365, 1135, 1865, 1635}
                   Else
-                     T4 = New Object() {500, 250, 1250, 750, 1750, 1500}
+                     Plugs = New Object() {500, 250, 1250, 750, 1750, 1500}
                   End If
 
                   ' Drops the last pair, leaving only offsets under 1500.
-                  If Wid = 1500 Then ReDim Preserve T4(UBound(T4) - 2)
+                  If Length = 1500 Then ReDim Preserve Plugs(UBound(Plugs) - 2)
             End Select
          Case &H1A00S
-            Pls = W And &H1FS
+            Pls = ElemCode And &H1FS
             Select Case Pls
                Case 8
                   If CalcBars Then
-                     T4 = New Object() {0, 135, 0, 635, 0, 1135, 0, 1635}
+                     Plugs = New Object() {0, 135, 0, 635, 0, 1135, 0, 1635}
 
                      ' Profile 400 moves the first plug on the second side from 135 to 150.
-                     If CurrentRun(2) = 400 Then T4(1) = 150
+                     If CurrentRun(2) = 400 Then Plugs(1) = 150
                   Else
-                     T4 = New Object() {0, 250, 0, 750, 0, 1250, 0, 1750}
+                     Plugs = New Object() {0, 250, 0, 750, 0, 1250, 0, 1750}
                   End If
 
                   ' Keeps three pairs for the shorter lengths.
-                  If (Wid = 2000) Or (Wid = 1500) Then ReDim Preserve T4(5)
+                  If (Length = 2000) Or (Length = 1500) Then ReDim Preserve Plugs(5)
                Case 3
-                  T4 = New Object() {0, 250}
+                  Plugs = New Object() {0, 250}
 
                Case 9
-                  T4 = New Object() {0, 250, 0, 750, 0, 1250}
+                  Plugs = New Object() {0, 250, 0, 750, 0, 1250}
                   ' Case 9 also sets D, so a KS_fb block goes at 2250 unless parameter &H80
                   ' replaces D below.
                   D = 2250
@@ -1131,16 +1131,16 @@ Module Cat_KS
          Case Else
       End Select
 
-      If T4 IsNot Nothing Then
+      If Plugs IsNot Nothing Then
          Plug3D = "KS_plug"
          If CalcBars Then Plug3D = Plug3D & "250" Else Plug3D = Plug3D & "800"
 
-         For K As Short = 0 To UBound(T4) Step 2
+         For K As Short = 0 To UBound(Plugs) Step 2
             'Plug 1
-            If T4(K) > 0 Then
+            If Plugs(K) > 0 Then
                ' X is negated, so each offset is measured back from the origin reached after the
                ' profile and the retract shift.
-               pol(0) = -T4(K)
+               pol(0) = -Plugs(K)
                pol(1) = -Wv / 2
                pol(2) = 0
                Insert(Plug3D, pol, 1, -90)
@@ -1150,8 +1150,8 @@ Module Cat_KS
                Insert("plugsnap", pol, 30, -90)
             End If
             'Plug 2
-            If T4(K + 1) > 0 Then
-               pol(0) = -T4(K + 1)
+            If Plugs(K + 1) > 0 Then
+               pol(0) = -Plugs(K + 1)
                pol(1) = Wv / 2
                pol(2) = 0
                Insert(Plug3D, pol, 1, 90)
@@ -1161,9 +1161,9 @@ Module Cat_KS
          Next K
       End If
 
-      ' T4 now holds the &H80 parameter, not the plug list. For example, 3000 - 1000 places the
+      ' Plugs now holds the &H80 parameter, not the plug list. For example, 3000 - 1000 places the
       ' block at 2000.
-      If FindParam(&H80S, X2, T4, Ve2) Then D = (Wid - T4)
+      If FindParam(&H80S, Params, Plugs, ParamVal2) Then D = (Length - Plugs)
       If D > 0 Then
          pol(0) = -D
          pol(1) = 0
@@ -1184,43 +1184,43 @@ Module Cat_KS
    ''' </summary>
    Public Sub KS__Elbow3D_()
 
-      Dim Planes As Short, D As Short
-      Dim nd As Object
+      Dim Planes As Short, Family As Short
+      Dim Params As Object
       Dim Retract As Short
       Dim Wid As Short
-      nd = KVar
-      D = nd(0) And &H7E00S
+      Params = KVar
+      Family = Params(0) And &H7E00S
       Dim hm As Boolean
       hm = True
       KS_Begin3D(Retract, Wid, hm)
 
-      Dim T7 As Object
+      Dim Path As Object
 
       'Plane 1
       UCS("PUSH", Nothing, Nothing, Nothing)
       Planes = 1S
-      T7 = GetPathFromParams(nd, Retract, Retract, Planes)
+      Path = GetPathFromParams(Params, Retract, Retract, Planes)
       hm = False
-      InsertProfile(T7, hm, "")
+      InsertProfile(Path, hm, "")
       UCS("TRANSX", Retract, Nothing, Nothing)
 
       KS_End3D()
-      If D = &H3400S Then
+      If Family = &H3400S Then
          UCS("POP+PUSH", Nothing, Nothing, Nothing)
          Planes = 3S
-         T7 = GetPathFromParams(nd, Retract, Retract, Planes)
+         Path = GetPathFromParams(Params, Retract, Retract, Planes)
          hm = False
-         InsertProfile(T7, hm, "")
+         InsertProfile(Path, hm, "")
          UCS("TRANSX", Retract, Nothing, Nothing)
          KS_End3D()
       End If
 
-      If (D = &H2C00S) Or (D = &H3400S) Then
+      If (Family = &H2C00S) Or (Family = &H3400S) Then
          UCS("POP+PUSH", Nothing, Nothing, Nothing)
          Planes = 2S
-         T7 = GetPathFromParams(nd, Retract, Retract, Planes)
+         Path = GetPathFromParams(Params, Retract, Retract, Planes)
          hm = False
-         InsertProfile(T7, hm, "")
+         InsertProfile(Path, hm, "")
          UCS("TRANSX", Retract, Nothing, Nothing)
          KS_End3D()
       End If
@@ -1232,32 +1232,32 @@ Module Cat_KS
 
    Public Sub KS__Alim3D_()
 
-      Dim X2 As Object
+      Dim Params As Object
       Dim Retract As Short
       Dim Wid As Short
-      Dim T4 As Object
-      Dim Ve3 As Object
+      Dim ParamVal As Object
+      Dim ParamVal2 As Object
       Dim BlockName As String
-      Dim Typ As Short
+      Dim Profile As Short
       Dim Kind As Short
-      Dim T2 As Short
-      Dim d2 As AcadBlockReference
-      Dim Al3 As Boolean
-      Dim K As Short
+      Dim Direction As Short
+      Dim BlockRef As AcadBlockReference
+      Dim UcsPushed As Boolean
+      Dim Family As Short
       Dim N As Short
       Dim Kop As Boolean
       Dim Bars1 As Short() = New Short(2) {}
       Dim Bars2 As Short() = New Short(2) {}
       Dim Gap As Short
       Dim Pos_x As Double() = New Double(2) {}
-      X2 = KVar
-      K = X2(0) And &H7E00S
-      Kind = X2(0) And &H1E0S
-      Typ = CurrentRun(2)
+      Params = KVar
+      Family = Params(0) And &H7E00S
+      Kind = Params(0) And &H1E0S
+      Profile = CurrentRun(2)
       ' Family &H1200 (the 1267 rows) is drawn like the cable family &H800.
-      If K = 4608 Then K = &H800S
+      If Family = 4608 Then Family = &H800S
       N = 0
-      Select Case K
+      Select Case Family
          Case &H200S
             'Alim
             BlockName = TxtRating(5S, True)
@@ -1301,41 +1301,41 @@ Module Cat_KS
             If Kop Then BlockName = BlockName & "SE"
          Case &HE00S
             'Closing devices
-            If Typ <= 400 Then BlockName = "KS_close250" Else BlockName = "KS_close800"
+            If Profile <= 400 Then BlockName = "KS_close250" Else BlockName = "KS_close800"
          Case Else
             Exit Sub
       End Select
 
-      Al3 = False
-      If FindParam(&HC8S, X2, T4, Ve3) Then
-         N = N + T4
+      UcsPushed = False
+      If FindParam(&HC8S, Params, ParamVal, ParamVal2) Then
+         N = N + ParamVal
       Else
          ' Without parameter &HC8 (200), N is 0 even for KS_alim250, and only a snap block is
          ' drawn.
          N = 0
       End If
       If Kop Then N = 1144S
-      T2 = X2(0) And &H1FS
+      Direction = Params(0) And &H1FS
       ' Low bits 1, 7 and 8 build the run backwards from -N and finish with the UCS turned 180
       ' degrees about Z.
-      If Not (T2 = 1) And Not (T2 = 7) And Not (T2 = 8) Then
+      If Not (Direction = 1) And Not (Direction = 7) And Not (Direction = 8) Then
          If N > 0 Then
             Dim J As Boolean
             J = True
             KS_Begin3D(Retract, Wid, J)
 
-            If K = &HA00S Then
+            If Family = &HA00S Then
 
                Pos_x(0) = N / 2 - Retract
                Pos_x(1) = 0
                Pos_x(2) = 0
-               d2 = Insert(BlockName, Pos_x, 1, 0)
+               BlockRef = Insert(BlockName, Pos_x, 1, 0)
                BlockName = ""
                ' The profile is forced to 800 only around this ExplodeStretch call and restored
                ' right after, so keep the two assignments together.
                CurrentRun(2) = 800
-               ExplodeStretch(d2, True, True, "0")
-               CurrentRun(2) = Typ
+               ExplodeStretch(BlockRef, True, True, "0")
+               CurrentRun(2) = Profile
                ' Gap is the value ExplodeStretch left in KVar.
                Gap = KVar
 
@@ -1357,7 +1357,7 @@ Module Cat_KS
          End If
       Else
          If N > 0 Then
-            If K = &H200S Then
+            If Family = &H200S Then
                If BlockName = "KS_alim250" Then UCS("TRANSX", -Bars1(0), Nothing, Nothing)
                UCS("TRANSX", N, Nothing, Nothing)
             End If
@@ -1365,9 +1365,9 @@ Module Cat_KS
             KS_Begin3D(Retract, Wid, False)
             UCS("POP", Nothing, Nothing, Nothing)
             UCS("PUSH+TRANSX", -N, Nothing, Nothing)
-            ' Al3 records that a UCS PUSH made in this branch is still open; it is popped at the
+            ' UcsPushed records that a UCS PUSH made in this branch is still open; it is popped at the
             ' end of the sub. Each path that sets it must push exactly once.
-            Al3 = True
+            UcsPushed = True
             N = N - Bars1(0)
             If N > Retract Then
                UCS("PUSH", Nothing, Nothing, Nothing)
@@ -1378,42 +1378,42 @@ Module Cat_KS
             End If
          Else
             UCS("PUSH", Nothing, Nothing, Nothing)
-            Al3 = True
+            UcsPushed = True
             Insert("devsnap2", PT000, 30, 0)
          End If
          UCS("ROTZ", Nothing, 180, 0)
       End If
       If Bars1(1) <> 0 Then
          UCS("PUSH+ROTX", Nothing, -90, Nothing)
-         MakeBars(X2, Bars1, Bars2, 2S)
+         MakeBars(Params, Bars1, Bars2, 2S)
          UCS("POP", Nothing, Nothing, Nothing)
       End If
       If BlockName <> "" Then
          ' This PUSH+ROTX is balanced by the POP with the same test after the insert, so both
          ' tests must stay identical.
-         If (K = &H800S) And ((T2 = 7) Or (T2 = 9)) _
+         If (Family = &H800S) And ((Direction = 7) Or (Direction = 9)) _
             Then UCS("PUSH+ROTX", Nothing, 180, Nothing)
 
-         d2 = Insert(BlockName, PT000, 1, 0)
+         BlockRef = Insert(BlockName, PT000, 1, 0)
          If Kind = &H1E0S Then
             UCS("PUSH+TRANSX", 203.0, Nothing, Nothing)
             UCS("ROTZ", Nothing, -90, Nothing)
             ' Profile 400 gets 190 here because the test is below 400. KS__FinishDev_ uses the
             ' same 203, 150 and 190 offsets for KS_abcb.
-            If Typ < 400 Then N = 150 Else N = 190
+            If Profile < 400 Then N = 150 Else N = 190
             UCS("TRANSX", N, Nothing, Nothing)
-            If (T2 = 7) Or (T2 = 9) Then UCS("ROTX", Nothing, 180, Nothing)
+            If (Direction = 7) Or (Direction = 9) Then UCS("ROTX", Nothing, 180, Nothing)
             Insert("KS_abcb", PT000, 1, 0)
             UCS("POP", Nothing, Nothing, Nothing)
          End If
-         If (K = &H800S) And ((T2 = 7) Or (T2 = 9)) _
+         If (Family = &H800S) And ((Direction = 7) Or (Direction = 9)) _
             Then UCS("POP", Nothing, Nothing, Nothing)
          ' Only closing devices are exploded; other blocks stay as references.
-         If K = &HE00S Then _
-            ExplodeStretch(d2, True, True, "0")
+         If Family = &HE00S Then _
+            ExplodeStretch(BlockRef, True, True, "0")
       End If
 
-      If Al3 Then UCS("POP", Nothing, Nothing, Nothing)
+      If UcsPushed Then UCS("POP", Nothing, Nothing, Nothing)
 
 
    End Sub
@@ -1434,22 +1434,22 @@ Module Cat_KS
    End Sub
 
    Public Sub KS__FinishDev_()
-      Dim X2 As Object = KVar
-      Dim W As Short = X2(0)
-      Dim Ve2, T4, Udev As Object
-      Dim Direction As Short = W And 31S
+      Dim Params As Object = KVar
+      Dim ElemCode As Short = Params(0)
+      Dim ParamVal2, ParamVal, Udev As Object
+      Dim Direction As Short = ElemCode And 31S
       ' Acts only on family and kind &H13C0 (5056, rows 5063 to 5066). 32736 is &H7FE0, the family
       ' and kind masks together.
-      If (W And 32736) = 5056 Then
+      If (ElemCode And 32736) = 5056 Then
          Udev = New Object() {22529S}
          Dim Shift As Short
          If FindUdev(22529S, Udev) = 0 Then
             If Direction = 7 Or Direction = 8 Then UCS("ROTZ", Nothing, 180, Nothing)
             ' 200S is the same parameter as &HC8 used elsewhere.
-            FindParam(200S, X2, T4, Ve2)
+            FindParam(200S, Params, ParamVal, ParamVal2)
             ' Same placement as KS_abcb in KS__Alim3D_: 203 past the &HC8 length, a quarter turn,
             ' then 150 below profile 400 or 190 otherwise.
-            Shift = T4 + 203.0
+            Shift = ParamVal + 203.0
             UCS("TRANSX", Shift, Nothing, Nothing)
             ' Turns +90 for low bits 7 and 9 and -90 otherwise.
             If Direction = 7 Or Direction = 9 Then Shift = 90 Else Shift = -90
