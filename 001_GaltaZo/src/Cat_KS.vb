@@ -136,15 +136,15 @@ Module Cat_KS
    Public Sub KSA_Straights_()
       Dim Ht As Short, Hv As Short, W As Short, Th As Short
 
-      Dim Width As Short
-      If VarType(KVar) = VariantType.Short Then Width = KVar
-      Dim Begin2D As Object
+      Dim Profile As Short
+      If VarType(KVar) = VariantType.Short Then Profile = KVar
+      Dim StepVal As Object
       Dim Newstep0 As Boolean
 
       ' Newstep0 is True only when the run has a KS_STEP property equal to 0; a missing property
       ' gives the older dimensions.
-      If GetProp(CurrentRun(0), "KS_STEP", Begin2D) Then
-         Newstep0 = (Begin2D = 0)
+      If GetProp(CurrentRun(0), "KS_STEP", StepVal) Then
+         Newstep0 = (StepVal = 0)
       End If
 
       If Newstep0 Then
@@ -174,13 +174,13 @@ Module Cat_KS
 
       ' 6272 (&H1880) is the family and kind of row 6275. Likewise 5632 covers rows 5639 and 5636,
       ' and 7680 covers rows 7687 and 7684.
-      If Width = 1000 Then Modif(6272S, -1S, 0)
-      If Width <= 400 Then Modif(6664S, 0, 3)
+      If Profile = 1000 Then Modif(6272S, -1S, 0)
+      If Profile <= 400 Then Modif(6664S, 0, 3)
 
 
       If Newstep0 Then
 
-         If Width <= 400 Then Modif(7687S, 2200, 6)
+         If Profile <= 400 Then Modif(7687S, 2200, 6)
 
          Modif(5636S, -1S, 0)
          Modif(7684S, -1S, 0)
@@ -209,37 +209,37 @@ Module Cat_KS
 
 
    Public Sub KSA_DirChgs_()
-      Dim Ht As Short, Hv As Short, Ht1 As Short, Hv1 As Short, Hc As Short, Hc1 As Short
+      Dim Ht As Short, Hv As Short, HtUpDown As Short, HvUpDown As Short, Hc As Short, HcUpDown As Short
       Dim HD As Short, Hyd As Short, Hyi As Short, Hyr As Short, Flags As Short
-      Dim Width As Short
-      If VarType(KVar) = VariantType.Short Then Width = KVar
+      Dim Profile As Short
+      If VarType(KVar) = VariantType.Short Then Profile = KVar
       Dim FlagsD As Short
-      Dim nd As Object
+      Dim StepVal As Object
       Dim Newstep0 As Boolean
-      If GetProp(CurrentRun(0), "KS_STEP", nd) Then
-         Newstep0 = (nd = 0)
+      If GetProp(CurrentRun(0), "KS_STEP", StepVal) Then
+         Newstep0 = (StepVal = 0)
       End If
       ' FlagsD = &H1180 + 512 = 4992, and Flags then becomes 4484. The first four rows carry 4484
       ' + 16384 = 20868, which still fits in a Short.
       Flags = &H1180S
       FlagsD = Flags + 512S
       Flags = Flags + &H4S
-      If Width > 400 Then
+      If Profile > 400 Then
          HD = &H122
          If Newstep0 Then
             Ht = &H122
             Hv = &H122
             Hc = &H311
-            Ht1 = &H122
-            Hv1 = &H122
-            Hc1 = &H311
+            HtUpDown = &H122
+            HvUpDown = &H122
+            HcUpDown = &H311
          Else
             Ht = &H12CS
             Hv = &H12C
             Hc = &H320
-            Ht1 = &H12C
-            Hv1 = &H12C
-            Hc1 = &H320
+            HtUpDown = &H12C
+            HvUpDown = &H12C
+            HcUpDown = &H320
          End If
       Else
          HD = &HA5
@@ -247,24 +247,24 @@ Module Cat_KS
             Ht = &HA5
             Hv = &HC8S
             Hc = &H2B7
-            Ht1 = &HFA
-            Hv1 = &HFA
-            Hc1 = &H2E9
+            HtUpDown = &HFA
+            HvUpDown = &HFA
+            HcUpDown = &H2E9
          Else
             Ht = &HA5S
             Hv = &HFA
             Hc = &H2EE
-            Ht1 = &HFA
-            Hv1 = &HFA
-            Hc1 = &H2EE
+            HtUpDown = &HFA
+            HvUpDown = &HFA
+            HcUpDown = &H2EE
          End If
       End If
       If Newstep0 Then
          Hyd = &HC8S
-         ' Worked numbers for the new step: width above 400 gives Hv = Hv1 = 290, so Hyi = Hyr =
-         ' 575. Width up to 400 gives Hv = 200 and Hv1 = 250, so Hyi = 395 and Hyr = 445.
+         ' Worked numbers for the new step: profile above 400 gives Hv = HvUpDown = 290, so Hyi = Hyr =
+         ' 575. Profile up to 400 gives Hv = 200 and HvUpDown = 250, so Hyi = 395 and Hyr = 445.
          Hyi = Hv + Hv - 5S
-         Hyr = Hv + Hv1 - 5S
+         Hyr = Hv + HvUpDown - 5S
       Else
          Hyd = Hv
          Hyi = Hc
@@ -273,22 +273,22 @@ Module Cat_KS
       KVar = New Object() _
          {1111, 10838S, Ht, Hv, Hc, Ht, Hv, Hc, 0, 0, 0, 0, 0, 0, Flags + 16384S, _
          1111, 10806S, Ht, Hv, Hc, Ht, Hv, Hc, 0, 0, 0, 0, 0, 0, Flags + 16384S, _
-         1111, 10904S, Ht1, Hv1, Hc1, Ht1, Hv1, Hc1, 0, 0, 0, 0, 0, 0, Flags + 16384S, _
-         1111, 10871S, Ht1, Hv1, Hc1, Ht1, Hv1, Hc1, 0, 0, 0, 0, 0, 0, Flags + 16384S, _
+         1111, 10904S, HtUpDown, HvUpDown, HcUpDown, HtUpDown, HvUpDown, HcUpDown, 0, 0, 0, 0, 0, 0, Flags + 16384S, _
+         1111, 10871S, HtUpDown, HvUpDown, HcUpDown, HtUpDown, HvUpDown, HcUpDown, 0, 0, 0, 0, 0, 0, Flags + 16384S, _
          1112, 11353S, HD, 0, 0, HD, 0, 0, HD, 0, 0, 0, 0, 0, 1S, _
          1112, 11321S, HD, 0, 0, HD, 0, 0, HD, 0, 0, 0, 0, 0, 1S, _
          1113, 11866S, 0, Hv, Hc, 0, Hyd, Hyi, 0, Hv, Hc, 0, 0, 0, FlagsD, _
          1113, 11835S, 0, Hv, Hv, 0, Hyd, Hyi, 0, Hv, Hc, 0, 0, 0, FlagsD, _
-         1113, 11932S, 0, Hv1, Hc1, 0, Hyd, Hyi, 0, Hv1, Hc1, 0, 0, 0, FlagsD, _
-         1113, 11900S, 0, Hv1, Hc1, 0, Hyd, Hyi, 0, Hv1, Hc1, 0, 0, 0, FlagsD, _
-         1114, 12559S, 0, Hv1, Hc, 0, Hyd, Hyr, 0, Hv1, Hc1, 0, 0, 0, FlagsD, _
-         1114, 12526S, 0, Hv1, Hc, 0, Hyd, Hyr, 0, Hv1, Hc1, 0, 0, 0, FlagsD, _
-         1114, 12496S, 0, Hv1, Hc, 0, Hyd, Hyr, 0, Hv1, Hc1, 0, 0, 0, FlagsD, _
-         1114, 12461S, 0, Hv1, Hc, 0, Hyd, Hyr, 0, Hv1, Hc1, 0, 0, 0, FlagsD, _
-         1114, 12688S, 0, Hv1, Hc1, 0, Hyd, Hyr, 0, Hv1, Hc, 0, 0, 0, FlagsD, _
-         1114, 12655S, 0, Hv1, Hc1, 0, Hyd, Hyr, 0, Hv1, Hc, 0, 0, 0, FlagsD, _
-         1114, 12621S, 0, Hv1, Hc1, 0, Hyd, Hyr, 0, Hv1, Hc, 0, 0, 0, FlagsD, _
-         1114, 12590S, 0, Hv1, Hc1, 0, Hyd, Hyr, 0, Hv1, Hc, 0, 0, 0, FlagsD, _
+         1113, 11932S, 0, HvUpDown, HcUpDown, 0, Hyd, Hyi, 0, HvUpDown, HcUpDown, 0, 0, 0, FlagsD, _
+         1113, 11900S, 0, HvUpDown, HcUpDown, 0, Hyd, Hyi, 0, HvUpDown, HcUpDown, 0, 0, 0, FlagsD, _
+         1114, 12559S, 0, HvUpDown, Hc, 0, Hyd, Hyr, 0, HvUpDown, HcUpDown, 0, 0, 0, FlagsD, _
+         1114, 12526S, 0, HvUpDown, Hc, 0, Hyd, Hyr, 0, HvUpDown, HcUpDown, 0, 0, 0, FlagsD, _
+         1114, 12496S, 0, HvUpDown, Hc, 0, Hyd, Hyr, 0, HvUpDown, HcUpDown, 0, 0, 0, FlagsD, _
+         1114, 12461S, 0, HvUpDown, Hc, 0, Hyd, Hyr, 0, HvUpDown, HcUpDown, 0, 0, 0, FlagsD, _
+         1114, 12688S, 0, HvUpDown, HcUpDown, 0, Hyd, Hyr, 0, HvUpDown, Hc, 0, 0, 0, FlagsD, _
+         1114, 12655S, 0, HvUpDown, HcUpDown, 0, Hyd, Hyr, 0, HvUpDown, Hc, 0, 0, 0, FlagsD, _
+         1114, 12621S, 0, HvUpDown, HcUpDown, 0, Hyd, Hyr, 0, HvUpDown, Hc, 0, 0, 0, FlagsD, _
+         1114, 12590S, 0, HvUpDown, HcUpDown, 0, Hyd, Hyr, 0, HvUpDown, Hc, 0, 0, 0, FlagsD, _
          1116, 13332S, HD, 0, 0, HD, 0, 0, HD, 0, 0, HD, 0, 0, 1S}
       ' 15 values per row.
       Modif(KVar, 1, 15)
@@ -318,17 +318,17 @@ Module Cat_KS
    ''' 10784 and 10848 rows leave the third group at 0.
    ''' </summary>
    Public Sub KSA_Fb_()
-      Dim Hs1 As Short, Hs2 As Short, Hs As Short, Ht As Short, Hv As Short, _
+      Dim MidMaxPos As Short, MaxLen As Short, Hs As Short, Ht As Short, Hv As Short, _
       Gap1 As Short, Gap2 As Short, Hyd As Short, Hyi As Short, Hyr As Short
-      Dim W As Short, HD As Short, HD1 As Short, Width As Short
-      If VarType(KVar) = VariantType.Short Then Width = KVar
+      Dim W As Short, HD As Short, HD1 As Short, Profile As Short
+      If VarType(KVar) = VariantType.Short Then Profile = KVar
 
-      Dim Newstep0 As Boolean, nd As Object
-      If GetProp(CurrentRun(0), "KS_STEP", nd) Then
-         Newstep0 = (nd = 0)
+      Dim Newstep0 As Boolean, StepVal As Object
+      If GetProp(CurrentRun(0), "KS_STEP", StepVal) Then
+         Newstep0 = (StepVal = 0)
       End If
 
-      If Width > 400 Then
+      If Profile > 400 Then
          If Newstep0 Then
             Ht = &H122
             Hv = &H311
@@ -366,12 +366,12 @@ Module Cat_KS
          W = &H15ES
       End If
 
-      ' New step: W = 450 gives Hs = 900, Hs1 = 750, both gaps 450 and Hs2 - gap = 750. Old step:
-      ' W = 350 gives Hs = 700 and Hs1 = 850, with Gap1 = 400 and Gap2 = 300, so Hs2 - Gap2 = 900
-      ' and Hs2 - Gap1 = 800.
+      ' New step: W = 450 gives Hs = 900, MidMaxPos = 750, both gaps 450 and MaxLen - gap = 750. Old step:
+      ' W = 350 gives Hs = 700 and MidMaxPos = 850, with Gap1 = 400 and Gap2 = 300, so MaxLen - Gap2 = 900
+      ' and MaxLen - Gap1 = 800.
       Hs = 2S * W
-      Hs2 = &H4B0S
-      Hs1 = Hs2 - W
+      MaxLen = &H4B0S
+      MidMaxPos = MaxLen - W
       If Newstep0 Then
          Gap1 = W
          Gap2 = W
@@ -381,12 +381,12 @@ Module Cat_KS
       End If
 
       KVar = New Object() _
-      {10784S, 10816S, 0, 0, Ht, Hv, Hs, Hs2, Gap1, Hs2 - Gap2, Ht, Hv, Hs, Hs2, Gap2, Hs2 - Gap1, 0, 0, 0, 0, 0, 0, _
-      10848S, 10880S, 0, 0, HD, HD1, Hs, Hs2, Gap1, Hs2 - Gap2, HD, HD1, Hs, Hs2, Gap2, Hs2 - Gap1, 0, 0, 0, 0, 0, 0, _
-      11808S, 11840S, 0, 0, Ht, Hv, Hs, Hs2, Gap1, Hs2 - Gap2, Hyd, Hyi, Hs, Hs2, W, Hs1, Ht, Hv, Hs, Hs2, Gap2, Hs2 - Gap1, _
-      11872S, 11904S, 0, 0, HD, HD1, Hs, Hs2, Gap1, Hs2 - Gap2, Hyd, Hyi, Hs, Hs2, W, Hs1, HD, HD1, Hs, Hs2, Gap2, Hs2 - Gap1, _
-      12448S, 12480S, 12512S, 12544S, HD, Hv, Hs, Hs2, Gap1, Hs2 - Gap2, Hyd, Hyr, Hs, Hs2, W, Hs1, HD, HD1, Hs, Hs2, Gap2, Hs2 - Gap1, _
-      12576S, 12608S, 12640S, 12672S, HD, HD1, Hs, Hs2, Gap1, Hs2 - Gap2, Hyd, Hyr, Hs, Hs2, W, Hs1, HD, Hv, Hs, Hs2, Gap2, Hs2 - Gap1}
+      {10784S, 10816S, 0, 0, Ht, Hv, Hs, MaxLen, Gap1, MaxLen - Gap2, Ht, Hv, Hs, MaxLen, Gap2, MaxLen - Gap1, 0, 0, 0, 0, 0, 0, _
+      10848S, 10880S, 0, 0, HD, HD1, Hs, MaxLen, Gap1, MaxLen - Gap2, HD, HD1, Hs, MaxLen, Gap2, MaxLen - Gap1, 0, 0, 0, 0, 0, 0, _
+      11808S, 11840S, 0, 0, Ht, Hv, Hs, MaxLen, Gap1, MaxLen - Gap2, Hyd, Hyi, Hs, MaxLen, W, MidMaxPos, Ht, Hv, Hs, MaxLen, Gap2, MaxLen - Gap1, _
+      11872S, 11904S, 0, 0, HD, HD1, Hs, MaxLen, Gap1, MaxLen - Gap2, Hyd, Hyi, Hs, MaxLen, W, MidMaxPos, HD, HD1, Hs, MaxLen, Gap2, MaxLen - Gap1, _
+      12448S, 12480S, 12512S, 12544S, HD, Hv, Hs, MaxLen, Gap1, MaxLen - Gap2, Hyd, Hyr, Hs, MaxLen, W, MidMaxPos, HD, HD1, Hs, MaxLen, Gap2, MaxLen - Gap1, _
+      12576S, 12608S, 12640S, 12672S, HD, HD1, Hs, MaxLen, Gap1, MaxLen - Gap2, Hyd, Hyr, Hs, MaxLen, W, MidMaxPos, HD, Hv, Hs, MaxLen, Gap2, MaxLen - Gap1}
 
    End Sub
    Public Sub KSC_Fb_()
