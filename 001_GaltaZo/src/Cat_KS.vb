@@ -889,7 +889,6 @@ Module Cat_KS
       Dim RefName1 As String
       Dim ValueA As String
       Dim StepVal As Object
-      Dim X2 As Object
       Dim pDs, i, Full, Offset As Short
       Dim Newstep0 As Boolean
 
@@ -898,7 +897,6 @@ Module Cat_KS
       End If
 
       RefName1 = KVar
-      X2 = KVar2
 
       ' The old step writes dimension names in upper case, and both "l=" and "a=" become "A=".
       If Not Newstep0 Then
@@ -1046,16 +1044,13 @@ Module Cat_KS
       Params = KVar
       ElemCode = Params(0)
       Conc1 = (ElemCode And &H1E0S) = &H80S
-      Dim hm As Boolean
-      hm = True
-      KS_Begin3D(Retract, Wv, hm)
+      KS_Begin3D(Retract, Wv, True)
 
       FindParam(&HC8S, Params, Plugs, ParamVal2)
       Length = Plugs
       ' For example, a 3000 length with Retract 100 draws a 2800 profile.
       L = Length - Retract - Retract
-      hm = False
-      InsertProfile((L), hm, "")
+      InsertProfile((L), False, "")
 
       UCS("TRANSX", Retract, Nothing, Nothing)
       ' Plugs is cleared so that a family or length without a plug list draws no plugs.
@@ -1184,43 +1179,35 @@ Module Cat_KS
    ''' </summary>
    Public Sub KS__Elbow3D_()
 
-      Dim Planes As Short, Family As Short
+      Dim Family As Short
       Dim Params As Object
       Dim Retract As Short
       Dim Wid As Short
       Params = KVar
       Family = Params(0) And &H7E00S
-      Dim hm As Boolean
-      hm = True
-      KS_Begin3D(Retract, Wid, hm)
+      KS_Begin3D(Retract, Wid, True)
 
       Dim Path As Object
 
       'Plane 1
       UCS("PUSH", Nothing, Nothing, Nothing)
-      Planes = 1S
-      Path = GetPathFromParams(Params, Retract, Retract, Planes)
-      hm = False
-      InsertProfile(Path, hm, "")
+      Path = GetPathFromParams(Params, Retract, Retract, 1S)
+      InsertProfile(Path, False, "")
       UCS("TRANSX", Retract, Nothing, Nothing)
 
       KS_End3D()
       If Family = &H3400S Then
          UCS("POP+PUSH", Nothing, Nothing, Nothing)
-         Planes = 3S
-         Path = GetPathFromParams(Params, Retract, Retract, Planes)
-         hm = False
-         InsertProfile(Path, hm, "")
+         Path = GetPathFromParams(Params, Retract, Retract, 3S)
+         InsertProfile(Path, False, "")
          UCS("TRANSX", Retract, Nothing, Nothing)
          KS_End3D()
       End If
 
       If (Family = &H2C00S) Or (Family = &H3400S) Then
          UCS("POP+PUSH", Nothing, Nothing, Nothing)
-         Planes = 2S
-         Path = GetPathFromParams(Params, Retract, Retract, Planes)
-         hm = False
-         InsertProfile(Path, hm, "")
+         Path = GetPathFromParams(Params, Retract, Retract, 2S)
+         InsertProfile(Path, False, "")
          UCS("TRANSX", Retract, Nothing, Nothing)
          KS_End3D()
       End If
@@ -1320,9 +1307,7 @@ Module Cat_KS
       ' degrees about Z.
       If Not (Direction = 1) And Not (Direction = 7) And Not (Direction = 8) Then
          If N > 0 Then
-            Dim J As Boolean
-            J = True
-            KS_Begin3D(Retract, Wid, J)
+            KS_Begin3D(Retract, Wid, True)
 
             If Family = &HA00S Then
 
