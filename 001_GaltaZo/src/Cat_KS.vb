@@ -667,13 +667,13 @@ Module Cat_KS
       End If
 
       'Finished Element
-      If Right(RefName1, 2) = "ll" And FindParam(&HC8S, Params, ParamVal, ParamVal2) Then
+      If Right(RefName1, 2) = "ll" And FindParam(LEG1, Params, ParamVal, ParamVal2) Then
          Length = CShort(ParamVal)
 
          ' pDs points to the character before "ll". For "KSC??ED4ll" it is 8, so Mid(pDs - 2, 2)
          ' reads "ED".
          pDs = Len(RefName1) - 2
-         If FindParam(&HD0S, Params, ParamVal, ParamVal2) Then
+         If FindParam(SPEC, Params, ParamVal, ParamVal2) Then
             ValueA = "A"
          Else
             ' Only the first two digits of the length are kept: 3000 gives "30" and 800 gives
@@ -751,7 +751,7 @@ Module Cat_KS
             pDs = 3
          End If
 
-         If FindParam(&HD0S, Params, ParamVal, ParamVal2) Then
+         If FindParam(SPEC, Params, ParamVal, ParamVal2) Then
             If ParamVal2 = 1 Then pDs = 1
             If Norm And ValueA = "t" Then pDs = 3
             If (Not Norm) And ((Mid(RefName1, 6, 2) = "ET") Or (Mid(RefName1, 6, 2) = "CM")) Then pDs = 4
@@ -774,7 +774,7 @@ Module Cat_KS
       ' parameter &HD4 is updated with 1 instead.
       If Right(RefName1, 4) = "_inv" Then
          RefName1 = Left(RefName1, Len(RefName1) - 4)
-         Call UpdateParam(&HD4S, Params, 1, 0)
+         Call UpdateParam(LINV, Params, 1, 0)
       End If
 
       If Right(RefName1, 1) = "a" Then
@@ -784,16 +784,16 @@ Module Cat_KS
          RefName1 = Left(RefName1, Len(RefName1) - 1)
 
          'Ratings
-         If (Not Newstep0) And FindParam(&HD0S, Params, ParamVal, ParamVal2) Then
+         If (Not Newstep0) And FindParam(SPEC, Params, ParamVal, ParamVal2) Then
             ' Wr is 250 up to profile 400 and 300 above. The digit stays "3" unless parameter &HC8
             ' or &HC9 (or &HC8 together with &HCA) equals Wr.
             If Profile <= 400 Then Wr = 250 Else Wr = 300
             ValueA = "3"
 
             If pDs = &H2A00S Then
-               If Norm And Not FindParam(6S, Params, ParamVal, ParamVal2) Then
-                  If FindParam(&HC8S, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "1"
-                  If FindParam(&HC9S, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "2"
+               If Norm And Not FindParam(ANGL, Params, ParamVal, ParamVal2) Then
+                  If FindParam(LEG1, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "1"
+                  If FindParam(LEG2, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "2"
 
                   ParamVal = Params(0) And &H1E0S
                   ' Kind &H40, or kind &H20 left at "3", gives DLR. Kind &H20 with a match gives
@@ -803,13 +803,13 @@ Module Cat_KS
                   Else
                      If ParamVal = &H20S Then
                         RefName1 = RefName1.Replace("DLC", "DLL")
-                        Call UpdateParam(&HD4S, Params, Nothing, 0)
+                        Call UpdateParam(LINV, Params, Nothing, 0)
                      End If
                   End If
                End If
             Else
-               If FindParam(&HC8S, Params, ParamVal, ParamVal2) And (ParamVal = Wr) _
-               Then If FindParam(&HCAS, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "1"
+               If FindParam(LEG1, Params, ParamVal, ParamVal2) And (ParamVal = Wr) _
+               Then If FindParam(LEG3, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "1"
             End If
 
             RefName1 = RefName1 & ValueA
@@ -817,13 +817,13 @@ Module Cat_KS
 
          'Ekscentar
          FbLeg = 0
-         If FindParam(&H80S, Params, ParamVal, ParamVal2) Then
+         If FindParam(FBL1, Params, ParamVal, ParamVal2) Then
             FbLeg = 1
          Else
-            If FindParam(&H100S, Params, ParamVal, ParamVal2) Then
+            If FindParam(FBL2, Params, ParamVal, ParamVal2) Then
                FbLeg = 2
             Else
-               If FindParam(&H200S, Params, ParamVal, ParamVal2) Then
+               If FindParam(FBL3, Params, ParamVal, ParamVal2) Then
                   FbLeg = 3
                End If
             End If
@@ -833,10 +833,10 @@ Module Cat_KS
          If FbLeg > 0 Then
             If Newstep0 Then RefName1 = RefName1 & "CF" Else RefName1 = RefName1 & "F"
          Else
-            If FindParam(6S, Params, ParamVal, ParamVal2) Then
+            If FindParam(ANGL, Params, ParamVal, ParamVal2) Then
                RefName1 = RefName1 & "B"
             Else
-               If FindParam(&HD0S, Params, ParamVal, ParamVal2) Then
+               If FindParam(SPEC, Params, ParamVal, ParamVal2) Then
                   RefName1 = RefName1 & "A"
                Else
                   If Newstep0 Or (Not (pDs = &H2A00S)) Then
@@ -850,7 +850,7 @@ Module Cat_KS
       End If
 
       'M-Observation
-      If (Not Newstep0) And Norm And FindParam(&H4000S, Params, ParamVal, ParamVal2) Then
+      If (Not Newstep0) And Norm And FindParam(MLNK, Params, ParamVal, ParamVal2) Then
          pDs = Params(0) And &H7E00S
          If pDs = &H2A00S And RefName1.IndexOf("DL") > 0 Then
             ValueA = Right(RefName1, 3)
@@ -1046,7 +1046,7 @@ Module Cat_KS
       Conc1 = (ElemCode And &H1E0S) = &H80S
       KS_Begin3D(Retract, Wv, True)
 
-      FindParam(&HC8S, Params, Plugs, ParamVal2)
+      FindParam(LEG1, Params, Plugs, ParamVal2)
       Length = Plugs
       ' For example, a 3000 length with Retract 100 draws a 2800 profile.
       L = Length - Retract - Retract
@@ -1158,7 +1158,7 @@ Module Cat_KS
 
       ' Plugs now holds the &H80 parameter, not the plug list. For example, 3000 - 1000 places the
       ' block at 2000.
-      If FindParam(&H80S, Params, Plugs, ParamVal2) Then D = (Length - Plugs)
+      If FindParam(FBL1, Params, Plugs, ParamVal2) Then D = (Length - Plugs)
       If D > 0 Then
          pol(0) = -D
          pol(1) = 0
@@ -1294,7 +1294,7 @@ Module Cat_KS
       End Select
 
       UcsPushed = False
-      If FindParam(&HC8S, Params, ParamVal, ParamVal2) Then
+      If FindParam(LEG1, Params, ParamVal, ParamVal2) Then
          N = N + ParamVal
       Else
          ' Without parameter &HC8 (200), N is 0 even for KS_alim250, and only a snap block is
@@ -1430,8 +1430,8 @@ Module Cat_KS
          Dim Shift As Short
          If FindUdev(22529S, Udev) = 0 Then
             If Direction = 7 Or Direction = 8 Then UCS("ROTZ", Nothing, 180, Nothing)
-            ' 200S is the same parameter as &HC8 used elsewhere.
-            FindParam(200S, Params, ParamVal, ParamVal2)
+            ' LEG1 is parameter &HC8 (200), as used elsewhere.
+            FindParam(LEG1, Params, ParamVal, ParamVal2)
             ' Same placement as KS_abcb in KS__Alim3D_: 203 past the &HC8 length, a quarter turn,
             ' then 150 below profile 400 or 190 otherwise.
             Shift = ParamVal + 203.0
