@@ -683,7 +683,7 @@ Module Cat_KS
             If Mid(RefName1, pDs - 2, 2) = "ED" Then
                If Length = 3000 Or Length = 5000 Then
                   If Not Pole = 3 Then
-                     MorePlugs = (Params(0) And &H1E0S) = &H80S
+                     MorePlugs = (Params(0) And MASKP) = &H80S
                   Else
                      MorePlugs = Profile <= 400
                   End If
@@ -731,7 +731,7 @@ Module Cat_KS
 
       'Tap-Off
       If (RefName1.IndexOf("ET4A") > 0) And Not Newstep0 Then
-         If (Params(0) And &H1FS) = &H4S Then ValueA = "CM4A" Else ValueA = "ET43A"
+         If (Params(0) And MASKT) = &H4S Then ValueA = "CM4A" Else ValueA = "ET43A"
          RefName1 = RefName1.Replace("ET4A", ValueA)
          RefName1 = RefName1.Replace("KS??t", "KS??!")
       End If
@@ -780,7 +780,7 @@ Module Cat_KS
       If Right(RefName1, 1) = "a" Then
          ' pDs is the family field of the element code; &H2A00 is the family of the 1111
          ' direction-change rows.
-         pDs = Params(0) And &H7E00S
+         pDs = Params(0) And MASKU
          RefName1 = Left(RefName1, Len(RefName1) - 1)
 
          'Ratings
@@ -795,7 +795,7 @@ Module Cat_KS
                   If FindParam(LEG1, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "1"
                   If FindParam(LEG2, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "2"
 
-                  ParamVal = Params(0) And &H1E0S
+                  ParamVal = Params(0) And MASKP
                   ' Kind &H40, or kind &H20 left at "3", gives DLR. Kind &H20 with a match gives
                   ' DLL and updates parameter &HD4 with Nothing.
                   If (ParamVal = &H40S) Or ((ParamVal = &H20S) And (ValueA = "3")) Then
@@ -851,7 +851,7 @@ Module Cat_KS
 
       'M-Observation
       If (Not Newstep0) And Norm And FindParam(MLNK, Params, ParamVal, ParamVal2) Then
-         pDs = Params(0) And &H7E00S
+         pDs = Params(0) And MASKU
          If pDs = &H2A00S And RefName1.IndexOf("DL") > 0 Then
             ValueA = Right(RefName1, 3)
             If ValueA = "41A" Or ValueA = "42A" Or ValueA = "43A" Or _
@@ -1043,7 +1043,7 @@ Module Cat_KS
       CalcBars = CurrentRun(2) <= 400
       Params = KVar
       ElemCode = Params(0)
-      Conc1 = (ElemCode And &H1E0S) = &H80S
+      Conc1 = (ElemCode And MASKP) = &H80S
       KS_Begin3D(Retract, Wv, True)
 
       FindParam(LEG1, Params, Plugs, ParamVal2)
@@ -1056,7 +1056,7 @@ Module Cat_KS
       ' Plugs is cleared so that a family or length without a plug list draws no plugs.
       Plugs = Nothing
 
-      Select Case ElemCode And &H7E00S
+      Select Case ElemCode And MASKU
          Case &H1800S
             Select Case Length
                Case 3000, 5000
@@ -1100,7 +1100,7 @@ Module Cat_KS
                   If Length = 1500 Then ReDim Preserve Plugs(UBound(Plugs) - 2)
             End Select
          Case &H1A00S
-            Pls = ElemCode And &H1FS
+            Pls = ElemCode And MASKT
             Select Case Pls
                Case 8
                   If CalcBars Then
@@ -1184,7 +1184,7 @@ Module Cat_KS
       Dim Retract As Short
       Dim Wid As Short
       Params = KVar
-      Family = Params(0) And &H7E00S
+      Family = Params(0) And MASKU
       KS_Begin3D(Retract, Wid, True)
 
       Dim Path As Object
@@ -1238,8 +1238,8 @@ Module Cat_KS
       Dim Gap As Short
       Dim Pos_x As Double() = New Double(2) {}
       Params = KVar
-      Family = Params(0) And &H7E00S
-      Kind = Params(0) And &H1E0S
+      Family = Params(0) And MASKU
+      Kind = Params(0) And MASKP
       Profile = CurrentRun(2)
       ' Family &H1200 (the 1267 rows) is drawn like the cable family &H800.
       If Family = 4608 Then Family = &H800S
@@ -1302,7 +1302,7 @@ Module Cat_KS
          N = 0
       End If
       If Kop Then N = 1144S
-      Direction = Params(0) And &H1FS
+      Direction = Params(0) And MASKT
       ' Low bits 1, 7 and 8 build the run backwards from -N and finish with the UCS turned 180
       ' degrees about Z.
       If Not (Direction = 1) And Not (Direction = 7) And Not (Direction = 8) Then
@@ -1422,7 +1422,7 @@ Module Cat_KS
       Dim Params As Object = KVar
       Dim ElemCode As Short = Params(0)
       Dim ParamVal2, ParamVal, Udev As Object
-      Dim Direction As Short = ElemCode And 31S
+      Dim Direction As Short = ElemCode And MASKT
       ' Acts only on family and kind &H13C0 (5056, rows 5063 to 5066). 32736 is &H7FE0, the family
       ' and kind masks together.
       If (ElemCode And 32736) = 5056 Then
