@@ -683,7 +683,7 @@ Module Cat_KS
             If Mid(RefName1, pDs - 2, 2) = "ED" Then
                If Length = 3000 Or Length = 5000 Then
                   If Not Pole = 3 Then
-                     MorePlugs = (Params(0) And MASKP) = &H80S
+                     MorePlugs = (Params(0) And MASKP) = PLUG4PM
                   Else
                      MorePlugs = Profile <= 400
                   End If
@@ -790,7 +790,7 @@ Module Cat_KS
             If Profile <= 400 Then Wr = 250 Else Wr = 300
             ValueA = "3"
 
-            If pDs = &H2A00S Then
+            If pDs = ELBOW Then
                If Norm And Not FindParam(ANGL, Params, ParamVal, ParamVal2) Then
                   If FindParam(LEG1, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "1"
                   If FindParam(LEG2, Params, ParamVal, ParamVal2) And (ParamVal = Wr) Then ValueA = "2"
@@ -798,10 +798,10 @@ Module Cat_KS
                   ParamVal = Params(0) And MASKP
                   ' Kind &H40, or kind &H20 left at "3", gives DLR. Kind &H20 with a match gives
                   ' DLL and updates parameter &HD4 with Nothing.
-                  If (ParamVal = &H40S) Or ((ParamVal = &H20S) And (ValueA = "3")) Then
+                  If (ParamVal = RGT) Or ((ParamVal = LFT) And (ValueA = "3")) Then
                      RefName1 = RefName1.Replace("DLC", "DLR")
                   Else
-                     If ParamVal = &H20S Then
+                     If ParamVal = LFT Then
                         RefName1 = RefName1.Replace("DLC", "DLL")
                         Call UpdateParam(LINV, Params, Nothing, 0)
                      End If
@@ -839,7 +839,7 @@ Module Cat_KS
                If FindParam(SPEC, Params, ParamVal, ParamVal2) Then
                   RefName1 = RefName1 & "A"
                Else
-                  If Newstep0 Or (Not (pDs = &H2A00S)) Then
+                  If Newstep0 Or (Not (pDs = ELBOW)) Then
                      RefName1 = RefName1 & "0"
                   Else
                      RefName1 = RefName1 & "01"
@@ -852,7 +852,7 @@ Module Cat_KS
       'M-Observation
       If (Not Newstep0) And Norm And FindParam(MLNK, Params, ParamVal, ParamVal2) Then
          pDs = Params(0) And MASKU
-         If pDs = &H2A00S And RefName1.IndexOf("DL") > 0 Then
+         If pDs = ELBOW And RefName1.IndexOf("DL") > 0 Then
             ValueA = Right(RefName1, 3)
             If ValueA = "41A" Or ValueA = "42A" Or ValueA = "43A" Or _
                ValueA = "41F" Or ValueA = "42F" Or ValueA = "43F" Then
@@ -865,8 +865,8 @@ Module Cat_KS
 
          ' The same rule applies to families &H1600 (5632) and &H1E00 (7680): "ET43A" becomes
          ' "ET4AM" and "ET43AF" becomes "ET4AFM".
-         If pDs = &H1600S And Right(RefName1, 5) = "ET43A" Then RefName1 = RefName1.Replace("ET43A", "ET4AM")
-         If pDs = &H1E00S And Right(RefName1, 6) = "ET43AF" Then RefName1 = RefName1.Replace("ET43AF", "ET4AFM")
+         If pDs = TRANSPORT And Right(RefName1, 5) = "ET43A" Then RefName1 = RefName1.Replace("ET43A", "ET4AM")
+         If pDs = FIREBARRIER And Right(RefName1, 6) = "ET43AF" Then RefName1 = RefName1.Replace("ET43AF", "ET4AFM")
       End If
 
       ' These fixed overrides compare the complete text, so they must run after every other step.
@@ -1043,7 +1043,7 @@ Module Cat_KS
       CalcBars = CurrentRun(2) <= 400
       Params = KVar
       ElemCode = Params(0)
-      Conc1 = (ElemCode And MASKP) = &H80S
+      Conc1 = (ElemCode And MASKP) = PLUG4PM
       KS_Begin3D(Retract, Wv, True)
 
       FindParam(LEG1, Params, Plugs, ParamVal2)
@@ -1057,7 +1057,7 @@ Module Cat_KS
       Plugs = Nothing
 
       Select Case ElemCode And MASKU
-         Case &H1800S
+         Case DISTRIB
             Select Case Length
                Case 3000, 5000
                   If (CurrentRun(3) = 3S) And (CurrentRun(1) <> "KSC") Then Conc1 = CalcBars
@@ -1099,7 +1099,7 @@ Module Cat_KS
                   ' Drops the last pair, leaving only offsets under 1500.
                   If Length = 1500 Then ReDim Preserve Plugs(UBound(Plugs) - 2)
             End Select
-         Case &H1A00S
+         Case FLOORDISTRIB
             Pls = ElemCode And MASKT
             Select Case Pls
                Case 8
@@ -1196,7 +1196,7 @@ Module Cat_KS
       UCS("TRANSX", Retract, Nothing, Nothing)
 
       KS_End3D()
-      If Family = &H3400S Then
+      If Family = CROSS Then
          UCS("POP+PUSH", Nothing, Nothing, Nothing)
          Path = GetPathFromParams(Params, Retract, Retract, 3S)
          InsertProfile(Path, False, "")
@@ -1204,7 +1204,7 @@ Module Cat_KS
          KS_End3D()
       End If
 
-      If (Family = &H2C00S) Or (Family = &H3400S) Then
+      If (Family = TEE) Or (Family = CROSS) Then
          UCS("POP+PUSH", Nothing, Nothing, Nothing)
          Path = GetPathFromParams(Params, Retract, Retract, 2S)
          InsertProfile(Path, False, "")
@@ -1242,10 +1242,10 @@ Module Cat_KS
       Kind = Params(0) And MASKP
       Profile = CurrentRun(2)
       ' Family &H1200 (the 1267 rows) is drawn like the cable family &H800.
-      If Family = 4608 Then Family = &H800S
+      If Family = BOX_MEASURE Then Family = BOX_CBL
       N = 0
       Select Case Family
-         Case &H200S
+         Case ALIM
             'Alim
             BlockName = TxtRating(5S, True)
             ' Bars1(0) = 5 is counted into N for KS_alim250 and taken off again before the profile
@@ -1274,7 +1274,7 @@ Module Cat_KS
                Bars2(2) = &H49S
                BlockName = ""
             End If
-         Case &H800S
+         Case BOX_CBL
             'Cables
             If Kind = &H160S Then
                BlockName = "KS_cbl100"
@@ -1283,10 +1283,10 @@ Module Cat_KS
                If Kind = &H1A0S Then BlockName = BlockName & "d"
                BlockName = BlockName & TxtRating(3S, True)
             End If
-         Case &HA00S
+         Case BOX_CTRL
             BlockName = "KS_ctrl" & TxtRating(3S, True)
             If Kop Then BlockName = BlockName & "SE"
-         Case &HE00S
+         Case ENDCOVER
             'Closing devices
             If Profile <= 400 Then BlockName = "KS_close250" Else BlockName = "KS_close800"
          Case Else
@@ -1309,7 +1309,7 @@ Module Cat_KS
          If N > 0 Then
             KS_Begin3D(Retract, Wid, True)
 
-            If Family = &HA00S Then
+            If Family = BOX_CTRL Then
 
                Pos_x(0) = N / 2 - Retract
                Pos_x(1) = 0
@@ -1342,7 +1342,7 @@ Module Cat_KS
          End If
       Else
          If N > 0 Then
-            If Family = &H200S Then
+            If Family = ALIM Then
                If BlockName = "KS_alim250" Then UCS("TRANSX", -Bars1(0), Nothing, Nothing)
                UCS("TRANSX", N, Nothing, Nothing)
             End If
@@ -1376,7 +1376,7 @@ Module Cat_KS
       If BlockName <> "" Then
          ' This PUSH+ROTX is balanced by the POP with the same test after the insert, so both
          ' tests must stay identical.
-         If (Family = &H800S) And ((Direction = 7) Or (Direction = 9)) _
+         If (Family = BOX_CBL) And ((Direction = 7) Or (Direction = 9)) _
             Then UCS("PUSH+ROTX", Nothing, 180, Nothing)
 
          BlockRef = Insert(BlockName, PT000, 1, 0)
@@ -1391,10 +1391,10 @@ Module Cat_KS
             Insert("KS_abcb", PT000, 1, 0)
             UCS("POP", Nothing, Nothing, Nothing)
          End If
-         If (Family = &H800S) And ((Direction = 7) Or (Direction = 9)) _
+         If (Family = BOX_CBL) And ((Direction = 7) Or (Direction = 9)) _
             Then UCS("POP", Nothing, Nothing, Nothing)
          ' Only closing devices are exploded; other blocks stay as references.
-         If Family = &HE00S Then _
+         If Family = ENDCOVER Then _
             ExplodeStretch(BlockRef, True, True, "0")
       End If
 
