@@ -190,24 +190,21 @@ Module Cat_KV
         ' Positions 4-5 hold the rating placeholder. Each replacement below writes two characters,
         ' so the fixed positions 8 and 9-10 tested later stay in place.
         StrRef = Mid(Aux, 4, 2)
-        Dim Val1, Val2 As Short
+        Dim Val1 As Short
 
         If StrRef = "??" Then
-            Val2 = 0
-            Aux = Left(Aux, 3) & TxtRating(Val2) & Mid(Aux, 6)
+            Aux = Left(Aux, 3) & TxtRating(0) & Mid(Aux, 6)
         End If
         ' The "?:" form uses the group code only when parameter 208 is present, and the first two
         ' rating digits otherwise. A KVA run in the 400/500 group then gets "50" instead of "63".
         If StrRef = "?:" Then
-            Val2 = 208
-            If FindParam(Val2, VarC1, VarC, VarL) Then Val1 = 1 Else Val1 = 0
+            If FindParam(208S, VarC1, VarC, VarL) Then Val1 = 1 Else Val1 = 0
             StrRef = TxtRating(Val1)
             If Val1 = 1 And CurrentRun(1) = "KVA" And StrRef = "63" Then StrRef = "50"
             Aux = Left(Aux, 3) & StrRef & Mid(Aux, 6)
         End If
         If StrRef = "?!" Then
-            Val2 = 1
-            Aux = Left(Aux, 3) & TxtRating(Val2) & Mid(Aux, 6)
+            Aux = Left(Aux, 3) & TxtRating(1) & Mid(Aux, 6)
         End If
 
         ' Position 8 takes CurrentRun(3), so 3 gives "3". For an "EF" element a 4 is written as
@@ -219,14 +216,12 @@ Module Cat_KV
         End If
 
         Dim Cleanlen As Boolean = (Mid(Aux, 9, 2) = "ll")
-        Val2 = 200
 
         ' With parameter 208 the length becomes a two-character class. The tests run from largest
         ' to smallest so the last match wins, e.g. 2500 gives "3D".
-        If Cleanlen And FindParam(Val2, VarC1, VarC, VarL) Then
+        If Cleanlen And FindParam(200S, VarC1, VarC, VarL) Then
             Length = VarC
-            Val2 = 208
-            If FindParam(Val2, VarC1, VarC, VarL) Then
+            If FindParam(208S, VarC1, VarC, VarL) Then
                 If Length <= 4000 Then StrRef = "4" & "F"
                 If Length <= 3500 Then StrRef = "3" & "E"
                 If Length <= 3000 Then StrRef = "3" & "D"
@@ -346,8 +341,7 @@ Module Cat_KV
 
         KV_Begin3D(retract, height, True)
 
-        Dim found As Short = 200
-        FindParam(found, aux, VarC, VarC1)
+        FindParam(200S, aux, VarC, VarC1)
         ' Retract comes off both ends because Begin3D and the TRANSX after the profile each move
         ' the frame by it, e.g. 3000 with retract 50 draws 2900.
         Value = CShort(VarC) - retract - retract
@@ -396,15 +390,12 @@ Module Cat_KV
             Value = aux(0) And 480
 
             If Value = 32 Or Value = 64 Then
-                Dim found As Short = 202
-                FindParam(found, aux, VarC, VarC1)
+                FindParam(202S, aux, VarC, VarC1)
                 Direction(0) = -VarC
                 Direction(1) = 0
                 Direction(2) = height / 2
 
-                Dim Instr As String
-                Instr = "KV_tp" & TxtRating(2)
-                Insert(Instr, Direction, 1, 180)
+                Insert("KV_tp" & TxtRating(2), Direction, 1, 180)
 
             End If
 
@@ -427,7 +418,7 @@ Module Cat_KV
         Dim VarL, VarC, VarC1 As Object
         Dim blk As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
 
-        Dim Size1, Size2, Type As Short
+        Dim Size2, Type As Short
         ' Type uses bits 9-14 and Size2 the low five bits. Size2 = 1 draws the feed from the far
         ' end. Other types exit without drawing.
         Type = aux(0) And 32256
@@ -441,8 +432,7 @@ Module Cat_KV
                 CapSpecs(0) = 150
                 CapSpecs(1) = 5
                 CapSpecs(2) = 40
-                Size1 = 2
-                Instr = TxtRating(Size1)
+                Instr = TxtRating(2)
                 ' The third cap value follows the rating group: 40 for 315, 67 for 500, 110 for
                 ' 800.
                 If Instr = "500" Then CapSpecs(2) = 67
@@ -458,8 +448,7 @@ Module Cat_KV
 
         CloseEnd = False
 
-        Dim found As Short = 200
-        If FindParam(found, aux, VarC, VarC1) Then Size0 = VarC Else Size0 = 0
+        If FindParam(200S, aux, VarC, VarC1) Then Size0 = VarC Else Size0 = 0
 
         If Size2 <> 1 Then
 
