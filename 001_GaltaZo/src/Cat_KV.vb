@@ -60,9 +60,9 @@ Module Cat_KV
     '   Alimentadores
     ''''''''''''''''''''''''''''''''
     Sub KVA_Alims_()
-        Dim nut As Short
+        Dim rating As Short
         If VarType(KVar) = VariantType.Short Then
-            nut = KVar
+            rating = KVar
         End If
         ' Rows are twelve values wide. A row of another width shifts every row after it.
         Run.KVar = New Object() {1211, 513S, 200, 0, 0, 0, 0, 0,
@@ -173,10 +173,10 @@ Module Cat_KV
     Sub KV__FinishRef_()
         Dim Aux As String = KVar
         Dim StrRef As String
-        Dim VarC As Object
+        Dim paramValue As Object
 
-        Dim VarC1, VarL As Object
-        VarC1 = KVar2
+        Dim params, paramValue2 As Object
+        params = KVar2
         KVar = ""
 
         Dim Size As Short = CurrentRun(2)
@@ -190,7 +190,7 @@ Module Cat_KV
         ' Positions 4-5 hold the rating placeholder. Each replacement below writes two characters,
         ' so the fixed positions 8 and 9-10 tested later stay in place.
         StrRef = Mid(Aux, 4, 2)
-        Dim Val1 As Short
+        Dim useGroup As Short
 
         If StrRef = "??" Then
             Aux = Left(Aux, 3) & TxtRating(0) & Mid(Aux, 6)
@@ -198,9 +198,9 @@ Module Cat_KV
         ' The "?:" form uses the group code only when parameter 208 is present, and the first two
         ' rating digits otherwise. A KVA run in the 400/500 group then gets "50" instead of "63".
         If StrRef = "?:" Then
-            If FindParam(208S, VarC1, VarC, VarL) Then Val1 = 1 Else Val1 = 0
-            StrRef = TxtRating(Val1)
-            If Val1 = 1 And CurrentRun(1) = "KVA" And StrRef = "63" Then StrRef = "50"
+            If FindParam(208S, params, paramValue, paramValue2) Then useGroup = 1 Else useGroup = 0
+            StrRef = TxtRating(useGroup)
+            If useGroup = 1 And CurrentRun(1) = "KVA" And StrRef = "63" Then StrRef = "50"
             Aux = Left(Aux, 3) & StrRef & Mid(Aux, 6)
         End If
         If StrRef = "?!" Then
@@ -219,9 +219,9 @@ Module Cat_KV
 
         ' With parameter 208 the length becomes a two-character class. The tests run from largest
         ' to smallest so the last match wins, e.g. 2500 gives "3D".
-        If Cleanlen And FindParam(200S, VarC1, VarC, VarL) Then
-            Length = VarC
-            If FindParam(208S, VarC1, VarC, VarL) Then
+        If Cleanlen And FindParam(200S, params, paramValue, paramValue2) Then
+            Length = paramValue
+            If FindParam(208S, params, paramValue, paramValue2) Then
                 If Length <= 4000 Then StrRef = "4" & "F"
                 If Length <= 3500 Then StrRef = "3" & "E"
                 If Length <= 3000 Then StrRef = "3" & "D"
@@ -244,7 +244,7 @@ Module Cat_KV
         KVar = Aux
         ' KVar returns the finished code (it was cleared on entry) and KVar2 gets back the
         ' parameter set it held on entry.
-        KVar2 = VarC1
+        KVar2 = params
 
     End Sub
 
@@ -259,28 +259,28 @@ Module Cat_KV
     ''' Nothing.
     ''' </summary>
     Private Function TxtRating(ByRef k As Short) As String
-        Dim txtRating0, txtRating1 As String
+        Dim groupRating, twoDigits As String
         Dim Value As Short
 
         Value = CurrentRun(2)
 
         If k < 1 Then
-            txtRating1 = Mid(Str(Value), 2, 2)
+            twoDigits = Mid(Str(Value), 2, 2)
         Else
             If CurrentRun(1) = "KVC" And Value = 630 Then Value = 500
             Select Case Value
                 Case 200, 315
-                    txtRating0 = "315"
-                    txtRating1 = "31"
+                    groupRating = "315"
+                    twoDigits = "31"
                 Case 400, 500
-                    txtRating0 = "500"
-                    txtRating1 = "63"
+                    groupRating = "500"
+                    twoDigits = "63"
                 Case 630, 800
-                    txtRating0 = "800"
-                    txtRating1 = "80"
+                    groupRating = "800"
+                    twoDigits = "80"
             End Select
         End If
-        If k < 2 Then TxtRating = txtRating1 Else TxtRating = txtRating0
+        If k < 2 Then TxtRating = twoDigits Else TxtRating = groupRating
 
     End Function
 
@@ -323,7 +323,7 @@ Module Cat_KV
 
         Dim aux As Object = Run.KVar
         Dim retract, height, Value As Short
-        Dim VarC, VarC1 As Object
+        Dim paramValue, paramValue2 As Object
         Dim blk As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
 
         ' 32256 keeps bits 9-14, the element type; the low five bits hold the variant. Only type
@@ -341,10 +341,10 @@ Module Cat_KV
 
         KV_Begin3D(retract, height, True)
 
-        FindParam(200S, aux, VarC, VarC1)
+        FindParam(200S, aux, paramValue, paramValue2)
         ' Retract comes off both ends because Begin3D and the TRANSX after the profile each move
         ' the frame by it, e.g. 3000 with retract 50 draws 2900.
-        Value = CShort(VarC) - retract - retract
+        Value = CShort(paramValue) - retract - retract
 
         InsertProfile(Value)
         UCS("TRANSX", retract)
@@ -356,7 +356,7 @@ Module Cat_KV
 
         Dim Value, retract, height As Short
         Dim aux As Object = Run.KVar
-        Dim VarL, VarC, VarC1 As Object
+        Dim path, paramValue, paramValue2 As Object
         Dim Direction(2) As Double
 
         Value = aux(0) And 32256
@@ -367,8 +367,8 @@ Module Cat_KV
         ' type 11264 back to the same origin.
         UCS("PUSH")
 
-        VarL = GetPathFromParams(aux, retract, retract, 1)
-        InsertProfile(VarL)
+        path = GetPathFromParams(aux, retract, retract, 1)
+        InsertProfile(path)
 
         UCS("TRANSX", retract)
 
@@ -378,8 +378,8 @@ Module Cat_KV
 
             UCS("POP+PUSH")
 
-            VarL = GetPathFromParams(aux, retract, retract, 2)
-            InsertProfile(VarL)
+            path = GetPathFromParams(aux, retract, retract, 2)
+            InsertProfile(path)
 
             UCS("TRANSX", retract)
 
@@ -390,8 +390,8 @@ Module Cat_KV
             Value = aux(0) And 480
 
             If Value = 32 Or Value = 64 Then
-                FindParam(202S, aux, VarC, VarC1)
-                Direction(0) = -VarC
+                FindParam(202S, aux, paramValue, paramValue2)
+                Direction(0) = -paramValue
                 Direction(1) = 0
                 Direction(2) = height / 2
 
@@ -412,17 +412,17 @@ Module Cat_KV
         Dim Size(2) As Short
         Dim Direction(2) As Double, CapSpecs(2) As Short
         Dim aux As Object = Run.KVar
-        Dim Instr As String
-        Dim Size0 As Short
+        Dim blockName As String
+        Dim Length As Short
         Dim CloseEnd As Boolean
-        Dim VarL, VarC, VarC1 As Object
+        Dim VarL, paramValue, paramValue2 As Object
         Dim blk As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
 
-        Dim Size2, Type As Short
-        ' Type uses bits 9-14 and Size2 the low five bits. Size2 = 1 draws the feed from the far
-        ' end. Other types exit without drawing.
+        Dim variantNum, Type As Short
+        ' Type uses bits 9-14 and variantNum the low five bits. variantNum = 1 draws the feed
+        ' from the far end. Other types exit without drawing.
         Type = aux(0) And 32256
-        Size2 = aux(0) And 31
+        variantNum = aux(0) And 31
 
         Select Case Type
             Case 512
@@ -432,33 +432,33 @@ Module Cat_KV
                 CapSpecs(0) = 150
                 CapSpecs(1) = 5
                 CapSpecs(2) = 40
-                Instr = TxtRating(2)
+                blockName = TxtRating(2)
                 ' The third cap value follows the rating group: 40 for 315, 67 for 500, 110 for
                 ' 800.
-                If Instr = "500" Then CapSpecs(2) = 67
-                If Instr = "800" Then CapSpecs(2) = 110
-                Instr = ""
+                If blockName = "500" Then CapSpecs(2) = 67
+                If blockName = "800" Then CapSpecs(2) = 110
+                blockName = ""
             Case 2048
-                Instr = "KV_cbl" & TxtRating(2)
+                blockName = "KV_cbl" & TxtRating(2)
             Case 3584
-                Instr = "KV_close"
+                blockName = "KV_close"
             Case Else
                 Exit Sub
         End Select
 
         CloseEnd = False
 
-        If FindParam(200S, aux, VarC, VarC1) Then Size0 = VarC Else Size0 = 0
+        If FindParam(200S, aux, paramValue, paramValue2) Then Length = paramValue Else Length = 0
 
-        If Size2 <> 1 Then
+        If variantNum <> 1 Then
 
-            If Size0 > 0 Then
+            If Length > 0 Then
                 KV_Begin3D(retract, height, True)
 
                 ' Profile length is parameter 200 less Size(0) and retract, drawn only when it is
                 ' positive. For example, 200 with Size(0) 10 leaves 190 minus retract.
-                Size0 = Size0 - Size(0)
-                If Size0 > retract Then InsertProfile(Size0 - retract)
+                Length = Length - Size(0)
+                If Length > retract Then InsertProfile(Length - retract)
 
                 If Size(0) > 0 Then UCS("TRANSX", Size(0))
             Else
@@ -467,23 +467,23 @@ Module Cat_KV
 
         Else
 
-            If Size0 > 0 Then        ' the other end is not pointed outwards by default
-                If Type = 512 Then UCS("TRANSX", Size0)
+            If Length > 0 Then        ' the other end is not pointed outwards by default
+                If Type = 512 Then UCS("TRANSX", Length)
                 UCS("PUSH+ROTZ", , 180, 0)
 
                 KV_Begin3D(retract, height, False)
 
                 UCS("POP")
-                UCS("PUSH+TRANSX", -Size0)
+                UCS("PUSH+TRANSX", -Length)
                 ' CloseEnd marks the pushed frame that the final POP undoes, so set it with every
                 ' PUSH in this branch.
                 CloseEnd = True
 
-                Size0 = Size0 - Size(0)
-                If Size0 > retract Then
+                Length = Length - Size(0)
+                If Length > retract Then
                     UCS("PUSH")
                     If Size(0) > 0 Then UCS("TRANSX", Size(0))
-                    InsertProfile(Size0 - retract)
+                    InsertProfile(Length - retract)
                     UCS("POP")
                 End If
             Else
@@ -498,16 +498,16 @@ Module Cat_KV
         ' Only type 512 sets Size(1), so only it gets bars.
         If Size(1) <> 0 Then
 
-            If Size2 = 1 Then UCS("PUSH+ROTX", , 180)
+            If variantNum = 1 Then UCS("PUSH+ROTX", , 180)
             MakeBars(aux, Size, CapSpecs, 0)
-            If Size2 = 1 Then UCS("POP")
+            If variantNum = 1 Then UCS("POP")
 
         End If
         'material
-        If Instr = "" Then
+        If blockName = "" Then
             ' inchis
         Else
-            blk = Insert(Instr, PT000, 1, 0)
+            blk = Insert(blockName, PT000, 1, 0)
             If Type = 3584 Then ExplodeStretch(blk, True, True, "0")
         End If
         'material
@@ -518,54 +518,54 @@ Module Cat_KV
 
     Sub KV__Flex3D_()
 
-        Dim retract, height, StackOpen, height2, Size, found As Short
+        Dim retract, height, ksWidth, kvRating, Size, found As Short
         Dim aux As Object = Run.KVar
-        Dim VarL, VarC, VarC1 As Object
-        Dim Value0, Typ1 As Short
-        Dim typ0 As String
+        Dim VarL, VarC, savedRun As Object
+        Dim variantNum, devType As Short
+        Dim kvProd As String
         Dim Inst As String
 
-        Typ1 = aux(0) And 32256              ' typ+len
-        Value0 = aux(0) And 31
+        devType = aux(0) And 32256              ' typ+len
+        variantNum = aux(0) And 31
 
         ' CurrentRun(1) and (2) are rewritten for the KSA side. They are set back after each
-        ' KS_Begin3D call, and CurrentRun is reassigned from VarC1 at the end.
-        VarC1 = CurrentRun.Clone()
-        ' From a KSA run, Value0 swaps 1 and 2 and the run is drawn as KVA with the matching
+        ' KS_Begin3D call, and CurrentRun is reassigned from savedRun at the end.
+        savedRun = CurrentRun.Clone()
+        ' From a KSA run, variantNum swaps 1 and 2 and the run is drawn as KVA with the matching
         ' rating, e.g. KSAnew 630 becomes KVA 800. From a KV run the KSA size is derived, e.g. 315
         ' becomes 250. Unlisted sizes leave 0.
-        If Typ1 = 3072 Then
+        If devType = 3072 Then
             If Left(CurrentRun(1), 3) = "KSA" Then
-                If Value0 = 1 Then Value0 = 2 Else Value0 = 1
+                If variantNum = 1 Then variantNum = 2 Else variantNum = 1
                 Size = CurrentRun(2)
-                typ0 = "KVA"
+                kvProd = "KVA"
                 If CurrentRun(1) = "KSAnew" Then            ' ksa noi
                     Select Case Size
                         Case 100, 160, 250
-                            height2 = 315
+                            kvRating = 315
                         Case 400
-                            height2 = 400
+                            kvRating = 400
                         Case 500
-                            height2 = 500
+                            kvRating = 500
                         Case 630, 800, 1000
-                            height2 = 800
+                            kvRating = 800
                     End Select
                 Else                                        ' profile ksa
                     Select Case Size
                         Case 100, 160, 250
-                            height2 = 315
+                            kvRating = 315
                         Case 400, 500
-                            height2 = 500
+                            kvRating = 500
                         Case 630, 800
-                            height2 = 800
+                            kvRating = 800
                     End Select
                 End If
-                CurrentRun(1) = typ0
-                CurrentRun(2) = height2
+                CurrentRun(1) = kvProd
+                CurrentRun(2) = kvRating
             Else                                       ' after the KSAs have been made 
-                typ0 = CurrentRun(1)
-                height2 = CurrentRun(2)
-                Select Case height2
+                kvProd = CurrentRun(1)
+                kvRating = CurrentRun(2)
+                Select Case kvRating
                     Case 200, 315
                         Size = 250
                     Case 400
@@ -579,14 +579,14 @@ Module Cat_KV
 
         End If
 
-        ' On type 3072 with Value0 = 1 the KSA end is drawn first; otherwise the KV joint comes
+        ' On type 3072 with variantNum = 1 the KSA end is drawn first; otherwise the KV joint comes
         ' first.
-        If Typ1 <> 3072 Or Value0 <> 1 Then
+        If devType <> 3072 Or variantNum <> 1 Then
 
             KV_Begin3D(retract, height, True)
 
-            Dim CharArray() As Object = {60, "L154", 23, "L143", 23, "R143", 23, "R154", 23, "R154", 23}
-            InsertProfile(CharArray)
+            Dim path() As Object = {60, "L154", 23, "L143", 23, "R143", 23, "R154", 23, "R154", 23}
+            InsertProfile(path)
             UCS("TRANSX", 12)
 
             InsertProfile(23)
@@ -594,14 +594,14 @@ Module Cat_KV
             UCS("POPUSH")
 
 
-            If Typ1 = 3072 Then
+            If devType = 3072 Then
                 CurrentRun(1) = "KSAnew"
                 CurrentRun(2) = Size
                 UCS("PUSH+ROTZ", , 180)
-                KS_Begin3D(retract, StackOpen, False)
+                KS_Begin3D(retract, ksWidth, False)
                 UCS("POP")
-                CurrentRun(1) = typ0
-                CurrentRun(2) = height2
+                CurrentRun(1) = kvProd
+                CurrentRun(2) = kvRating
             Else
                 KV_End3D()
             End If
@@ -610,12 +610,12 @@ Module Cat_KV
 
             CurrentRun(1) = "KSAnew"
             CurrentRun(2) = Size
-            KS_Begin3D(retract, StackOpen, True)
-            CurrentRun(1) = typ0
-            CurrentRun(2) = height2
+            KS_Begin3D(retract, ksWidth, True)
+            CurrentRun(1) = kvProd
+            CurrentRun(2) = kvRating
 
-            Dim CharArray() As Object = {60, "L154", 23, "L143", 23, "R143", 23, "R154", 23, "R154", 23}
-            InsertProfile(CharArray)
+            Dim path() As Object = {60, "L154", 23, "L143", 23, "R143", 23, "R154", 23, "R154", 23}
+            InsertProfile(path)
             UCS("TRANSX", 12)
             InsertProfile(23)
             UCS("POP")
@@ -635,13 +635,13 @@ Module Cat_KV
 
         ' This is the same path as above with L and R swapped, drawn after flipping the frame
         ' about Z and X.
-        Dim CharArray0() As Object = {60, "R154", 23, "R143", 23, "L143", 23, "L154", 23, "L154", 23}
-        InsertProfile(CharArray0)
+        Dim mirrorPath() As Object = {60, "R154", 23, "R143", 23, "L143", 23, "L154", 23, "L154", 23}
+        InsertProfile(mirrorPath)
         UCS("TRANSX", 12)
         InsertProfile(23)
         UCS("POP")
 
-        CurrentRun = VarC1
+        CurrentRun = savedRun
 
     End Sub
 
