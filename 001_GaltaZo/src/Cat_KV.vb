@@ -326,10 +326,10 @@ Module Cat_KV
         Dim paramValue, paramValue2 As Object
         Dim blk As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
 
-        ' 32256 keeps bits 9-14, the element type; the low five bits hold the variant. Only type
+        ' MASKU keeps bits 9-14, the element type; the low five bits hold the variant. Only type
         ' 6656 gets plugs, placed in a frame flipped about X and Z that is popped before the run
         ' starts.
-        If (CShort(aux(0)) And 32256) = 6656 Then         'ELBOW ends
+        If (CShort(aux(0)) And MASKU) = 6656 Then         'ELBOW ends
             ' plugs
             UCS("PUSH+ROTX", , 180)
             UCS("ROTZ", , 180)
@@ -359,7 +359,7 @@ Module Cat_KV
         Dim path, paramValue, paramValue2 As Object
         Dim Direction(2) As Double
 
-        Value = aux(0) And 32256
+        Value = aux(0) And MASKU
 
         KV_Begin3D(retract, height, True)
 
@@ -374,7 +374,7 @@ Module Cat_KV
 
         KV_End3D()
 
-        If Value = 11264 Then
+        If Value = TEE Then
 
             UCS("POP+PUSH")
 
@@ -387,7 +387,7 @@ Module Cat_KV
 
             ' Bits 5-8 select a tap point. For 32 or 64 the block goes to minus parameter 202
             ' along X and half the height up.
-            Value = aux(0) And 480
+            Value = aux(0) And MASKP
 
             If Value = 32 Or Value = 64 Then
                 FindParam(202S, aux, paramValue, paramValue2)
@@ -421,11 +421,11 @@ Module Cat_KV
         Dim variantNum, Type As Short
         ' Type uses bits 9-14 and variantNum the low five bits. variantNum = 1 draws the feed
         ' from the far end. Other types exit without drawing.
-        Type = aux(0) And 32256
-        variantNum = aux(0) And 31
+        Type = aux(0) And MASKU
+        variantNum = aux(0) And MASKT
 
         Select Case Type
-            Case 512
+            Case ALIM
                 Size(0) = 10
                 Size(1) = 400
                 Size(2) = 190
@@ -438,9 +438,9 @@ Module Cat_KV
                 If blockName = "500" Then CapSpecs(2) = 67
                 If blockName = "800" Then CapSpecs(2) = 110
                 blockName = ""
-            Case 2048
+            Case BOX_CBL
                 blockName = "KV_cbl" & TxtRating(2)
-            Case 3584
+            Case ENDCOVER
                 blockName = "KV_close"
             Case Else
                 Exit Sub
@@ -468,7 +468,7 @@ Module Cat_KV
         Else
 
             If Length > 0 Then        ' the other end is not pointed outwards by default
-                If Type = 512 Then UCS("TRANSX", Length)
+                If Type = ALIM Then UCS("TRANSX", Length)
                 UCS("PUSH+ROTZ", , 180, 0)
 
                 KV_Begin3D(retract, height, False)
@@ -508,7 +508,7 @@ Module Cat_KV
             ' inchis
         Else
             blk = Insert(blockName, PT000, 1, 0)
-            If Type = 3584 Then ExplodeStretch(blk, True, True, "0")
+            If Type = ENDCOVER Then ExplodeStretch(blk, True, True, "0")
         End If
         'material
 
@@ -525,8 +525,8 @@ Module Cat_KV
         Dim kvProd As String
         Dim Inst As String
 
-        devType = aux(0) And 32256              ' typ+len
-        variantNum = aux(0) And 31
+        devType = aux(0) And MASKU              ' typ+len
+        variantNum = aux(0) And MASKT
 
         ' CurrentRun(1) and (2) are rewritten for the KSA side. They are set back after each
         ' KS_Begin3D call, and CurrentRun is reassigned from savedRun at the end.
@@ -534,7 +534,7 @@ Module Cat_KV
         ' From a KSA run, variantNum swaps 1 and 2 and the run is drawn as KVA with the matching
         ' rating, e.g. KSAnew 630 becomes KVA 800. From a KV run the KSA size is derived, e.g. 315
         ' becomes 250. Unlisted sizes leave 0.
-        If devType = 3072 Then
+        If devType = KVKS_FLEX Then
             If Left(CurrentRun(1), 3) = "KSA" Then
                 If variantNum = 1 Then variantNum = 2 Else variantNum = 1
                 Size = CurrentRun(2)
@@ -581,7 +581,7 @@ Module Cat_KV
 
         ' On type 3072 with variantNum = 1 the KSA end is drawn first; otherwise the KV joint comes
         ' first.
-        If devType <> 3072 Or variantNum <> 1 Then
+        If devType <> KVKS_FLEX Or variantNum <> 1 Then
 
             KV_Begin3D(retract, height, True)
 
@@ -594,7 +594,7 @@ Module Cat_KV
             UCS("POPUSH")
 
 
-            If devType = 3072 Then
+            If devType = KVKS_FLEX Then
                 CurrentRun(1) = "KSAnew"
                 CurrentRun(2) = Size
                 UCS("PUSH+ROTZ", , 180)
