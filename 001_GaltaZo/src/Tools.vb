@@ -390,9 +390,7 @@ Module Tools
         ' No match and a non-Nothing v1 appends a new triple. Because params is ByRef, the
         ' caller's variable gets the longer array.
         If Not found And Not v1 Is Nothing Then
-            Dim arr As Object
-            arr = {vbNullString, p, v1, v2}
-            params = AddOptionsParam(params, arr)
+            params = AddOptionsParam(params, {vbNullString, p, v1, v2})
         End If
     End Sub
     '|==========================================================================================================================
@@ -631,7 +629,7 @@ Module Tools
         Dim pdev As String
         Dim i, i2, oldnbdev, bDev As Short
         Dim spos As String
-        Dim param1, param2, i1 As Object
+        Dim param1, param2 As Object
         Dim params As Object
         Dim optvals(1) As Object
         Dim ptparams() As Object
@@ -696,11 +694,9 @@ Module Tools
                         GoTo 3
                     Case "R", "L", "U", "D", "T"
                         'UCS Profile
-                        i1 = Mid(spos, 1, 5)
-                        Call UCSProfile({0, i1, 0})
+                        Call UCSProfile({0, Mid(spos, 1, 5), 0})
                     Case "S"
-                        i1 = Mid(spos, 2, 5)
-                        Call UCSProfile(Val(i1))
+                        Call UCSProfile(Val(Mid(spos, 2, 5)))
                     Case "g"
                         nbtpf = Val(Mid(spos, 3, 3))
 3:
@@ -1048,7 +1044,7 @@ Module Tools
     '--------------------------------------------------------------------------------------------------------------------------
     Public Sub ClickJct(ByRef dlg As Object, Optional ByVal clic As Short = 0)
 
-        Dim s As Short, i, r, k As Short, itm As String, vntParams As Object
+        Dim s As Short, i, r, k As Short, itm As String
 
         If Not dlg.CbJct.Enabled Then Exit Sub
         '*********************************  CLIC COMBO JCT  **********************************************
@@ -1121,8 +1117,7 @@ Module Tools
                     ' appended each time; FindParam returns the last one.
                     If s > 0 Then
                         If dlg.TxtJct.Tag = "0" Then i = 0 Else i = 1
-                        vntParams = {DlgVar(0), 217S, s, i}
-                        DlgVar = AddOptionsParam(DlgVar, vntParams)
+                        DlgVar = AddOptionsParam(DlgVar, {DlgVar(0), 217S, s, i})
                     End If
                 End If
             End If
