@@ -283,9 +283,9 @@ Module Tools
     '|==========================================================================================================================
     '--------------------------------------------------------------------------------------------------------------------------
     Public Sub UpdateImg(ByRef Img As PictureBox, ByRef u As Short, ByRef opts As Short)
-        Dim bmp, bmp1, bmp2 As String
+        Dim bmp, bmpRun, bmpFound As String
         Dim st As Short
-        bmp2 = ""
+        bmpFound = ""
         For st = 1 To 4
             Select Case st
                 Case 1
@@ -311,17 +311,17 @@ Module Tools
 
             ' The variant carrying the run's first two characters is preferred over the plain
             ' name.
-            bmp1 = bmp & Left(Run.CurrentRun(1), 2) & ".bmp"
-            If Dir(bmp1) <> "" Then
-                bmp2 = bmp1
+            bmpRun = bmp & Left(Run.CurrentRun(1), 2) & ".bmp"
+            If Dir(bmpRun) <> "" Then
+                bmpFound = bmpRun
             ElseIf Dir(bmp & ".bmp") <> "" Then
-                bmp2 = bmp & ".bmp"
+                bmpFound = bmp & ".bmp"
             End If
         Next
-        If bmp2 = "" Then
+        If bmpFound = "" Then
             Img.Visible = False
         Else
-            Img.Load(bmp2)
+            Img.Load(bmpFound)
             Img.Visible = True
         End If
     End Sub
@@ -627,7 +627,7 @@ Module Tools
         Dim udev, iopt As Short
         Dim nbtpf, nbdev, cdev As Short
         Dim pdev As String
-        Dim i, i2, oldnbdev, bDev As Short
+        Dim i, udevStatus, oldnbdev, optSlot As Short
         Dim spos As String
         Dim param1, param2 As Object
         Dim params As Object
@@ -636,9 +636,9 @@ Module Tools
         Dim bKS As Boolean
         Dim oldshift, curshift As Short
 
-        Dim UCShist As Object
+        Dim deferredParams As Object
         Dim curUCS As Autodesk.AutoCAD.Interop.Common.AcadUCS
-        Dim mlfast_script As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
+        Dim blk As Autodesk.AutoCAD.Interop.Common.AcadBlockReference
         Dim vert(2) As Double
 
         cnt = 0
@@ -740,16 +740,16 @@ Module Tools
                 ' numbers starting at 2, 24 and 46.
                 spos = Mid(spos, 6)
             Loop
-            ' A device of family &H3600 is not inserted when read. Its params wait in UCShist
+            ' A device of family &H3600 is not inserted when read. Its params wait in deferredParams
             ' and are inserted here, after the following pos line has been applied.
-            If VarType(UCShist) = (VariantType.Array Or VariantType.Object) Then
+            If VarType(deferredParams) = (VariantType.Array Or VariantType.Object) Then
                 'UCS GESTION
                 Call UCS("POPUSH")
-                mlfast_script = InsertDev3D(UCShist, bKS)
-                If Not mlfast_script Is Nothing Then cdev = cdev + 1
+                blk = InsertDev3D(deferredParams, bKS)
+                If Not blk Is Nothing Then cdev = cdev + 1
                 ' Verif references ...
-                VerifRef(mlfast_script, UCShist, ptparams)
-                UCShist = Nothing
+                VerifRef(blk, deferredParams, ptparams)
+                deferredParams = Nothing
             End If
             pdev = ReadString("dev", 1S) 'CNC dev
 
@@ -787,30 +787,30 @@ Module Tools
                 i = i + 5
                 optvals(0) = 0
                 optvals(1) = 0
-                For bDev = 0 To 2
+                For optSlot = 0 To 2
                     spos = Mid(pdev, i, 2)
                     ' Value prefixes: @@ is 6 characters, @$ is 256 characters of trimmed
                     ' text, @. is 16, @: is 32. The first slot without @, or the third slot,
                     ' only consumes the separator.
-                    If Left(spos, 1) = "@" And bDev < 2 Then
+                    If Left(spos, 1) = "@" And optSlot < 2 Then
                         i = i + 2
                         Select Case spos
                             Case "@@"
-                                optvals(bDev) = Val(Mid(pdev, i, 6))
+                                optvals(optSlot) = Val(Mid(pdev, i, 6))
                                 i = i + 6
                             Case "@$"
-                                optvals(bDev) = Trim(Mid(pdev, i, 256))
+                                optvals(optSlot) = Trim(Mid(pdev, i, 256))
                                 i = i + 256
                             Case "@."
-                                optvals(bDev) = Val(Mid(pdev, i, 16))
+                                optvals(optSlot) = Val(Mid(pdev, i, 16))
                                 i = i + 16
                             Case "@:"
-                                optvals(bDev) = Val(Mid(pdev, i, 32))
+                                optvals(optSlot) = Val(Mid(pdev, i, 32))
                                 i = i + 32
                         End Select
                     Else
                         i = i + 1
-                        bDev = 3
+                        optSlot = 3
                     End If
                 Next
 
@@ -831,11 +831,11 @@ Module Tools
                 End If
             End If
 
-            i2 = FindUdev(udev, params)
-            If i2 <> 0 Then
+            udevStatus = FindUdev(udev, params)
+            If udevStatus <> 0 Then
                 i = UBound(ptparams)
                 ReDim Preserve ptparams(i + 3)
-                If i2 <= 2 Then
+                If udevStatus <= 2 Then
                     ptparams(i + 1) = "U"
                 Else
                     ptparams(i + 1) = "P"
@@ -873,14 +873,14 @@ Module Tools
                 End If
 
                 If (udev <> &H3600S) Then
-                    mlfast_script = InsertDev3D(params, bKS)
-                    If Not mlfast_script Is Nothing Then cdev = cdev + 1
+                    blk = InsertDev3D(params, bKS)
+                    If Not blk Is Nothing Then cdev = cdev + 1
                     ' Verif references ...
-                    VerifRef(mlfast_script, params, ptparams)
+                    VerifRef(blk, params, ptparams)
                     Call UCS("POP")
                 Else
                     'Inhibt
-                    UCShist = params
+                    deferredParams = params
                 End If
             End If
 1:
@@ -920,8 +920,8 @@ Module Tools
     Public Function VerifRef(ByRef ent As Autodesk.AutoCAD.Interop.Common.AcadBlockReference, ByRef params As Object, ByRef vRes As Object) As Boolean
         Dim i, lgth As Short
         Dim VALUE, attr, VALUE2 As Object
-        Dim refe, newt, params_2 As String
-        Dim arr As String, bAjoute As Boolean
+        Dim refe, newt, paramRef As String
+        Dim msg As String, bAjoute As Boolean
 
         bAjoute = False
         If ent Is Nothing Then
@@ -945,31 +945,31 @@ Module Tools
             If Not FindParam(214S, params, VALUE, VALUE2) Then
                 bAjoute = True
             Else
-                params_2 = Trim(CStr(VALUE))
+                paramRef = Trim(CStr(VALUE))
                 attr = ent.GetAttributes
                 For i = 0 To UBound(attr)
                     If attr(i).TagString = "REF" Then
                         refe = RTrim(attr(i).TextString)
-                        bAjoute = (refe = params_2)
+                        bAjoute = (refe = paramRef)
                         Exit For
                     End If
                 Next
                 If Not bAjoute Then
                     ' And binds tighter than Or here: either pair of suffixes is swapped
                     ' without asking.
-                    If Right(refe, 5) = "ABGD4" And Right(params_2, 5) = "ABGD5" Or
-                            Right(refe, 5) = "ABDD4" And Right(params_2, 5) = "ABDD5" Then
-                        attr(i).TextString = params_2
-                    ElseIf params_2 = refe & "SP" Then
-                        attr(i).TextString = params_2
+                    If Right(refe, 5) = "ABGD4" And Right(paramRef, 5) = "ABGD5" Or
+                            Right(refe, 5) = "ABDD4" And Right(paramRef, 5) = "ABDD5" Then
+                        attr(i).TextString = paramRef
+                    ElseIf paramRef = refe & "SP" Then
+                        attr(i).TextString = paramRef
                         newt = "SP"
                     Else
-                        arr = GetMsg(2523) & " " & vbLf & refe & vbLf
-                        arr = arr & GetMsg(2524) & " " & vbLf & params_2
-                        If MsgBox(arr, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "GaltaZo") = MsgBoxResult.Yes Then
-                            attr(i).TextString = params_2
+                        msg = GetMsg(2523) & " " & vbLf & refe & vbLf
+                        msg = msg & GetMsg(2524) & " " & vbLf & paramRef
+                        If MsgBox(msg, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "GaltaZo") = MsgBoxResult.Yes Then
+                            attr(i).TextString = paramRef
                             ' COM is set when SP is added and cleared when SP is removed.
-                            If Right(params_2, 2) = "SP" Then
+                            If Right(paramRef, 2) = "SP" Then
                                 newt = "SP"
                             ElseIf Right(refe, 2) = "SP" Then
                                 newt = "-"
@@ -1001,18 +1001,18 @@ Module Tools
     '--------------------------------------------------------------------------------------------------------------------------
     Public Sub DisplayJct(ByRef dlg As Object, Optional ByVal bJ As Boolean = True, Optional ByVal bN As Boolean = True)
 
-        Dim btn As Control, t As Single, val_jct As String, sss As String
+        Dim btn As Control, t As Single, val_jct As String, prodPrefix As String
         Dim bOK As Boolean
 
         On Error Resume Next
         btn = dlg.BtnOption 'Eviter refus entree controle 'shares name ..."
         On Error GoTo 0
-        sss = Left(Run.CurrentRun(1), 2)
+        prodPrefix = Left(Run.CurrentRun(1), 2)
 
         ' VISIBLE
         bOK = False
         bJ = False 'I hate FRM SubJct !
-        If sss = "KR" Then
+        If prodPrefix = "KR" Then
             bOK = True
             If bJ Then
                 t = dlg.BtnCancel.Left - dlg.BtnOK.Left
@@ -1128,15 +1128,15 @@ Module Tools
     '--------------------------------------------------------------------------------------------------------------------------
     Public Sub ClickNinv(ByRef dlg As Object, Optional ByVal clic As Short = 0)
 
-        Dim s As Short, sss As String
+        Dim s As Short, prodPrefix As String
 
         If Not dlg.BtnNinv.Enabled Then Exit Sub
 
-        sss = Left(Run.CurrentRun(1), 2)
+        prodPrefix = Left(Run.CurrentRun(1), 2)
         ' clic 0 only refreshes the caption (message 720 or 721), and KT runs swap the two.
         If clic = 0 Then
             If dlg.BtnNinv.Checked Then s = 1 Else s = 0
-            If sss = "KT" Then
+            If prodPrefix = "KT" Then
                 If s = 1 Then s = 0 Else s = 1
             End If
             s = s + 720
