@@ -79,10 +79,10 @@ Module Tools
     End Function
     Public Function TooClosed(ByRef p1 As Object, ByRef p2 As Object) As Boolean
         ' Points closer than 1e-7 drawing units count as the same point.
-        TooClosed = (GetDistance(p1, p2) <= 0.0000001)
+        TooClosed = (GetDistance(p1, p2) <= EPSILON)
     End Function
     Public Function Deg2Rad(ByVal ang As Double) As Double
-        Deg2Rad = ang * 3.14159265358979 / 180.0#
+        Deg2Rad = ang * PI / 180.0#
     End Function
     Public Function Modif(ByVal vold As Object, Optional ByVal vnew As Object = -1S, Optional ByVal shift As Short = 0) As Short
         Static savedArr As Array, savedStart As Short, savedStep As Short
