@@ -38,7 +38,7 @@ Module Run
   Dim DrawingRun As AcadDocument
 
   Function SetRun(ByVal name As String) As Boolean
-    Dim die = False
+    Dim ok = False
     Dim curr, rd
     Dim prod As String, rating As Short
     Dim i As Short
@@ -82,21 +82,21 @@ Module Run
             End If
           End If
         End If
-        die = True
+        ok = True
       End If
     End If
-    If Not die Then
+    If Not ok Then
       CurrentRun = {"", "", 0, 0, 0, "", ""}
       DelXRecord("Current", "Run")
       RunEnabled = False
       ' Clearing the run reports success; a named run that does not exist reports failure.
-      die = (name = "")
+      ok = (name = "")
     End If
-    If die Then
+    If ok Then
       DrawingRun = ThisDrawing
       IsDisabled("")
     End If
-    SetRun = die
+    SetRun = ok
   End Function
 
   Function IsDisabled(ByRef func As String) As Boolean
@@ -114,21 +114,21 @@ Module Run
     ' Each of NewRun, Run, RunLabel, Wizard and Dev ends a level. Level 5 is always on, levels 4
     ' and 3 follow RunEnabled, and levels 2 and 1 also need the product capability.
     For i = UBound(state) To 0 Step -1
-      Dim isp As Boolean
+      Dim enabled As Boolean
       'Initial visibility by level
-      If lastlevel = 5 Then isp = True Else isp = RunEnabled
-      If isp And lastlevel <= 2 Then 'Line,Rising... it is a product
-        If state(i) <> "Prop" Then isp = (GetProdCap(CurrentRun(1), CurrentRun(2), state(i)) > 0)
-        If isp And (lastlevel = 2) Then penVisible = True 'Wizard
-        If isp And (lastlevel = 1) Then visible = True 'Dev
+      If lastlevel = 5 Then enabled = True Else enabled = RunEnabled
+      If enabled And lastlevel <= 2 Then 'Line,Rising... it is a product
+        If state(i) <> "Prop" Then enabled = (GetProdCap(CurrentRun(1), CurrentRun(2), state(i)) > 0)
+        If enabled And (lastlevel = 2) Then penVisible = True 'Wizard
+        If enabled And (lastlevel = 1) Then visible = True 'Dev
       End If
-      If state(i) = "Wizard" Then isp = penVisible
-      If state(i) = "Dev" Then isp = visible
-      If state(i) = func Then func_found = isp
+      If state(i) = "Wizard" Then enabled = penVisible
+      If state(i) = "Dev" Then enabled = visible
+      If state(i) = func Then func_found = enabled
       ' Only level 3 and below are written. When the drawing has changed, the nested SetRun has
       ' already refreshed them.
       If globvis And lastlevel <= 3 Then
-        If isp Then vis = "ENBL" Else vis = "DSBL"
+        If enabled Then vis = "ENBL" Else vis = "DSBL"
         ModifyCapItem(state(i), vis)
       End If
       Select Case state(i)
@@ -141,7 +141,7 @@ Module Run
   End Function
 
   Function GetProdName(ByVal vprod As Object, ByVal fmt As Short) As String
-    Dim i As Short, name As String, n As String, fn As String, r As String, is_f As Boolean
+    Dim i As Short, name As String, prod As String, firstRating As String, lastRating As String, is_f As Boolean
     Dim prods As Object = {"KSAnew", "KSC", "KVA", "KVC", "KHF", "KTA", "KTC", "KRA", "KRC"}
     name = ""
     If VarType(vprod) = VariantType.Short Then
@@ -157,7 +157,7 @@ Module Run
       If name = "" Then
         name = vprod
       Else
-        n = name
+        prod = name
         ' Display names drop the "new" suffix, so KSAnew shows as KSA.
         If Right(name, 3) = "new" Then name = Left(name, 3)
         If fmt > 1 Then
@@ -165,9 +165,9 @@ Module Run
           Dim Kvar_saved
           ' The profiles call overwrites KVar, so KVar is saved and restored around it. The first
           ' and last ratings are read from the returned triples.
-          Kvar_saved = KVar : KVar3 = True : Execute(n & "_Profiles")
-          fn = Format(KVar(0), "0") : r = Format(KVar(UBound(KVar) - 2), "0")
-          Format2(name, fn, r)
+          Kvar_saved = KVar : KVar3 = True : Execute(prod & "_Profiles")
+          firstRating = Format(KVar(0), "0") : lastRating = Format(KVar(UBound(KVar) - 2), "0")
+          Format2(name, firstRating, lastRating)
           KVar = Kvar_saved
         End If
       End If
@@ -177,15 +177,15 @@ Module Run
   End Function
 
   Function GetPolName(ByVal pol As Short, ByVal prod As String) As String
-    Dim name As String, x As Short
+    Dim name As String, msgNum As Short
     Select Case pol
       Case 3 To 8
-        x = 638 + pol
-        If prod = "KHF" And pol = 4 Then x = 637
+        msgNum = 638 + pol
+        If prod = "KHF" And pol = 4 Then msgNum = 637
         ' KT polarities 5 and up use their own messages, so 5 gives 645.
-        If (prod = "KTA" Or prod = "KTC") AndAlso pol >= 5 Then x = 645 + pol - 5
-        If prod = "KRA" Or prod = "KRC" Then x = x - 6
-        name = GetMsg(x)
+        If (prod = "KTA" Or prod = "KTC") AndAlso pol >= 5 Then msgNum = 645 + pol - 5
+        If prod = "KRA" Or prod = "KRC" Then msgNum = msgNum - 6
+        name = GetMsg(msgNum)
       Case 41
         name = GetMsg(641)
       Case 42
@@ -381,22 +381,22 @@ Retry:
 
 
   Sub Execute(ByVal cmd As String)
-    Dim p2 As String = ""
-    Dim p As String
+    Dim prod As String = ""
+    Dim catModule As String
     Dim i As Short
     If Left(cmd, 1) = "_" Then
-      p2 = CurrentRun(1)
-      cmd = p2 + cmd
+      prod = CurrentRun(1)
+      cmd = prod + cmd
     ElseIf Left(cmd, 1) = "K" Then
       i = InStr(cmd, "_")
-      p2 = Left(cmd, i - 1)
+      prod = Left(cmd, i - 1)
     End If
-    p = ""
-    If p2 <> "" Then
-      p = Left(p2, 2)
-      p = "Cat_" + p
+    catModule = ""
+    If prod <> "" Then
+      catModule = Left(prod, 2)
+      catModule = "Cat_" + catModule
     End If
-    If p <> "" Then
+    If catModule <> "" Then
       If InStr(cmd, "__") > 0 Then
         cmd = Left(cmd, 2) + Mid(cmd, 4)
       End If
@@ -405,7 +405,7 @@ Retry:
       cmd = Replace(cmd, "new_", "_")
     End If
     Dim t As Type
-    Select Case p
+    Select Case catModule
       Case "Cat_KS" : t = GetType(Cat_KS)
       Case "Cat_KT" : t = GetType(Cat_KT)
       Case "Cat_KR" : t = GetType(Cat_KR)
