@@ -15,11 +15,11 @@ Dim sLine As String
 Dim pos As Short
 Dim numMsg As Short
 Dim numlig As Short
-Dim cod As Short
+Dim eqPos As Short
 Dim popup As AcadPopupMenu
 Dim toolbars As AcadToolbars
 Dim Toolbar As AcadToolbar
-Dim b As String
+Dim helpState As String
 
 If code = 0 Then
     code = CShort(Val(GetParam("GaltaZo.CFG", "Preferences", "Language")))
@@ -49,13 +49,13 @@ End If
         sLine = LineInput(1)
         ' The "=" must be within the first six characters and not first. For example, "123=Open"
         ' gives message 123 with the text "Open".
-        cod = CShort(InStr(1, Left(sLine, 6), "="))
-        If cod > 1 Then
-            numMsg = CShort(Val(Left(sLine, cod - 1)))
+        eqPos = CShort(InStr(1, Left(sLine, 6), "="))
+        If eqPos > 1 Then
+            numMsg = CShort(Val(Left(sLine, eqPos - 1)))
             ' Negative numbers are skipped, and at most NBMSG lines are kept.
             If numMsg >= 0 And numlig < NBMSG Then
                 numMessages(numlig) = numMsg
-                Messages(numlig) = Mid(sLine, cod + 1)
+                Messages(numlig) = Mid(sLine, eqPos + 1)
                 numlig = numlig + 1
             End If
         End If
@@ -71,16 +71,16 @@ End If
     On Error GoTo 0
     If popup Is Nothing Then GoTo suite
     TranslateMenu(popup)
-    b = "DSBL" 'Desactiver Help
+    helpState = "DSBL" 'Desactiver Help
     fileName = CanCADdir & GetMsg(15)   'Le fichier de la rubrique aide est-il disponible?
     ' Message 15 names the help file. Help stays disabled unless that file exists and is not
     ' empty.
     If Dir(fileName) <> "" Then
-        If FileLen(fileName) > 0 Then b = "ENBL" 'Activer Help
+        If FileLen(fileName) > 0 Then helpState = "ENBL" 'Activer Help
     End If
-    ModifyCapItem("Help", b)
-    ModifyCapItem("HelpInd", b)
-    ModifyCapItem("HelpTut", b)
+    ModifyCapItem("Help", helpState)
+    ModifyCapItem("HelpInd", helpState)
+    ModifyCapItem("HelpTut", helpState)
     'Modifications pour les barres d'outils
 suite:
     On Error Resume Next
@@ -151,19 +151,19 @@ Next popItem
 End Sub
 
 Public Sub TranslateToolbar(ByRef tb As AcadToolbar)
-Dim IntNum As Short
+Dim tbNum As Short
 Dim ToolbarItem As AcadToolbarItem
 Dim chaine As String
 Dim Macro As String
 Dim num As Short
 
-IntNum = 0
+tbNum = 0
 chaine = tb.Name
 If Left(chaine, 3) = "MSG" Then
-    IntNum = CShort(Val(Mid(chaine, 4)))
+    tbNum = CShort(Val(Mid(chaine, 4)))
     ' This cap keeps the number within the two digits the tag allows. Items are capped at 999 for
     ' the same reason.
-    If IntNum > 99 Then IntNum = 99
+    If tbNum > 99 Then tbNum = 99
 End If
 For Each ToolbarItem In tb
     num = -1
@@ -176,7 +176,7 @@ For Each ToolbarItem In tb
             Macro = ToolbarItem.Macro
             ' Two digits are for the toolbar's name message and three for the item's, so
             ' "_MSG07123" means toolbar message 7 and item message 123.
-            ToolbarItem.TagString = ToolbarItem.TagString & "_MSG" & Format(IntNum, "00") & Format(num, "000")
+            ToolbarItem.TagString = ToolbarItem.TagString & "_MSG" & Format(tbNum, "00") & Format(num, "000")
             If Macro <> "" Then
                 ToolbarItem.Macro = Macro
             End If
@@ -184,7 +184,7 @@ For Each ToolbarItem In tb
     Else
         ' After the toolbar name has been translated it no longer starts with "MSG", so its number
         ' is read back from the first tagged item instead.
-        If IntNum = 0 Then IntNum = CShort(Val(Mid(chaine, 5, 2)))
+        If tbNum = 0 Then tbNum = CShort(Val(Mid(chaine, 5, 2)))
         num = CShort(Val(Mid(chaine, 7)))
     End If
     If num >= 0 Then
@@ -203,9 +203,9 @@ For Each ToolbarItem In tb
         TranslateToolbar(ToolbarItem.Flyout)
     End If
 Next ToolbarItem
-If IntNum > 0 Then
-    chaine = GetMsg(IntNum)
-    If chaine = "" Then chaine = " MSG" & Format(IntNum, "00")
+If tbNum > 0 Then
+    chaine = GetMsg(tbNum)
+    If chaine = "" Then chaine = " MSG" & Format(tbNum, "00")
     If tb.Name <> chaine Then tb.Name = chaine
 End If
 End Sub
