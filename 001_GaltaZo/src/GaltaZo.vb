@@ -172,8 +172,7 @@ Module GaltaZo
 
         'Chargement des langues
         If bFirst Or Not bInit Then
-            i = 0
-            Language.LoadLanguage(i)
+            Language.LoadLanguage(0)
             If Not dirMenu Is Nothing Then
                 ' This warns when the menu loaded comes from a folder other than the install
                 ' folder.
