@@ -132,8 +132,7 @@ Public Module Macros
         Init(Nothing)
         Const s As String = "Prop"
         If IsDisabled(s) Then Exit Sub
-        Dim i As Int16 = 0
-        EditProp(i)
+        EditProp(0)
     End Sub
 
     <CommandMethod("CNC_Cart")> _
@@ -165,8 +164,7 @@ Public Module Macros
         Init(Nothing)
         Const s As String = "EditBOM"
         If IsDisabled(s) Then Exit Sub
-        Dim i As Int16 = 0
-        EditBOM(i)
+        EditBOM(0)
     End Sub
 
     <CommandMethod("CNC_Labels")> _
