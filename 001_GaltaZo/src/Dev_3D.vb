@@ -436,7 +436,7 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
     Dim msp As Boolean
     Dim savedKVar As Boolean = False
     Dim layer As String
-    Dim pfu_1, pfp_1, pft_1 As Short
+    Dim startmode, devgroup, devtype As Short
     'caution we are in rot pt ref mode(jan04)
     If mode = 2 Then 'renvoie sur le layer de base
         ' uciflag is Short only after a setup call stored UCSICON, and it is cleared after each
@@ -474,16 +474,16 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
 
     'deviens inutile en pap
     If mode = 1 Then  '0=all 1=single 2=rot 3=resed 4=scaled
-        pfu_1 = 0
+        startmode = 0
         layer = "DEVSNAP"
         ' The group field picks which snap layer is lit during point input.
-        pfp_1 = CType(params(0) And MASKU, Short)
+        devgroup = CType(params(0) And MASKU, Short)
         'prevoir les couches auto generer en fct du groupe -a pfts
-        Select Case pfp_1
+        Select Case devgroup
             Case ALIM, ALIM_ELBOW, BOX_ELBOW
-                pft_1 = CType(params(0) And MASKT, Short)
+                devtype = CType(params(0) And MASKT, Short)
                 ' These types get no snap layer name.
-                If pft_1 = 1 Or pft_1 = 3 Or pft_1 = 4 Then
+                If devtype = 1 Or devtype = 3 Or devtype = 4 Then
                     layer = ""
                 End If
             Case FORFUSE, FORMODULAR, FORMGNS, FORFUSE_SWITCH, SINGLE_FEED, MULTI_FEED, WITHPLUG, MEASURE, SPECIALTP, SURGEARREST,
@@ -491,7 +491,7 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
                 If (params(0) And MASKP) <> FUS_INLINE Then
                     layer = "PLUGSNAP"
                     ' Bit 2 of the flags handed to Get3DStart marks a plug-snap device.
-                    pfu_1 = pfu_1 + 2
+                    startmode = startmode + 2
                 End If
         End Select
 
@@ -518,9 +518,9 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
             ' Example: a plug-snap device gives 2 + 4 = 6; any other gives 4, then 4 + 64 = 68
             ' because neither low bit is set.
             If (pf And SLG1) <> 0 Then 'ok ver 0700 attention subtle : gestion du symetrique
-                pfu_1 = pfu_1 + 4
-                If (pfu_1 And 3) = 0 Then
-                    pfu_1 = pfu_1 + 64
+                startmode = startmode + 4
+                If (startmode And 3) = 0 Then
+                    startmode = startmode + 64
                 End If
             End If
         End If
@@ -529,7 +529,7 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
         'NB les devices arrives a ce state ont droit a la primary option: symetrique,+150
 
         'on appelle la boite de saisie 3 d du point
-        If Not ToolsACAD.Get3DStart(pt1, pt2, pt3, pfu_1 + opt) Then  'ok jan04
+        If Not ToolsACAD.Get3DStart(pt1, pt2, pt3, startmode + opt) Then  'ok jan04
             'on remet le layer de base
             On Error Resume Next
             ' Cancelling returns False without pushing a UCS, so the caller skips the insert and
@@ -548,7 +548,7 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
         savedKVar = KVar
 
         ' Comparisons bind tighter than Or, so this tests the group against both flex codes.
-        Dim isFlex As Boolean = pfp_1 = FLEX Or pfp_1 = KVKS_FLEX
+        Dim isFlex As Boolean = devgroup = FLEX Or devgroup = KVKS_FLEX
         ' With a LEG1 entry, the second point must lie within pf of pt1; the prompt repeats until
         ' it does, and a cancel aborts the whole setup.
         If isFlex And FindParam(LEG1, params, pf, dvlst) Then
