@@ -432,7 +432,6 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
     Static plugsnap As Boolean  'ok ver 0700       'ATTENTION la glob unique est KVar
     Dim pf, dvlst As Object
     Dim pt1, pt2, pt3, pt4, tmp4, tmp5 As Object
-    Dim Jc As Short
     Dim msp As Boolean
     Dim savedKVar As Boolean = False
     Dim layer As String
@@ -512,9 +511,8 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
         End If
         On Error GoTo 0
 
-        Jc = INSR
         'met le substrat
-        If FindParam(Jc, params, pf, dvlst) Then
+        If FindParam(INSR, params, pf, dvlst) Then
             ' Example: a plug-snap device gives 2 + 4 = 6; any other gives 4, then 4 + 64 = 68
             ' because neither low bit is set.
             If (pf And SLG1) <> 0 Then 'ok ver 0700 attention subtle : gestion du symetrique
