@@ -392,8 +392,8 @@ Dim dvlst As Object
 Dim test As Boolean
 
 ' Jc and Hc have the values of INSR and REPT.
-Const Jc As Short = 211
-Const Hc As Short = 8192
+Const Jc As Short = INSR
+Const Hc As Short = REPT
 Dim KVar As Boolean
 test = False
 If FindParam(Jc, params, pf, dvlst) Then
