@@ -5,7 +5,7 @@ Partial Module Dev_3D
 
 #Region "INSERT Dev 3D"
     Public Function InsertDev3D(ByRef params As Object, ByVal binv As Boolean) As AcadBlockReference
-        Dim j As Short, i As Short, k As Short, l As Short, zee As Short
+        Dim j As Short, i As Short, k As Short, l As Short, sizemode As Short
         Dim blname As String, msg As String
         Dim w As Object, s2 As Object, pt As Object, ptWcs As Object
         Dim obj() As AcadEntity, blc As AcadBlock
@@ -41,12 +41,12 @@ Partial Module Dev_3D
                 blname = "__Alim3D"
                 If k <> &HE00S Then j = 1
                 If k = &H200S Or k = &H1000S Or k = &H400S Then 'took out 1200 from list above to be constant size (or 600)
-                    zee = 2 'derate size
+                    sizemode = 2 'derate size
                 Else
-                    zee = 1 'scale = size
+                    sizemode = 1 'scale = size
                 End If
-                If k = &HA00S Then zee = 0 'reducers - jut scale on sides that change size - stays constant size on other sides
-                If l = 1 Or l = 4 Or l = 3 Or l = 7 Or l = 8 Then zee = -zee 'vertical orientation or bottom orientation
+                If k = &HA00S Then sizemode = 0 'reducers - jut scale on sides that change size - stays constant size on other sides
+                If l = 1 Or l = 4 Or l = 3 Or l = 7 Or l = 8 Then sizemode = -sizemode 'vertical orientation or bottom orientation
 
             Case &H1600S, &H1800S, &H1A00S, &H1C00S, &H1E00S, &H2000S, &H2200S
 
@@ -87,16 +87,16 @@ Partial Module Dev_3D
             If FindUdev(i, pt) = 0 And i <> params(0) Then
                 If s2 = 0 Then
                     i = 1
-                    If zee < 0 Then i = 0
+                    If sizemode < 0 Then i = 0
                 Else
                     If k = &H3400S Then i = 3 Else i = CShort(j)
-                    If zee > 0 Then i = 0
+                    If sizemode > 0 Then i = 0
                 End If
 
                 For i = i To 1 Step -1
                     UCS("PUSH") 'changed 1/31/13
 
-                    If zee = 0 Or zee = -2 Then 'size will change
+                    If sizemode = 0 Or sizemode = -2 Then 'size will change
                         UCSProfile(GetPathFromParams(params, 0, 0, i))
                     End If
 
@@ -115,7 +115,7 @@ Partial Module Dev_3D
 
                 'HACK TO GO AROUND POLYLINE SIDE EFFECT
                 If j < 10 Then
-                    If zee <> 1 And zee <> -1 Then
+                    If sizemode <> 1 And sizemode <> -1 Then
                         UCSProfile(GetPathFromParams(params, 0, 0, j))
                     End If
                     UCS("ROTZ", , 180, 0)
