@@ -80,7 +80,7 @@ Partial Module Dev_3D
 
         If j >= 1 And j <= 2 And FindParam(217, params, w, s2) Then
             i = w
-            pt = New Object() {CShort(i)}
+            pt = New Object() {i}
 
             ' The companion fitting from param 217 is inserted first, and only when its code
             ' differs from this one, which stops a fitting from inserting itself.
@@ -89,7 +89,7 @@ Partial Module Dev_3D
                     i = 1
                     If sizemode < 0 Then i = 0
                 Else
-                    If k = &H3400S Then i = 3 Else i = CShort(j)
+                    If k = &H3400S Then i = 3 Else i = j
                     If sizemode > 0 Then i = 0
                 End If
 
