@@ -14,12 +14,12 @@ Partial Module Dev_3D
         Dim pw As Double, ph As Double, ents As Object
         Dim o As Object, nv As Object, j As Short, j2 As Short, t As Object
         Dim r As Object, p As AcadPolygonMesh, f As Acad3DFace, pl As Acad3DPolyline
-        Dim c As AcadCircle, ar As String, br As String, bS As Boolean
-        Dim wx As Double, wy As Double, wz As Double, bMoveY As Boolean
+        Dim c As AcadCircle, ar As String, edgeLetter As String, bSupport As Boolean
+        Dim wx As Double, wy As Double, wz As Double, bMove As Boolean
         t = ThisDrawing.Utility.TranslateCoordinates(bl.InsertionPoint, 0, 1)
 
         ents = bl.Explode 'arr
-        bS = (bl.Name = "support")
+        bSupport = (bl.Name = "support")
         Run.Execute("__ProfileMax")
         wx = KVar(0)
         wy = KVar(1)
@@ -42,7 +42,7 @@ Partial Module Dev_3D
         If j < 0 Then Return ents
         ' A support block starts from 100 x 100. Its size can be overridden by "w=" and "h="
         ' values in st.
-        If bS Then
+        If bSupport Then
             wx = 100
             wy = 100
             j2 = InStr(st, "w=")
@@ -62,7 +62,7 @@ Partial Module Dev_3D
         wz = Val(st) / 2
 
         ' When nothing moves, vertices are left unchanged, but the largest X is still tracked.
-        bMoveY = wx <> 0 Or wy <> 0 Or wz <> 0
+        bMove = wx <> 0 Or wy <> 0 Or wz <> 0
 
         ' The profile width and height must be copied into KVar2 here, because the next lines
         ' overwrite KVar with a single number. These are the table values, not the "w="/"h="
@@ -81,7 +81,7 @@ Partial Module Dev_3D
                     Do While j2 >= 0
                         r = ThisDrawing.Utility.TranslateCoordinates(p.Coordinate(j2), 0, 1)
                         If r(0) > KVar Then KVar = r(0)
-                        If bMoveY Then
+                        If bMove Then
                             ' A coordinate within cLive of the insertion point on an axis stays
                             ' put. Any other coordinate moves toward the insertion point by wz, wx
                             ' or wy, whichever side it is on.
@@ -105,22 +105,22 @@ Partial Module Dev_3D
                     f = ents(j)
                     ' The vertex count is the number of coordinates divided by three.
                     j2 = (1 + UBound(f.Coordinates)) \ 3
-                    ar = "" : br = ""
-                    If bS Then
+                    ar = "" : edgeLetter = ""
+                    If bSupport Then
                         ' Each hidden edge of a support face is made visible. If several edges are
-                        ' hidden, the last one checked sets br.
-                        If f.VisibilityEdge1 = False Then br = "U" : f.VisibilityEdge1 = True
-                        If f.VisibilityEdge2 = False Then br = "R" : f.VisibilityEdge2 = True
-                        If f.VisibilityEdge3 = False Then br = "D" : f.VisibilityEdge3 = True
-                        If f.VisibilityEdge4 = False Then br = "L" : f.VisibilityEdge4 = True
-                        If br <> "" Then
+                        ' hidden, the last one checked sets edgeLetter.
+                        If f.VisibilityEdge1 = False Then edgeLetter = "U" : f.VisibilityEdge1 = True
+                        If f.VisibilityEdge2 = False Then edgeLetter = "R" : f.VisibilityEdge2 = True
+                        If f.VisibilityEdge3 = False Then edgeLetter = "D" : f.VisibilityEdge3 = True
+                        If f.VisibilityEdge4 = False Then edgeLetter = "L" : f.VisibilityEdge4 = True
+                        If edgeLetter <> "" Then
                             ar = Left(st, 5)
                             ' If neither case of the edge letter appears in the first five
                             ' characters of st, the face is deleted. Setting j2 = 0 then makes the
                             ' vertex loop run zero times.
-                            If InStr(ar, br) = 0 Then
-                                br = br.ToLower()
-                                If InStr(ar, br) = 0 Then
+                            If InStr(ar, edgeLetter) = 0 Then
+                                edgeLetter = edgeLetter.ToLower()
+                                If InStr(ar, edgeLetter) = 0 Then
                                     f.Delete()
                                     j2 = 0
                                 End If
@@ -135,7 +135,7 @@ Partial Module Dev_3D
                     For j2 = j2 - 1 To 0 Step -1
                         r = ThisDrawing.Utility.TranslateCoordinates(f.Coordinate(j2), 0, 1)
                         If r(0) > KVar Then KVar = r(0)
-                        If bMoveY Then
+                        If bMove Then
                             If Math.Abs(r(0) - t(0)) > cLive Then
                                 If r(0) > t(0) Then r(0) = r(0) - wz Else r(0) = r(0) + wz
                             End If
@@ -197,7 +197,7 @@ Partial Module Dev_3D
                             ' below the insertion point rise by ph - 70 unless "D" is present, and
                             ' points above drop by it unless "U" is present. For example, ph = 100
                             ' gives a shift of 30.
-                            If br = "r" Or br = "l" Then
+                            If edgeLetter = "r" Or edgeLetter = "l" Then
 
                                 If InStr(Left(st, 5), "D") = 0 And r(2) < t(2) Then
                                     r(2) += (ph - 70)
@@ -207,7 +207,7 @@ Partial Module Dev_3D
                                 End If
 
                             End If
-                            If br = "u" Or br = "d" Then
+                            If edgeLetter = "u" Or edgeLetter = "d" Then
                                 If InStr(Left(st, 5), "R") = 0 And r(1) < t(1) Then r(1) += (pw - 70)
                                 If InStr(Left(st, 5), "L") = 0 And r(1) > t(1) Then r(1) -= (pw - 70)
                             End If
@@ -222,7 +222,7 @@ Partial Module Dev_3D
                     For j2 = j2 - 1 To 0 Step -1
                         r = ThisDrawing.Utility.TranslateCoordinates(pl.Coordinate(j2), 0, 1)
                         If r(0) > KVar Then KVar = r(0)
-                        If bMoveY Then
+                        If bMove Then
                             If Math.Abs(r(0) - t(0)) > cLive Then
                                 If r(0) > t(0) Then r(0) = r(0) - wz Else r(0) = r(0) + wz
                             End If
@@ -238,7 +238,7 @@ Partial Module Dev_3D
                     Next
                 Case "AcDbCircle"
                     c = ents(j)
-                    If bMoveY Then
+                    If bMove Then
                         r = ThisDrawing.Utility.TranslateCoordinates(c.Center, 0, 1)
                         If Math.Abs(r(0) - t(0)) > cLive Then
                             If r(0) > t(0) Then r(0) = r(0) - wz Else r(0) = r(0) + wz
