@@ -2,12 +2,12 @@ Partial Module Dev_3D
 
     Public Function GetPathFromParams(ByRef params As Object, ByRef r1 As Short, ByRef r2 As Short, ByRef k As Short)
         Dim valu, typ
-        Dim sv0 As Short = params(0)
+        Dim devcode As Short = params(0)
         ' Even slots hold lengths and odd slots hold direction letters or feedback markers. "?"
         ' marks a slot not yet filled, so there is room for at most seven lengths.
         Dim st As Object = New Object() {0, "?", 0, "?", 0, "?", 0, "?", 0, "?", 0, "?", 0}
         Dim ind As Short = 0
-        Dim indx As Short = 0
+        Dim lastmain As Short = 0
         If FindParam(200, params, valu, typ) Then
             ' The start offset r1 is taken only from the leading lengths.
             st(ind) = valu - r1
@@ -20,8 +20,8 @@ Partial Module Dev_3D
                 If FindParam(201, params, valu, typ) Then
                     ' Only the bits under mask 480 pick the direction. Under the 1024 pattern they
                     ' are shifted first, e.g. 256 becomes 64 ("R") and 160 becomes 96 ("U").
-                    typ = sv0 And 480
-                    If (sv0 And 32256) = 1024 Then
+                    typ = devcode And 480
+                    If (devcode And 32256) = 1024 Then
                         If typ >= 224 Then
                             typ = typ - 224 + 32
                         Else
@@ -38,15 +38,15 @@ Partial Module Dev_3D
                         Case 96, 320, 288
                             st(ind + 1) = "U"
                         Case Else
-                            If sv0 = &H3414 Then
+                            If devcode = &H3414 Then
                                 st(ind + 1) = "R"
                             End If
                     End Select
                     ind += 2
                     st(ind) = valu
-                    ' indx keeps the slot of the latest main length, which later takes additions
+                    ' lastmain keeps the slot of the latest main length, which later takes additions
                     ' and the end offset.
-                    indx = ind
+                    lastmain = ind
                     If FindParam(6, params, valu, typ) Then
                         ' Parameter 6 is appended to the letter as a whole number, e.g. "R"
                         ' becomes "R3".
@@ -64,7 +64,7 @@ Partial Module Dev_3D
             If k = 1 Or k = 2 Then
                 If FindParam(202, params, valu, typ) Then
                     If k = 1 Then
-                        Select Case sv0 And 32736
+                        Select Case devcode And 32736
                             Case &H2E20, &H3140, &H3180
                                 st(ind + 1) = "R"
                             Case &H2E40, &H3120, &H3160
@@ -78,11 +78,11 @@ Partial Module Dev_3D
                         End Select
                         ind += 2
                         st(ind) = valu
-                        indx = ind
+                        lastmain = ind
                     Else
                         ' With k = 2, the 202 value lengthens the last main segment instead of
                         ' opening a new one, and the path ends there.
-                        st(indx) = st(indx) + valu
+                        st(lastmain) = st(lastmain) + valu
                         GoTo line001
                     End If
                     If FindParam(512, params, valu, typ) Then
@@ -95,7 +95,7 @@ Partial Module Dev_3D
                 End If
             End If
             If FindParam(203, params, valu, typ) Then
-                Select Case sv0 And 480
+                Select Case devcode And 480
                     Case 320, 384
                         st(ind + 1) = "R"
                     Case 288, 352
@@ -105,13 +105,13 @@ Partial Module Dev_3D
                     Case 192, 256
                         st(ind + 1) = "U"
                     Case Else
-                        If sv0 = &H3414 Then
+                        If devcode = &H3414 Then
                             st(ind + 1) = "L"
                         End If
                 End Select
                 ind += 2
                 st(ind) = valu
-                indx = ind
+                lastmain = ind
             End If
         End If
 line001:
@@ -120,8 +120,8 @@ line001:
             ReDim Preserve st(0 To ind)
         End If
         ' The end offset r2 is taken only from a positive last main length.
-        If st(indx) > 0 Then
-            st(indx) = st(indx) - r2
+        If st(lastmain) > 0 Then
+            st(lastmain) = st(lastmain) - r2
         End If
         GetPathFromParams = st
     End Function
