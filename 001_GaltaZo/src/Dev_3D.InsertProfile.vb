@@ -18,16 +18,16 @@ Partial Module Dev_3D
         Dim tan As Double
         Dim dist As Double
         Dim ang As Double
-        Dim lastang As String
+        Dim fitname As String
         Dim rt As String
         Dim lastrt As String
-        Dim asoid(0 To 2) As Double
-        Dim ainid(0 To 2) As Double
-        Dim scp As Short
+        Dim linept1(0 To 2) As Double
+        Dim linept2(0 To 2) As Double
+        Dim nvert As Short
         Dim n As Short
         Dim vertidx As Short
         Dim sa() As Double
-        Dim chk As Boolean
+        Dim dashed As Boolean
 
         InsertProfile = False
 
@@ -74,10 +74,10 @@ Partial Module Dev_3D
 
         For k = UBound(mblk) To 0 Step -1
 
-            chk = False
+            dashed = False
             ' This is read before the type test; flagged meshes become dashed lines instead of a
             ' mesh.
-            If mblk(k).color = 4 And Run.CurrentRun(3) = 3 Then chk = True
+            If mblk(k).color = 4 And Run.CurrentRun(3) = 3 Then dashed = True
             If mblk(k).ObjectName <> "AcDbPolygonMesh" Then Continue For
 
             ' Each mesh starts from the saved UCS, so bends applied for one mesh do not carry into
@@ -88,18 +88,18 @@ Partial Module Dev_3D
             o = mblk(k)
 
             If o.MVertexCount = 2 Then
-                scp = o.NVertexCount
+                nvert = o.NVertexCount
 
-                ' Room for n rows of scp vertices with three coordinates each; 3 rows of 4
+                ' Room for n rows of nvert vertices with three coordinates each; 3 rows of 4
                 ' vertices need 36 doubles.
-                ReDim sa(0 To (((n * scp) * 3) - 1))
+                ReDim sa(0 To (((n * nvert) * 3) - 1))
 
                 ' Every row starts as a copy of the section at X = 0, using only its UCS Y and Z,
                 ' so the section is taken to lie in the YZ plane.
-                For j = 0 To scp - 1
+                For j = 0 To nvert - 1
                     pt = ThisDrawing.Utility.TranslateCoordinates(o.Coordinate(j), AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
                     For i = 0 To n - 1
-                        m = ((i * scp) + (j)) * 3
+                        m = ((i * nvert) + (j)) * 3
                         sa(m) = 0
                         sa(m + 1) = pt(1)
                         sa(m + 2) = pt(2)
@@ -135,13 +135,13 @@ Partial Module Dev_3D
                             End If
                         End If
                         If rt = "I" Then
-                            lastang = Mid(vals(i), 2)
+                            fitname = Mid(vals(i), 2)
                         Else
-                            lastang = ""
+                            fitname = ""
                         End If
                     End If
                     If VarType(vals(i)) = vbDouble Then
-                        If lastang <> "" Then
+                        If fitname <> "" Then
                             ' k reaches 0 last, so a fitting is inserted only while the element at
                             ' index 0 is handled. A fitting adds no row and does not move the UCS.
                             If k = 0 Then
@@ -149,17 +149,17 @@ Partial Module Dev_3D
                                 pt(0) = vals(i) - dist
                                 pt(1) = 0
                                 pt(2) = 0
-                                blk = ToolsACAD.Insert(lastang, pt, 1, 0)
+                                blk = ToolsACAD.Insert(fitname, pt, 1, 0)
                                 If Not (blk Is Nothing) Then ExplodeStretch(blk, True, True, "0")
                             End If
-                            lastang = ""
+                            fitname = ""
                         Else
                             ' Row n sits at the current UCS origin. It is sheared for the pending
                             ' bend and converted to world coordinates before the UCS rotates and
                             ' moves, because later rows are read in the new frame.
-                            For vertidx = 0 To scp - 1
+                            For vertidx = 0 To nvert - 1
 
-                                m = ((n * scp) + (vertidx)) * 3
+                                m = ((n * nvert) + (vertidx)) * 3
                                 pt(0) = sa(m)
                                 pt(1) = sa(m + 1)
                                 pt(2) = sa(m + 2)
@@ -189,8 +189,8 @@ Partial Module Dev_3D
 
                 ' The last length's end row is not placed by the loop above, so it is converted
                 ' here.
-                For vertidx = 0 To scp - 1
-                    m = ((n * scp) + (vertidx)) * 3
+                For vertidx = 0 To nvert - 1
+                    m = ((n * nvert) + (vertidx)) * 3
                     pt(0) = sa(m)
                     pt(1) = sa(m + 1)
                     pt(2) = sa(m + 2)
@@ -200,9 +200,9 @@ Partial Module Dev_3D
                     sa(m + 2) = pt(2)
                 Next
                 n = n + 1
-                ReDim Preserve sa(0 To (((n * scp) * 3) - 1))
-                If chk = True Then
-                    If scp = 2 Then
+                ReDim Preserve sa(0 To (((n * nvert) * 3) - 1))
+                If dashed = True Then
+                    If nvert = 2 Then
                         cmd = "ACAD_ISO03W100"
                         ' Item raises an error when the linetype is not loaded, so errors are
                         ' ignored while it is fetched or loaded. If it is still missing, BYLAYER
@@ -219,39 +219,39 @@ Partial Module Dev_3D
                             cmd = "BYLAYER"
                             o.color = 8
                         End If
-                        asoid(0) = sa(0)
-                        asoid(1) = sa(1)
-                        asoid(2) = sa(2)
-                        ainid(0) = sa(3)
-                        ainid(1) = sa(4)
-                        ainid(2) = sa(5)
+                        linept1(0) = sa(0)
+                        linept1(1) = sa(1)
+                        linept1(2) = sa(2)
+                        linept2(0) = sa(3)
+                        linept2(1) = sa(4)
+                        linept2(2) = sa(5)
                         Dim lin As AcadLine
-                        lin = ThisDrawing.ModelSpace.AddLine(asoid, ainid)
+                        lin = ThisDrawing.ModelSpace.AddLine(linept1, linept2)
                         lin.color = o.color
                         lin.Linetype = cmd
                         ' With two vertices per row the stride is 6. Each step draws the side from
                         ' vertex 0, the rung across the next row, and the side back to vertex 1.
                         For vertidx = 0 To n - 2
-                            m = (vertidx * scp) * 3
-                            asoid(0) = sa(m)
-                            asoid(1) = sa(m + 1)
-                            asoid(2) = sa(m + 2)
-                            ainid(0) = sa(m + 6)
-                            ainid(1) = sa(m + 7)
-                            ainid(2) = sa(m + 8)
-                            lin = ThisDrawing.ModelSpace.AddLine(asoid, ainid)
+                            m = (vertidx * nvert) * 3
+                            linept1(0) = sa(m)
+                            linept1(1) = sa(m + 1)
+                            linept1(2) = sa(m + 2)
+                            linept2(0) = sa(m + 6)
+                            linept2(1) = sa(m + 7)
+                            linept2(2) = sa(m + 8)
+                            lin = ThisDrawing.ModelSpace.AddLine(linept1, linept2)
                             lin.color = o.color
                             lin.Linetype = cmd
-                            asoid(0) = sa(m + 9)
-                            asoid(1) = sa(m + 10)
-                            asoid(2) = sa(m + 11)
-                            lin = ThisDrawing.ModelSpace.AddLine(ainid, asoid)
+                            linept1(0) = sa(m + 9)
+                            linept1(1) = sa(m + 10)
+                            linept1(2) = sa(m + 11)
+                            lin = ThisDrawing.ModelSpace.AddLine(linept2, linept1)
                             lin.color = o.color
                             lin.Linetype = cmd
-                            ainid(0) = sa(m + 3)
-                            ainid(1) = sa(m + 4)
-                            ainid(2) = sa(m + 5)
-                            lin = ThisDrawing.ModelSpace.AddLine(asoid, ainid)
+                            linept2(0) = sa(m + 3)
+                            linept2(1) = sa(m + 4)
+                            linept2(2) = sa(m + 5)
+                            lin = ThisDrawing.ModelSpace.AddLine(linept1, linept2)
                             lin.color = o.color
                             lin.Linetype = cmd
                         Next
@@ -259,7 +259,7 @@ Partial Module Dev_3D
                     o.Delete()
                 Else
 
-                    p = ThisDrawing.ModelSpace.Add3DMesh(n, scp, sa)
+                    p = ThisDrawing.ModelSpace.Add3DMesh(n, nvert, sa)
                     p.color = o.color
                     p.Layer = o.Layer
                     p.Linetype = o.Linetype
