@@ -69,8 +69,7 @@ Partial Module Dev_3D
 
         End If
 
-        cmd = "PUSH"
-        ToolsACAD.UCS(cmd, Nothing, Nothing, Nothing)
+        ToolsACAD.UCS("PUSH", Nothing, Nothing, Nothing)
 
         For k = UBound(mblk) To 0 Step -1
 
@@ -82,8 +81,7 @@ Partial Module Dev_3D
 
             ' Each mesh starts from the saved UCS, so bends applied for one mesh do not carry into
             ' the next.
-            cmd = "POP+PUSH"
-            ToolsACAD.UCS(cmd, Nothing, Nothing, Nothing)
+            ToolsACAD.UCS("POP+PUSH", Nothing, Nothing, Nothing)
 
             o = mblk(k)
 
@@ -181,8 +179,7 @@ Partial Module Dev_3D
                                 lastrt = ""
                             End If
                             dist = vals(i)
-                            cmd = "TRANSX"
-                            ToolsACAD.UCS(cmd, dist, Nothing, Nothing)
+                            ToolsACAD.UCS("TRANSX", dist, Nothing, Nothing)
                         End If
                     End If
                 Next
@@ -283,8 +280,7 @@ Partial Module Dev_3D
 
         ' Drops the UCS saved by PUSH. The result is True only after every element has been
         ' handled.
-        cmd = "FORGET"
-        ToolsACAD.UCS(cmd, Nothing, Nothing, Nothing)
+        ToolsACAD.UCS("FORGET", Nothing, Nothing, Nothing)
         InsertProfile = True
 
     End Function
