@@ -5,84 +5,84 @@ Partial Module Dev_3D
         Dim i, j, k As Short
         Dim n As Double
         Dim ucode As String
-        Dim X, p_ As String
-        Dim lgt As Double
-        Dim h As Object
+        Dim rotcmd, fitname As String
+        Dim ang As Double
+        Dim vals As Object
         Dim done As Boolean = False
         ' 8201 is an Object array; any other value is wrapped as a one-element array so the loops
         ' below handle both alike.
         If VarType(dims) = 8201 Then
-            h = dims
+            vals = dims
         Else
-            h = New Object() {dims}
+            vals = New Object() {dims}
         End If
         'remove neg values and count numeric entries
         i = 1
         ' Converts numeric entries to positive Doubles so the later Double test finds them all.
         ' The counter starts at 1, so 1 afterwards means no numeric entry.
-        For k = UBound(h) To 0 Step -1
-            Select Case VarType(h(k))
+        For k = UBound(vals) To 0 Step -1
+            Select Case VarType(vals(k))
                 Case VariantType.Short, VariantType.Integer, VariantType.Single, VariantType.Double
-                    h(k) = System.Math.Abs(CDbl(h(k)))
+                    vals(k) = System.Math.Abs(CDbl(vals(k)))
                     i += 1
                 Case VariantType.Currency, VariantType.Date, VariantType.String
             End Select
         Next
         ' With no numeric entry the list becomes one zero, which gives a single zero translation.
-        If i = 1 Then h = New Object() {0.0}
+        If i = 1 Then vals = New Object() {0.0}
 
         'scan for rots and ints. Turn and perform translations
         i = 0
-        For j = 0 To UBound(h)
+        For j = 0 To UBound(vals)
             ' Direction codes are read only after the first length, so codes before it are
             ' ignored.
-            If VarType(h(j)) = VariantType.String And i > 0 Then
-                ucode = Left(h(j), 1)
+            If VarType(vals(j)) = VariantType.String And i > 0 Then
+                ucode = Left(vals(j), 1)
                 If ucode = "U" Or ucode = "D" Or ucode = "L" Or ucode = "R" Then
-                    X = ""
-                    lgt = Val(Mid(h(j), 2))
-                    If lgt = 0 Then lgt = 90
-                    If lgt = -180 Then lgt = 0
-                    If lgt >= 0 And lgt < 180 Then
+                    rotcmd = ""
+                    ang = Val(Mid(vals(j), 2))
+                    If ang = 0 Then ang = 90
+                    If ang = -180 Then ang = 0
+                    If ang >= 0 And ang < 180 Then
                         ' The turn is 180 minus the given angle: "L" defaults to 90 and turns 90
                         ' degrees, "L45" turns 135. "X-180" gives a 180-degree turn. Angles
                         ' outside 0 to 179 set no rotation.
-                        lgt = Deg2Rad(180 - lgt)
+                        ang = Deg2Rad(180 - ang)
                         If ucode = "L" Or ucode = "R" Then
-                            X = "ROTZ"
+                            rotcmd = "ROTZ"
                         Else
-                            X = "ROTY"
+                            rotcmd = "ROTY"
                         End If
-                        If ucode = "R" Or ucode = "D" Then lgt = -lgt
+                        If ucode = "R" Or ucode = "D" Then ang = -ang
                     End If
                 End If
                 If ucode = "T" Then
-                    lgt = Val(Mid(h(j), 2))
+                    ang = Val(Mid(vals(j), 2))
                     ' A bare "T" twists 180 degrees about X.
-                    If lgt = 0 Then lgt = 180
-                    lgt = Deg2Rad(lgt)
-                    X = "ROTX"
+                    If ang = 0 Then ang = 180
+                    ang = Deg2Rad(ang)
+                    rotcmd = "ROTX"
                 End If
                 ' An "I" entry makes the next length be skipped without translating or counting
                 ' it.
                 If ucode = "I" Then
-                    p_ = Mid(h(j), 2)
+                    fitname = Mid(vals(j), 2)
                 Else
-                    p_ = ""
+                    fitname = ""
                 End If
             End If
-            If VarType(h(j)) = VariantType.Double Then
-                If p_ <> "" Then
-                    p_ = ""
+            If VarType(vals(j)) = VariantType.Double Then
+                If fitname <> "" Then
+                    fitname = ""
                 Else
                     i += 1
                     ' The pending rotation is applied before the following translation and then
                     ' cleared, so it acts only once.
-                    If X <> "" Then
-                        UCS(X, , , lgt)
-                        X = ""
+                    If rotcmd <> "" Then
+                        UCS(rotcmd, , , ang)
+                        rotcmd = ""
                     End If
-                    n = h(j)
+                    n = vals(j)
                     UCS("TRANSX", n)
                 End If
             End If
@@ -91,11 +91,11 @@ Partial Module Dev_3D
         UCSProfile = done
     End Function
     Public Sub MakeBars(ByRef params As Object, ByRef dimp As Object, ByRef dimb As Object, ByRef k As Short)
-        Dim f1, f4, hi, i, lo, ki, ys, mult, pp, wall, wid, ht, lgt, th, ty As Double
+        Dim boxlen, highest, hi, i, lo, ki, ys, mult, pp, wall, wid, ht, lgt, th, ty As Double
         Dim nx(2) As Double
         Dim v, pt As Object
-        Dim done As Boolean
-        Dim last, fx, fi, n As Short
+        Dim drawki As Boolean
+        Dim kicolor, family, holepos, n As Short
         Dim DPV As Short = 204
         ' 10000 marks a side parameter as absent throughout this routine.
         If FindParam(DPV, params, v, pt) = True Then hi = v Else hi = 10000 'hi
@@ -110,12 +110,12 @@ Partial Module Dev_3D
 
         ' The ki box gets flag 4 only when the run flag is set and bit 1 of k is clear. Otherwise
         ' it gets 256.
-        done = Run.CurrentRun(3) <> 3S
-        If done And (k And 1) = 0 Then
-            last = 4
+        drawki = Run.CurrentRun(3) <> 3S
+        If drawki And (k And 1) = 0 Then
+            kicolor = 4
         Else
-            last = 256
-            If (k And 2) = 2 Then done = True
+            kicolor = 256
+            If (k And 2) = 2 Then drawki = True
             If Left(Run.CurrentRun(1), 2) = "KR" Then ki = 10000
         End If
 
@@ -143,7 +143,7 @@ Partial Module Dev_3D
             End If
         End If
 
-        fx = params(0) And &H7E00S
+        family = params(0) And &H7E00S
         nx(0) = 0
         nx(2) = 0
         lgt = dimb(0)
@@ -168,10 +168,10 @@ Partial Module Dev_3D
                 ' them at 15 and -15.
                 nx(2) = nx(2) + (th - pp) / 2
             End If
-            If (Run.CurrentRun(1) = "KHF") And (Not fx = &H600 Or KVar3) Then
-                fi = 0
+            If (Run.CurrentRun(1) = "KHF") And (Not family = &H600 Or KVar3) Then
+                holepos = 0
             Else
-                fi = 1
+                holepos = 1
             End If
 
             ' Bit 4 swaps wall and thickness and moves the spread onto Z. pp=100 keeps the
@@ -184,32 +184,32 @@ Partial Module Dev_3D
                 nx(2) = ty
                 ty = 0
                 pp = 100
-                fi = 5
+                holepos = 5
             End If
-            If (k And 16) = 16 Then fi = 0
+            If (k And 16) = 16 Then holepos = 0
 
             If UBound(dimb) >= 4 Then nx(2) += dimb(4)
 
             While n >= 1
                 If hi <> 10000 Then
                     nx(1) = hi + ty
-                    MakeBox(nx, lgt, wall, th, 256, fi)
+                    MakeBox(nx, lgt, wall, th, 256, holepos)
                 End If
                 If lo <> 10000 Then
                     nx(1) = lo + ty
-                    MakeBox(nx, lgt, wall, th, 256, fi)
+                    MakeBox(nx, lgt, wall, th, 256, holepos)
                 End If
                 If i <> 10000 Then
                     nx(1) = i + ty
-                    MakeBox(nx, lgt, wall, th, 256, fi)
+                    MakeBox(nx, lgt, wall, th, 256, holepos)
                 End If
-                If done And ki <> 10000 Then
+                If drawki And ki <> 10000 Then
                     nx(1) = ki + ty
-                    MakeBox(nx, lgt, wall, th, last, fi)
+                    MakeBox(nx, lgt, wall, th, kicolor, holepos)
                 End If
                 If ys <> 10000 Then
                     nx(1) = ys + ty
-                    MakeBox(nx, lgt, wall, th, 256, fi)
+                    MakeBox(nx, lgt, wall, th, 256, holepos)
                 End If
                 If pp > 1 And n > 1 Then
                     If (k And 4) = 4 Then
@@ -223,7 +223,7 @@ Partial Module Dev_3D
             End While
 
             If Left(Run.CurrentRun(1), 2) = "KT" Then
-                If (fx = &H600) And ((params(0) And &H1E0S) <> &HE0S) Then
+                If (family = &H600) And ((params(0) And &H1E0S) <> &HE0S) Then
                     DPV = 215
                     If FindParam(DPV, params, v, pt) = True Then
                         If v = 2 Or v = 3 Then
@@ -236,8 +236,8 @@ Partial Module Dev_3D
                         MakeBox(nx, lgt, wall, th, 256, 0)
                     End If
                 End If
-                If fx = &H200 Or fx = &H400 Then
-                    If Not done Then ki = -i
+                If family = &H200 Or family = &H400 Then
+                    If Not drawki Then ki = -i
                     nx(1) = ki - 45
                 End If
             End If
@@ -271,17 +271,17 @@ Partial Module Dev_3D
                 nx(1) = (i - dimb(5)) / 2
                 MakeBox(nx, wall, dimb(5) - i, th, 256, 3)
             End If
-            If done And ki <> 10000 And ki < 0 Then
+            If drawki And ki <> 10000 And ki < 0 Then
                 nx(0) = 0
                 nx(1) = -3 * mult
-                MakeBox(nx, dimb(3) - mult, wall, th, last, 0)
+                MakeBox(nx, dimb(3) - mult, wall, th, kicolor, 0)
                 nx(0) = dimb(3) - mult
                 nx(1) = (ki - dimb(5)) / 2 - mult
-                MakeBox(nx, wall, dimb(5) - ki - (2 * mult), th, last, 3)
+                MakeBox(nx, wall, dimb(5) - ki - (2 * mult), th, kicolor, 3)
             End If
         End If
 
-        f1 = -dimp(0)
+        boxlen = -dimp(0)
         wid = dimp(1)
         ht = dimp(2)
         nx(0) = 0 : nx(1) = 0 : nx(2) = 0
@@ -290,20 +290,20 @@ Partial Module Dev_3D
         ' never drops below 0.
         If wid < 0 Then
             mult = 10000
-            f4 = 0
+            highest = 0
             If i < mult Then mult = i
-            If i > f4 And i <> 10000 Then f4 = i
+            If i > highest And i <> 10000 Then highest = i
             If lo < mult Then mult = lo
-            If lo > f4 And lo <> 10000 Then f4 = lo
+            If lo > highest And lo <> 10000 Then highest = lo
             If ki < mult Then mult = ki
-            If ki > f4 And ki <> 10000 Then f4 = ki
+            If ki > highest And ki <> 10000 Then highest = ki
             If ys < mult Then mult = ys
-            If ys > f4 And ys <> 10000 Then f4 = ys
+            If ys > highest And ys <> 10000 Then highest = ys
             If hi < mult Then mult = hi
-            If hi > f4 And hi <> 10000 Then f4 = hi
+            If hi > highest And hi <> 10000 Then highest = hi
             If mult <> 10000 Then
-                wid = f4 - mult - 2 * wid
-                nx(1) = (f4 + mult) / 2
+                wid = highest - mult - 2 * wid
+                nx(1) = (highest + mult) / 2
             Else
                 wid = 0
             End If
@@ -312,7 +312,7 @@ Partial Module Dev_3D
         ' A negative height is the bar thickness plus 2*|ht|.
         If ht < 0 Then ht = dimb(2) - 2 * ht
         If wid > 0 Then
-            MakeBox(nx, f1, wid, ht, 256, 0)
+            MakeBox(nx, boxlen, wid, ht, 256, 0)
             ' The circle centre is taken at the rotated UCS origin and converted to world
             ' coordinates. POP then restores the previous UCS.
             UCS("PUSH+ROTY", , -90, 0)
