@@ -8,7 +8,6 @@ Partial Module Dev_3D
         Dim rotcmd, fitname As String
         Dim ang As Double
         Dim vals As Object
-        Dim done As Boolean = False
         ' 8201 is an Object array; any other value is wrapped as a one-element array so the loops
         ' below handle both alike.
         If VarType(dims) = 8201 Then
@@ -87,8 +86,7 @@ Partial Module Dev_3D
                 End If
             End If
         Next
-        done = True
-        UCSProfile = done
+        UCSProfile = True
     End Function
     Public Sub MakeBars(ByRef params As Object, ByRef dimp As Object, ByRef dimb As Object, ByRef k As Short)
         Dim boxlen, highest, hi, i, lo, ki, ys, mult, pp, wall, wid, ht, lgt, th, ty As Double
@@ -96,17 +94,12 @@ Partial Module Dev_3D
         Dim v, pt As Object
         Dim drawki As Boolean
         Dim kicolor, family, holepos, n As Short
-        Dim DPV As Short = 204
         ' 10000 marks a side parameter as absent throughout this routine.
-        If FindParam(DPV, params, v, pt) = True Then hi = v Else hi = 10000 'hi
-        DPV = 205
-        If FindParam(DPV, params, v, pt) = True Then lo = v Else lo = 10000 'lo
-        DPV = 206
-        If FindParam(DPV, params, v, pt) = True Then i = v Else i = 10000 'i
-        DPV = 207
-        If FindParam(DPV, params, v, pt) = True Then ki = v Else ki = 10000 'ki
-        DPV = 219
-        If FindParam(DPV, params, v, pt) = True Then ys = v Else ys = 10000 'ys
+        If FindParam(204, params, v, pt) = True Then hi = v Else hi = 10000 'hi
+        If FindParam(205, params, v, pt) = True Then lo = v Else lo = 10000 'lo
+        If FindParam(206, params, v, pt) = True Then i = v Else i = 10000 'i
+        If FindParam(207, params, v, pt) = True Then ki = v Else ki = 10000 'ki
+        If FindParam(219, params, v, pt) = True Then ys = v Else ys = 10000 'ys
 
         ' The ki box gets flag 4 only when the run flag is set and bit 1 of k is clear. Otherwise
         ' it gets 256.
@@ -224,8 +217,7 @@ Partial Module Dev_3D
 
             If Left(Run.CurrentRun(1), 2) = "KT" Then
                 If (family = &H600) And ((params(0) And &H1E0S) <> &HE0S) Then
-                    DPV = 215
-                    If FindParam(DPV, params, v, pt) = True Then
+                    If FindParam(215, params, v, pt) = True Then
                         If v = 2 Or v = 3 Then
                             nx(1) = hi / 2
                         Else
