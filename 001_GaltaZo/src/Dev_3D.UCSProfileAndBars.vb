@@ -8,9 +8,9 @@ Partial Module Dev_3D
         Dim rotcmd, fitname As String
         Dim ang As Double
         Dim vals As Object
-        ' 8201 is an Object array; any other value is wrapped as a one-element array so the loops
+        ' An Object array is used as it is; any other value is wrapped as a one-element array so the loops
         ' below handle both alike.
-        If VarType(dims) = 8201 Then
+        If VarType(dims) = (VariantType.Array Or VariantType.Object) Then
             vals = dims
         Else
             vals = New Object() {dims}
