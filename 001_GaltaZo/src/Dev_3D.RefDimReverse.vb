@@ -48,10 +48,10 @@ Partial Module Dev_3D
         ' The low 12 bits are an upper limit for CurrentRun(2) and the high 4 bits must equal
         ' CurrentRun(3); zero disables either test. For example, &H3050 allows CurrentRun(2) up to
         ' 80 with CurrentRun(3) = 3.
-        Dim layer As Short = KVar(i + 1) And &HFFF
-        If (layer > 0) And (CurrentRun(2) > layer) Then j = 0
-        layer = KVar(i + 1) \ &H1000
-        If (layer > 0) And (CurrentRun(3) <> layer) Then j = 0
+        Dim limit As Short = KVar(i + 1) And &HFFF
+        If (limit > 0) And (CurrentRun(2) > limit) Then j = 0
+        limit = KVar(i + 1) \ &H1000
+        If (limit > 0) And (CurrentRun(3) <> limit) Then j = 0
 
         If n = j Then
           sLayer = KVar(i + 2)
@@ -83,9 +83,9 @@ Partial Module Dev_3D
     Dim i, nC, nD As Short
     Dim d1(3) As Short, d2(3) As Double
     Dim sR As String, sN As String
-    Dim sLayer As String
+    Dim sProd As String
 
-    sLayer = Left(CurrentRun(1), 2)
+    sProd = Left(CurrentRun(1), 2)
     nD = CurrentRun(3)
     ' Values of 40 or more count as 4. With nD = 3 the fourth distance is left out, and nD = 5
     ' adds s.
@@ -101,7 +101,7 @@ Partial Module Dev_3D
         If Not FindParam(200 + i, params, vResult, vResult2) Then Exit For
         d1(i) = vResult
       Next
-      If ((params(0) And &H7E00S) = &H600S) And (sLayer <> "KR") Then i = 0
+      If ((params(0) And &H7E00S) = &H600S) And (sProd <> "KR") Then i = 0
 
       If i = 1 Then
         sR = "l=" & Format(d1(0), "0")
@@ -145,7 +145,7 @@ Partial Module Dev_3D
         If bDist Then
           If sR <> "" Then sR += ","
 
-          If sLayer = "KT" Then
+          If sProd = "KT" Then
             If Left(sR, 2) = "l=" Then sR = "a=" & Mid(sR, 3)
 
             i = params(0) And &H1E0S
@@ -172,7 +172,7 @@ Partial Module Dev_3D
               If nD <> 3 Then sR += ",m=" & Format(d2(2) - d2(3), "0")
             End If
 
-          ElseIf sLayer = "KR" Then
+          ElseIf sProd = "KR" Then
 
             i = params(0) And &H1E0S
             If ((params(0) And &H7E00S) = &H600S) And (i = 160 Or i = 320) Then
@@ -200,7 +200,7 @@ Partial Module Dev_3D
         sR += "W=" & Format(vResult, "")
       End If
 
-      bHeight = (sLayer = "KH")
+      bHeight = (sProd = "KH")
       ' d1 now holds the parameter ids &H80, &H100 and &H200, and d1(3) holds the value. bDist
       ' becomes a first-item flag so the "7=" prefix is written only once.
       d1(0) = &H80 : d1(1) = &H100 : d1(2) = &H200 : bDist = True
@@ -276,61 +276,61 @@ Partial Module Dev_3D
   Sub ReverseParams(ByRef params As Object)
 
     Dim i, j, n As Short
-    Dim n2, n4, n5, n6 As Short
+    Dim n2, off2, off3, off1 As Short
     Dim vResult, vResult2 As Object
 
     ' The code is split into three fields, bits 9-14, 5-8 and 0-4, and these are rebuilt in the
     ' same way at 297.
-    Dim iData1 As Short = params(0) And &H7E00S
-    Dim iData4 As Short = params(0) And &H1E0S
-    Dim iData3 As Short = params(0) And &H1FS
-    Dim vUB13 As Object = New Object() {0}
+    Dim iFamily As Short = params(0) And &H7E00S
+    Dim iKind As Short = params(0) And &H1E0S
+    Dim iOrient As Short = params(0) And &H1FS
+    Dim pairs As Object = New Object() {0}
     ' The first element is a count, followed by pairs; a value equal to either member of a pair is
     ' swapped for the other one. Values not in the table stay unchanged.
-    Select Case iData1
-      Case 10752, 11264 : vUB13 = New Object() {2, &H20S, &H40S}
-      Case 11776 : vUB13 = New Object() {2, &H60S, &H80S}
-      Case 12288 : vUB13 = New Object() {8, &HA0S, &H140S, &HC0S, &H180S, &HE0S, &H120S, &H100S, &H160S}
-      Case 12800 : vUB13 = New Object() {8, &HA0S, &H180S, &HC0S, &H140S, &HE0S, &H160S, &H100S, &H120S}
-      Case 1024 : vUB13 = New Object() {4, &H60S, &H80S, &HE0S, &H100S}
+    Select Case iFamily
+      Case 10752, 11264 : pairs = New Object() {2, &H20S, &H40S}
+      Case 11776 : pairs = New Object() {2, &H60S, &H80S}
+      Case 12288 : pairs = New Object() {8, &HA0S, &H140S, &HC0S, &H180S, &HE0S, &H120S, &H100S, &H160S}
+      Case 12800 : pairs = New Object() {8, &HA0S, &H180S, &HC0S, &H140S, &HE0S, &H160S, &H100S, &H120S}
+      Case 1024 : pairs = New Object() {4, &H60S, &H80S, &HE0S, &H100S}
     End Select
-    i = vUB13(0)
+    i = pairs(0)
     Do While i >= 1
-      If iData4 = vUB13(i) Then
-        iData4 = vUB13(i - 1) : Exit Do
-      ElseIf iData4 = vUB13(i - 1) Then
-        iData4 = vUB13(i) : Exit Do
+      If iKind = pairs(i) Then
+        iKind = pairs(i - 1) : Exit Do
+      ElseIf iKind = pairs(i - 1) Then
+        iKind = pairs(i) : Exit Do
       End If
       i -= 2
     Loop
 
-    vUB13 = New Object() {0}
-    Select Case iData1
+    pairs = New Object() {0}
+    Select Case iFamily
       Case 11264
-        vUB13 = New Object() {4, &H7S, &H8S, &H9S, &HAS}
+        pairs = New Object() {4, &H7S, &H8S, &H9S, &HAS}
       Case 512, 1024, 1536, 2048, 3072, 4096, 4608, 5120
-        vUB13 = New Object() {10, &H8S, &H9S, &H7S, &HAS, &H3S, &H5S, &H4S, &H6S, &H1S, &H2S}
+        pairs = New Object() {10, &H8S, &H9S, &H7S, &HAS, &H3S, &H5S, &H4S, &H6S, &H1S, &H2S}
     End Select
-    i = vUB13(0)
+    i = pairs(0)
     Do While i >= 1
-      If iData3 = vUB13(i) Then
-        iData3 = vUB13(i - 1) : Exit Do
-      ElseIf iData3 = vUB13(i - 1) Then
-        iData3 = vUB13(i) : Exit Do
+      If iOrient = pairs(i) Then
+        iOrient = pairs(i - 1) : Exit Do
+      ElseIf iOrient = pairs(i - 1) Then
+        iOrient = pairs(i) : Exit Do
       End If
       i -= 2
     Loop
     ' Unlike the &H1E0 field, a low field that is not listed is cleared.
-    If i < 1 Then iData3 = 0
+    If i < 1 Then iOrient = 0
 
-    i = iData1 + iData4 + iData3
+    i = iFamily + iKind + iOrient
     ' The mirrored code is stored only when FindUdev returns 0.
     If FindUdev(i, Nothing) = 0 Then params(0) = i
     j = 0 : i = 0 : n = 0 : n2 = 0
     ' All offsets are read before any update, so every swap below works from the original values.
-    If FindParam(&H80S, params, vResult, vResult2) Then n6 = vResult Else n6 = 0
-    If FindParam(&H100S, params, vResult, vResult2) Then n4 = vResult Else n4 = 0
-    If FindParam(&H200S, params, vResult, vResult2) Then n5 = vResult Else n5 = 0
+    If FindParam(&H80S, params, vResult, vResult2) Then off1 = vResult Else off1 = 0
+    If FindParam(&H100S, params, vResult, vResult2) Then off2 = vResult Else off2 = 0
+    If FindParam(&H200S, params, vResult, vResult2) Then off3 = vResult Else off3 = 0
     If FindParam(200, params, vResult, vResult2) Then
       j = vResult
       If FindParam(201, params, vResult, vResult2) Then
@@ -340,7 +340,7 @@ Partial Module Dev_3D
           If FindParam(203, params, vResult, vResult2) Then
             n2 = vResult
 
-            If iData1 = 12800 Then
+            If iFamily = 12800 Then
 
               UpdateParam(200, params, n2, 0)
               UpdateParam(203, params, j, 0)
@@ -359,15 +359,15 @@ Partial Module Dev_3D
 
           UpdateParam(200, params, n, 0)
           UpdateParam(202, params, j, 0)
-          If n6 > 0 Then
-            ' The offset moves to the opposite end and is measured from it (j - n6).
+          If off1 > 0 Then
+            ' The offset moves to the opposite end and is measured from it (j - off1).
             UpdateParam(&H80S, params, Nothing, Nothing)
-            UpdateParam(&H200S, params, j - n6, 0)
+            UpdateParam(&H200S, params, j - off1, 0)
           End If
-          If n4 > 0 Then UpdateParam(&H100S, params, i - n4, 0)
-          If n5 > 0 Then
-            If n6 <= 0 Then UpdateParam(&H200S, params, Nothing, Nothing)
-            UpdateParam(&H80S, params, n - n5, 0)
+          If off2 > 0 Then UpdateParam(&H100S, params, i - off2, 0)
+          If off3 > 0 Then
+            If off1 <= 0 Then UpdateParam(&H200S, params, Nothing, Nothing)
+            UpdateParam(&H80S, params, n - off3, 0)
           End If
 
           Return
@@ -376,21 +376,21 @@ Partial Module Dev_3D
           UpdateParam(200, params, i, 0)
           UpdateParam(201, params, j, 0)
 
-          If n6 > 0 Then
+          If off1 > 0 Then
             UpdateParam(&H80S, params, Nothing, Nothing)
-            UpdateParam(&H100S, params, j - n6, 0)
+            UpdateParam(&H100S, params, j - off1, 0)
           End If
-          If n4 > 0 Then
-            If n6 <= 0 Then UpdateParam(&H100S, params, Nothing, Nothing)
-            UpdateParam(&H80S, params, i - n4, 0)
+          If off2 > 0 Then
+            If off1 <= 0 Then UpdateParam(&H100S, params, Nothing, Nothing)
+            UpdateParam(&H80S, params, i - off2, 0)
           End If
 
           Return
         End If
 
-      ElseIf n6 > 0 Then
+      ElseIf off1 > 0 Then
 
-        UpdateParam(&H80S, params, j - n6, Nothing)
+        UpdateParam(&H80S, params, j - off1, Nothing)
 
       End If
     End If
