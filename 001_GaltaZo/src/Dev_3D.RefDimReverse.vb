@@ -280,7 +280,7 @@ Partial Module Dev_3D
     Dim vResult, vResult2 As Object
 
     ' The code is split into three fields, bits 9-14, 5-8 and 0-4, and these are rebuilt in the
-    ' same way at 297.
+    ' same way.
     Dim iFamily As Short = params(0) And &H7E00S
     Dim iKind As Short = params(0) And &H1E0S
     Dim iOrient As Short = params(0) And &H1FS
