@@ -705,7 +705,7 @@ L1:     If Err.Number <> 0 Then
 
         y = ThisDrawing.Utility.TranslateCoordinates(a, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
 
-        Dim y1, y2 As Object
+        Dim y1 As Object
 
         If xml = False Or (mode And (ST_N Or ST_FLOOR Or ST_Z)) <> 0 Then
 
@@ -721,11 +721,7 @@ L1:     If Err.Number <> 0 Then
 
             ' Turns the pushed UCS so its X axis points along the old Y and its Y axis along the
             ' old Z.
-            y0 = PT010
-            y2 = PT001
-            UCS("", Nothing, y0, y2)
-            PT001 = y2
-            PT010 = y0
+            UCS("", Nothing, PT010, PT001)
 
             'CALCULATE PLUGSNAP ORIENTATION
 
