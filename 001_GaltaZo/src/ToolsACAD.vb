@@ -387,14 +387,14 @@ L1:
         Dim ent, ents() As AcadEntity
         Dim i, j, k As Short
 
-        Dim b As Boolean
+        Dim bconst As Boolean
         Dim found As Boolean
 
-        Dim textstring As String
-        Dim usedogicon As Boolean = False
+        Dim pattern As String
+        Dim onscreen As Boolean = False
 
         If Right(typ, 3) = "sel" Then
-            usedogicon = True
+            onscreen = True
             typ = Left(typ, Len(typ) - 3)
         End If
 
@@ -415,15 +415,15 @@ L1:
 
             Case "BOM"
                 If name = "" Then
-                    textstring = "BOM_*"
+                    pattern = "BOM_*"
                 Else
-                    textstring = "BOM_" & name
+                    pattern = "BOM_" & name
                 End If
-                filter = New Object() {0, "INSERT", 2, textstring}
+                filter = New Object() {0, "INSERT", 2, pattern}
 
             Case "DEVLABEL"
                 filter = New Object() {0, "INSERT", 2, "`*L*"}
-                b = True
+                bconst = True
                 If Left(name, 2) = "H:" Then
                     tag = New Object() {"DEV", Mid(name, 3)}
                 Else
@@ -432,7 +432,7 @@ L1:
 
             Case "DEVSUPP"
                 filter = New Object() {0, "INSERT", 2, "`*S*"}
-                b = True
+                bconst = True
                 If Left(name, 2) = "H:" Then
                     tag = New Object() {"DEV", Mid(name, 3)}
                 Else
@@ -446,7 +446,7 @@ L1:
 
         ' The set uses the shared name from SelectionSet, so the next call deletes a set returned
         ' earlier.
-        ss = SelectionSet("", filter, usedogicon)
+        ss = SelectionSet("", filter, onscreen)
 
         If Not tag Is Nothing And Not ss.Count = 0 Then
             ReDim ents(ss.Count - 1)
@@ -455,7 +455,7 @@ L1:
             For Each ent In ss
                 ' Device labels and supports are matched on constant attributes, the others on
                 ' ordinary ones.
-                If b Then
+                If bconst Then
                     atts = ent.GetConstantAttributes()
                 Else
                     atts = ent.GetAttributes()
@@ -526,7 +526,7 @@ L1:
         Dim ucscount As Short = 0
         Dim autorotate As Boolean = False
 
-        Dim nsg As String
+        Dim msg As String
 
         Get3DStart = False
 
@@ -544,9 +544,9 @@ L1:
         Dim snapon As Boolean = False
 
         If (mode And ST_FLEX) Then
-            nsg = Language.GetMsg(10005)
+            msg = Language.GetMsg(10005)
         Else
-            nsg = Language.GetMsg(10001)
+            msg = Language.GetMsg(10001)
         End If
 
         ' Only running snap bit 4 is active for the first pick, unless ST_N or ST_FLOOR is set,
@@ -559,7 +559,7 @@ L1:
 
         ThisDrawing.SetVariable("OSMODE", xml)
 
-        orig = GetPoint(Nothing, vbLf & nsg & " ")
+        orig = GetPoint(Nothing, vbLf & msg & " ")
 
 
         If (mode And (ST_AUTO Or ST_TAPOFF)) Then
@@ -569,7 +569,7 @@ L1:
             Dim dms As AcadBlock
             Dim ae As AcadEntity
             Dim plugsnap As AcadBlockReference
-            Dim fun As String
+            Dim snapname As String
             Dim azim As Double
             Dim coord As Object
 
@@ -583,8 +583,8 @@ L1:
                         For Each ae In dms
                             If ae.ObjectName = "AcDbBlockReference" Then
                                 plugsnap = ae
-                                fun = UCase(ae.name)
-                                If fun = "PLUGSNAP" Or fun = "DEVSNAP1" Or fun = "DEVSNAP2" Then
+                                snapname = UCase(ae.name)
+                                If snapname = "PLUGSNAP" Or snapname = "DEVSNAP1" Or snapname = "DEVSNAP2" Then
                                     ' The snap block's insertion point is in the device block's
                                     ' own coordinates; it is mapped to world so it can be compared
                                     ' with the pick.
@@ -622,7 +622,7 @@ L1:
             End If
 
             If snapon Then
-                If fun = "DEVSNAP1" Then autorotate = True 'auto rotate device until 12 o'clock
+                If snapname = "DEVSNAP1" Then autorotate = True 'auto rotate device until 12 o'clock
                 'translate x and y points
                 x(0) += orig(0)
                 x(1) += orig(1)
@@ -657,21 +657,21 @@ L1:
         xml = ThisDrawing.Utility.TranslateCoordinates(orig, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
 
         ThisDrawing.SetVariable("OSMODE", 0)
-        nsg = Language.GetMsg(10002)
+        msg = Language.GetMsg(10002)
         If (mode And ST_FLOOR) Then
-            Tools.Format1(nsg, Language.GetMsg(10006) & " ")
+            Tools.Format1(msg, Language.GetMsg(10006) & " ")
             ' With ST_FLOOR any error while asking for the direction goes to L1, which puts x 1000
             ' units above orig along world Z and continues; Resume clears the error so the check
             ' passes on the second visit.
             On Error GoTo L1
         Else
-            Tools.Format1(nsg, "")
+            Tools.Format1(msg, "")
         End If
 
-        x = GetPoint(xml, vbLf & nsg & " ")
+        x = GetPoint(xml, vbLf & msg & " ")
         While Tools.TooClosed(orig, x)
             ThisDrawing.Utility.Prompt(vbLf & Language.GetMsg(10003))
-            x = GetPoint(xml, vbLf & nsg & " ")
+            x = GetPoint(xml, vbLf & msg & " ")
         End While
 
 L1:     If Err.Number <> 0 Then
@@ -684,12 +684,12 @@ L1:     If Err.Number <> 0 Then
 
         On Error GoTo L8
         y0 = ThisDrawing.Utility.TranslateCoordinates(orig, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
-        Dim xml0 As Object = ThisDrawing.Utility.TranslateCoordinates(x, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
+        Dim xucs As Object = ThisDrawing.Utility.TranslateCoordinates(x, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
 
         ' a is x-orig turned 90 degrees in the UCS XY plane and added to orig; e.g. orig (0,0,0)
         ' and x at (10,0,5) give a = (0,10,0).
-        a(0) = y0(0) - (xml0(1) - y0(1))
-        a(1) = y0(1) + (xml0(0) - y0(0))
+        a(0) = y0(0) - (xucs(1) - y0(1))
+        a(1) = y0(1) + (xucs(0) - y0(0))
         a(2) = y0(2)
 
         ' When x lies straight along UCS Z the turned point coincides with orig; one unit along
@@ -705,14 +705,14 @@ L1:     If Err.Number <> 0 Then
 
         y = ThisDrawing.Utility.TranslateCoordinates(a, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
 
-        Dim y1 As Object
+        Dim isfloor As Object
 
         If xml = False Or (mode And (ST_N Or ST_FLOOR Or ST_Z)) <> 0 Then
 
             If (mode And ST_FLOOR) Then
-                y1 = True
+                isfloor = True
             Else
-                y1 = False
+                isfloor = False
             End If
 
             ThisDrawing.SetVariable("UCSICON", 0)
@@ -728,18 +728,18 @@ L1:     If Err.Number <> 0 Then
             xml = ThisDrawing.Utility.TranslateCoordinates(orig, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
 
             If (mode And ST_Z) Then
-                nsg = Language.GetMsg(10002)
-                Tools.Format1(nsg, "")
-            ElseIf y1 Then
-                nsg = Language.GetMsg(10007)
+                msg = Language.GetMsg(10002)
+                Tools.Format1(msg, "")
+            ElseIf isfloor Then
+                msg = Language.GetMsg(10007)
             Else
-                nsg = Language.GetMsg(10004)
+                msg = Language.GetMsg(10004)
             End If
 
-            y = GetPoint(xml, vbLf & nsg & " ")
+            y = GetPoint(xml, vbLf & msg & " ")
             While Tools.TooClosed(orig, y)
                 ThisDrawing.Utility.Prompt(vbLf & Language.GetMsg(10003))
-                y = GetPoint(xml, vbLf & nsg & " ")
+                y = GetPoint(xml, vbLf & msg & " ")
             End While
 
             ' The roll angle in radians depends on the run type and the floor flag; it is passed
@@ -747,25 +747,25 @@ L1:     If Err.Number <> 0 Then
             ' point, which UCS rejects, so no roll is applied.
             Select Case Left$(Run.CurrentRun(1), 2)
                 Case "KH"
-                    If y1 Then
+                    If isfloor Then
                         xml = PI / 2
                     Else
                         xml = 0
                     End If
                 Case "KT"
-                    If y1 Then
+                    If isfloor Then
                         xml = -PI / 2
                     Else
                         xml = 0
                     End If
                 Case "KV", "KR"
-                    If y1 Then
+                    If isfloor Then
                         xml = PI / 2
                     Else
                         xml = PI
                     End If
                 Case "KS"
-                    If y1 Then
+                    If isfloor Then
                         xml = 0
                     Else
                         xml = -PI / 2
@@ -898,7 +898,7 @@ L8:
         Dim cmd As String
         Dim r As Double
         Dim acUcs As AcadUCS
-        Dim xux, xuy, xuz As Object
+        Dim org, xaxis, yaxis As Object
         Dim usr As AcadUCS
         Dim i As Short
 
@@ -913,15 +913,15 @@ L8:
         End If
 
         acUcs = GetUCS() 'get active UCS
-        xux = acUcs.Origin
-        xuy = acUcs.XVector
-        xuz = acUcs.YVector
+        org = acUcs.Origin
+        xaxis = acUcs.XVector
+        yaxis = acUcs.YVector
 
         ' Copies of the active system; PUSH saves these, so the entry saved is always the state
         ' before this call changes anything.
-        Dim u As Object = xux.clone
-        Dim v As Object = xuy.clone
-        Dim w As Object = xuz.clone
+        Dim u As Object = org.clone
+        Dim v As Object = xaxis.clone
+        Dim w As Object = yaxis.clone
 
         cmd = kw
 
@@ -932,18 +932,18 @@ L8:
                 If ucscount = 0 Then Exit Function 'nothing todo
                 ucscount -= 1
                 For i = 0 To 2
-                    xux(i) = ucsm(ucscount, 0, i)
-                    xuy(i) = ucsm(ucscount, 1, i)
-                    xuz(i) = ucsm(ucscount, 2, i)
+                    org(i) = ucsm(ucscount, 0, i)
+                    xaxis(i) = ucsm(ucscount, 1, i)
+                    yaxis(i) = ucsm(ucscount, 2, i)
                 Next
                 ' With POPUSH the slot just popped is refilled by PUSH with the active system from
                 ' before the pop, while the operation below starts from the popped values.
                 If Left$(kw, 6) = "POPUSH" Then 'pop and push UCS (pop, transform or rotate, then push)
                     cmd = Mid$(cmd, 3)
                 Else
-                    u = xux 'default parameter XML
-                    v = xuy 'default parameter XUY
-                    w = xuz 'default parameter XUZ
+                    u = org 'default parameter org
+                    v = xaxis 'default parameter xaxis
+                    w = yaxis 'default parameter yaxis
                     ' "POP" alone leaves cmd empty, so the block further down applies the popped
                     ' values unchanged.
                     cmd = Mid$(cmd, 5)
@@ -982,9 +982,9 @@ L8:
         ' UCS.
         If VarType(orig) = (vbArray Or vbDouble) Then
             If cmd = "WCS" Then
-                xux = orig
+                org = orig
             Else
-                xux = ThisDrawing.Utility.TranslateCoordinates(orig, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+                org = ThisDrawing.Utility.TranslateCoordinates(orig, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
             End If
         End If
 
@@ -994,7 +994,7 @@ L8:
             ' with 50 lifts the origin 50 units along UCS Z.
             If (VarType(orig) And vbArray) Then Exit Function
 
-            u = ThisDrawing.Utility.TranslateCoordinates(xux, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
+            u = ThisDrawing.Utility.TranslateCoordinates(org, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
 
             Select Case cmd
                 Case "TRANSX"
@@ -1007,7 +1007,7 @@ L8:
                     Exit Function
             End Select
 
-            xux = ThisDrawing.Utility.TranslateCoordinates(u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+            org = ThisDrawing.Utility.TranslateCoordinates(u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
 
         End If
 
@@ -1032,21 +1032,21 @@ L8:
 
                 Select Case cmd
                     Case "ROTX"
-                        xuz(0) = 0
-                        xuz(1) = u(0)
-                        xuz(2) = u(1)
-                        xuz = ThisDrawing.Utility.TranslateCoordinates(xuz, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, -1)
+                        yaxis(0) = 0
+                        yaxis(1) = u(0)
+                        yaxis(2) = u(1)
+                        yaxis = ThisDrawing.Utility.TranslateCoordinates(yaxis, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, -1)
                     Case "ROTY"
                         u = ThisDrawing.Utility.PolarPoint(PT000, r, 1)
-                        xuy(0) = u(0)
-                        xuy(1) = 0
-                        xuy(2) = u(1)
-                        xuy = ThisDrawing.Utility.TranslateCoordinates(xuy, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, -1)
+                        xaxis(0) = u(0)
+                        xaxis(1) = 0
+                        xaxis(2) = u(1)
+                        xaxis = ThisDrawing.Utility.TranslateCoordinates(xaxis, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, -1)
                     Case "ROTZ"
                         u = ThisDrawing.Utility.PolarPoint(PT000, r, 1)
-                        xuy = ThisDrawing.Utility.TranslateCoordinates(u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, -1)
+                        xaxis = ThisDrawing.Utility.TranslateCoordinates(u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, -1)
                         u = ThisDrawing.Utility.PolarPoint(PT000, r + PI / 2, 1)
-                        xuz = ThisDrawing.Utility.TranslateCoordinates(u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, -1)
+                        yaxis = ThisDrawing.Utility.TranslateCoordinates(u, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, -1)
                     Case Else
                         Exit Function
                 End Select
@@ -1060,17 +1060,17 @@ L8:
             i = 0
             If VarType(x) = (vbArray Or vbDouble) Then
                 If cmd = "WCS" Then
-                    xuy = x
+                    xaxis = x
                 Else
-                    xuy = ThisDrawing.Utility.TranslateCoordinates(x, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+                    xaxis = ThisDrawing.Utility.TranslateCoordinates(x, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
                 End If
                 i = 1
             End If
             If VarType(y) = (vbArray Or vbDouble) Then
                 If cmd = "WCS" Then
-                    xuz = y
+                    yaxis = y
                 Else
-                    xuz = ThisDrawing.Utility.TranslateCoordinates(y, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
+                    yaxis = ThisDrawing.Utility.TranslateCoordinates(y, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, 0)
                 End If
                 i = 1
             End If
@@ -1080,21 +1080,21 @@ L8:
                 ' deleted first so Add can reuse it.
                 On Error Resume Next
                 ThisDrawing.UserCoordinateSystems.Item("CanCADucs").Delete()
-                usr = ThisDrawing.UserCoordinateSystems.Add(xux, xuy, xuz, "CanCADucs")
+                usr = ThisDrawing.UserCoordinateSystems.Add(org, xaxis, yaxis, "CanCADucs")
                 On Error GoTo 0
                 If usr Is Nothing Then Exit Function 'failed
-                xux = usr.Origin
-                xuy = usr.XVector
-                xuz = usr.YVector
+                org = usr.Origin
+                xaxis = usr.XVector
+                yaxis = usr.YVector
                 usr.Delete()
             End If
 
         End If
 
         On Error GoTo L7
-        acUcs.Origin = xux
-        acUcs.XVector = xuy
-        acUcs.YVector = xuz
+        acUcs.Origin = org
+        acUcs.XVector = xaxis
+        acUcs.YVector = yaxis
         ThisDrawing.ActiveUCS = acUcs
         On Error GoTo 0
 
@@ -1115,8 +1115,8 @@ L7:
         Dim blockref As AcadBlockReference
         Dim blockname As String
         Dim paperspace As Boolean
-        Dim strXvector As Object
-        Dim strYvector As Object
+        Dim planeorig As Object
+        Dim planex As Object
 
         'file name = <msid>.dwg
 
@@ -1164,12 +1164,12 @@ L7:
 
             blockref = ThisDrawing.ModelSpace.InsertBlock(orig, blockname, z, z, z, 0)
 
-            strXvector = ThisDrawing.Utility.TranslateCoordinates(PT000, AcCoordinateSystem.acOCS, AcCoordinateSystem.acUCS, 0, blockref.Normal)
-            strYvector = ThisDrawing.Utility.TranslateCoordinates(PT100, AcCoordinateSystem.acOCS, AcCoordinateSystem.acUCS, 0, blockref.Normal)
+            planeorig = ThisDrawing.Utility.TranslateCoordinates(PT000, AcCoordinateSystem.acOCS, AcCoordinateSystem.acUCS, 0, blockref.Normal)
+            planex = ThisDrawing.Utility.TranslateCoordinates(PT100, AcCoordinateSystem.acOCS, AcCoordinateSystem.acUCS, 0, blockref.Normal)
 
             ' Here ang is in degrees; subtracting the block plane's X axis angle seen from the UCS
             ' measures the rotation from the UCS X axis.
-            ang = Tools.Deg2Rad(ang) - ThisDrawing.Utility.AngleFromXAxis(strXvector, strYvector)
+            ang = Tools.Deg2Rad(ang) - ThisDrawing.Utility.AngleFromXAxis(planeorig, planex)
 
             blockref.Rotation = ang
 
