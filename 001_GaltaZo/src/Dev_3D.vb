@@ -490,7 +490,7 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
                 If (params(0) And MASKP) <> FUS_INLINE Then
                     layer = "PLUGSNAP"
                     ' Bit 2 of the flags handed to Get3DStart marks a plug-snap device.
-                    startmode = startmode + 2
+                    startmode = startmode + ST_TAPOFF
                 End If
         End Select
 
@@ -516,9 +516,9 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
             ' Example: a plug-snap device gives 2 + 4 = 6; any other gives 4, then 4 + 64 = 68
             ' because neither low bit is set.
             If (pf And SLG1) <> 0 Then 'ok ver 0700 attention subtle : gestion du symetrique
-                startmode = startmode + 4
+                startmode = startmode + ST_90
                 If (startmode And 3) = 0 Then
-                    startmode = startmode + 64
+                    startmode = startmode + ST_Z
                 End If
             End If
         End If
@@ -552,7 +552,7 @@ Function PreInsertDev3D(ByRef params As Object, ByRef mode As Short, ByRef opt A
         If isFlex And FindParam(LEG1, params, pf, dvlst) Then
             Do
                 'get plug pt
-                If Not ToolsACAD.Get3DStart(pt4, tmp4, tmp5, 8 + opt) Then  'ok jan04
+                If Not ToolsACAD.Get3DStart(pt4, tmp4, tmp5, ST_FLEX + opt) Then  'ok jan04
                     'on remet le layer de base
                     On Error Resume Next
                     If Not (devlayer Is Nothing) Then
