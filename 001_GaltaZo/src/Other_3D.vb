@@ -130,7 +130,7 @@ Module Other_3D
  Public Sub UpdateAttRun(ByRef name As String, ByRef sset As AcadSelectionSet, ByRef bconst As Boolean)
 
   Dim i As Short
-  Dim rlbl, str As Object
+  Dim rlbl, atts As Object
   Dim blref As AcadBlockReference
 
    If sset Is Nothing Then Exit Sub
@@ -141,14 +141,14 @@ Module Other_3D
    For Each blref In sset
 
     If bconst Then
-     str = blref.GetConstantAttributes 'Merkmal
+     atts = blref.GetConstantAttributes 'Merkmal
     Else
-     str = blref.GetAttributes
+     atts = blref.GetAttributes
     End If
 
-    For i = UBound(str) To 0 Step -1
-     If str(i).TagString = "RUN" Then
-      str(i).TextString = rlbl(0)
+    For i = UBound(atts) To 0 Step -1
+     If atts(i).TagString = "RUN" Then
+      atts(i).TextString = rlbl(0)
       Exit For
      End If
     Next
@@ -170,7 +170,7 @@ Module Other_3D
   Dim bom(,) As String
   Dim sset As AcadSelectionSet
   Dim ent As AcadEntity
-  Dim blk As Object
+  Dim atts As Object
   Dim blk2 As AcadBlock
   Dim blref As AcadBlockReference
   Dim pref As String
@@ -195,16 +195,16 @@ Module Other_3D
       ' A BOMLine at the block origin is skipped.
       If ent.name = "BOMLine" And Not Tools.TooClosed(ent.InsertionPoint, blk2.Origin) Then
        blref = ent
-       blk = blref.GetAttributes
+       atts = blref.GetAttributes
        pos = 0
        qty = ""
        pref = ""
        pdim = ""
        pcom = ""
-       For i = 0 To UBound(blk)
-        Select Case blk(i).TagString
+       For i = 0 To UBound(atts)
+        Select Case atts(i).TagString
          Case "POS"
-          prop = blk(i).TextString
+          prop = atts(i).TextString
           ' The position is the number after the last dot, e.g. "RUN1.12" gives 12. It is
           ' renumbered with the current run name.
           For j = Len(prop) To 1 Step -1
@@ -213,13 +213,13 @@ Module Other_3D
           pos = Val(Mid(prop, j + 1)) ' in POS Stelle von Punkt in Lageposition
           prop = name & "." & Format(pos, "0")
          Case "QTY"
-          qty = blk(i).TextString
+          qty = atts(i).TextString
          Case "REF"
-          pref = blk(i).TextString
+          pref = atts(i).TextString
          Case "DIM"
-          pdim = blk(i).TextString
+          pdim = atts(i).TextString
          Case "COM"
-          pcom = blk(i).TextString
+          pcom = atts(i).TextString
         End Select
        Next
        If pos > 0 Then
@@ -260,16 +260,16 @@ Module Other_3D
      pref = ""
      pdim = ""
      pcom = ""
-     blk = ent.GetAttributes
+     atts = ent.GetAttributes
 
-     For i = 0 To UBound(blk)
-      Select Case blk(i).TagString
+     For i = 0 To UBound(atts)
+      Select Case atts(i).TagString
        Case "REF"
-        pref = RTrim(blk(i).TextString)
+        pref = RTrim(atts(i).TextString)
        Case "DIM"
-        pdim = RTrim(blk(i).TextString)
+        pdim = RTrim(atts(i).TextString)
        Case "COM"
-        pcom = RTrim(blk(i).TextString)
+        pcom = RTrim(atts(i).TextString)
       End Select
      Next
 
@@ -304,10 +304,10 @@ Module Other_3D
      End If
 
      If Not bExport Then
-      blk = ent.GetAttributes
-      For i = 0 To UBound(blk)
+      atts = ent.GetAttributes
+      For i = 0 To UBound(atts)
        ' Only changed attributes are written.
-       If blk(i).TagString = "POS" And blk(i).TextString <> prop Then blk(i).TextString = prop
+       If atts(i).TagString = "POS" And atts(i).TextString <> prop Then atts(i).TextString = prop
       Next
      End If
 
@@ -335,7 +335,7 @@ Module Other_3D
  Public Function EditBOM(ByRef Ext As Short) As Short
   Dim i As Short
   Dim pos As Short
-  Dim b As Object
+  Dim pickpt As Object
   Dim vert, vvar As Object
   Dim ent As AcadEntity
   Dim blref As AcadBlockReference
@@ -352,7 +352,7 @@ Module Other_3D
      msg = 1731
     End If
 
-    ok = ToolsACAD.GetEntity(ent, b, Language.GetMsg(msg))
+    ok = ToolsACAD.GetEntity(ent, pickpt, Language.GetMsg(msg))
 
     If Not ok Then Exit Do
 
@@ -369,15 +369,15 @@ Module Other_3D
 
       ' Moves the pick point into block-definition coordinates by translation only, to compare it
       ' with the line bounding boxes.
-      b(0) = b(0) - blref.InsertionPoint(0) + blk.Origin(0)
-      b(1) = b(1) - blref.InsertionPoint(1) + blk.Origin(1)
+      pickpt(0) = pickpt(0) - blref.InsertionPoint(0) + blk.Origin(0)
+      pickpt(1) = pickpt(1) - blref.InsertionPoint(1) + blk.Origin(1)
 
       For Each ent In blk
 
        If ent.ObjectName = "AcDbBlockReference" Then
         If ent.name = "BOMLine" And Not Tools.TooClosed(ent.InsertionPoint, blk.Origin) Then
          ent.GetBoundingBox(vert, vvar)
-         If b(0) >= vert(0) And b(0) <= vvar(0) And b(1) >= vert(1) And b(1) <= vvar(1) Then
+         If pickpt(0) >= vert(0) And pickpt(0) <= vvar(0) And pickpt(1) >= vert(1) And pickpt(1) <= vvar(1) Then
           blref = ent
           vert = blref.GetAttributes
           vvar = New Object() {blref, "", "", "", "", "", name}
@@ -433,18 +433,18 @@ Module Other_3D
  Public Sub UpdateBOM(ByRef name As String, ByRef sset As AcadSelectionSet)
 
   Dim blref As AcadBlockReference
-  Dim ent As AcadBlock
+  Dim blk As AcadBlock
 
 
    If sset Is Nothing Then Exit Sub
    If sset.Count = 0 Then Exit Sub
 
    blref = sset.Item(0)
-   ent = ThisDrawing.Blocks.Item(blref.Name)
+   blk = ThisDrawing.Blocks.Item(blref.Name)
 
    On Error Resume Next
    ThisDrawing.Blocks.Item("BOM_" & name).Delete()
-   ent.Name = "BOM_" & name
+   blk.Name = "BOM_" & name
    On Error GoTo 0
 
  End Sub
@@ -468,11 +468,11 @@ Module Other_3D
   Dim leader As AcadLeader
   Dim str As String
   Dim vert As String
-  Dim vvar As String
+  Dim labtext As String
   Dim pname As String
   Dim scale As Double
   Dim vlead(5) As Double
-  Dim vins, vref, vlab, vdat, vpos, voff As Object
+  Dim xtype, xdata, vlab, vdat, vpos, voff As Object
   Dim bFirst As Boolean
 
    If opts < 0 Then
@@ -505,7 +505,7 @@ Module Other_3D
     For i = k - 1 To 0 Step -1
 
      blref = blrefs(i)
-     j = 0 : vert = "" : vvar = ""
+     j = 0 : vert = "" : labtext = ""
      vlab = blref.GetAttributes
      For k = 0 To UBound(vlab)
       If (opts And 1) = 1 And vlab(k).TagString = "POS" Then j = Val(vlab(k).TextString)
@@ -533,7 +533,7 @@ Module Other_3D
       vlab = blref.GetConstantAttributes 'Merkmal
       For k = 0 To UBound(vlab)
        If vlab(k).TagString = "LAB_" Then
-        vvar = vlab(k).TextString
+        labtext = vlab(k).TextString
        End If
       Next
      End If
@@ -543,18 +543,18 @@ Module Other_3D
      sset = Nothing : nblk = Nothing
 
      ' XData code 1005 holds the label handle and 1012 the leader anchor offset in the device OCS.
-     blref.GetXData("GaltaZo", vins, vref)
+     blref.GetXData("GaltaZo", xtype, xdata)
 
-     If Not vref Is Nothing Then
-      For k = UBound(vref) To 0 Step -1
-       If vins(k) = 1005 Then 'RUN
+     If Not xdata Is Nothing Then
+      For k = UBound(xdata) To 0 Step -1
+       If xtype(k) = 1005 Then 'RUN
         On Error Resume Next
-        nblk = ThisDrawing.HandleToObject(vref(k))
+        nblk = ThisDrawing.HandleToObject(xdata(k))
         If Err.Number <> 0 Then nblk = Nothing
         On Error GoTo 0
        End If
-       If vins(k) = 1012 Then
-        vdat = vref(k)
+       If xtype(k) = 1012 Then
+        vdat = xdata(k)
        End If
       Next
      End If
@@ -633,13 +633,13 @@ Module Other_3D
        sset.AddItems(label)
 
        ' Device XData is only rewritten when it already exists, so the next call finds this label.
-       If Not vref Is Nothing Then
-        For k = UBound(vref) To 0 Step -1
-         If vins(k) = 1005 Then 'RUN
-          vref(k) = nblk.Handle
+       If Not xdata Is Nothing Then
+        For k = UBound(xdata) To 0 Step -1
+         If xtype(k) = 1005 Then 'RUN
+          xdata(k) = nblk.Handle
          End If
         Next
-        blref.SetXData(vins, vref)
+        blref.SetXData(xtype, xdata)
        End If
 
        ' Leader vertices are in world coordinates: the anchor first, then the label.
@@ -671,7 +671,7 @@ Module Other_3D
          Select Case vlab(k).TagString
          Case "POS" : vlab(k).TextString = "%%U" & pname & "." & Format(j, "0")
          Case "REF" : vlab(k).TextString = " " & vert
-         Case "DIM" : vlab(k).TextString = " " & vvar
+         Case "DIM" : vlab(k).TextString = " " & labtext
          End Select
         Next
 
@@ -757,7 +757,7 @@ Module Other_3D
   Dim i, l As Short
   Dim answer As MsgBoxResult
   Dim msg As String
-  Dim array, ary As Object
+  Dim basept, ary As Object
   Dim ent As AcadEntity
   Dim blref As AcadBlockReference
   Dim myblk As AcadBlock
@@ -769,7 +769,7 @@ Module Other_3D
 
    Do
 
-    ok = ToolsACAD.GetEntity(ent, array, Language.GetMsg(2280)) 'Bauteil selektieren
+    ok = ToolsACAD.GetEntity(ent, basept, Language.GetMsg(2280)) 'Bauteil selektieren
 
     If Not ok Then Exit Sub
 
@@ -822,9 +822,9 @@ Module Other_3D
 
     msg = "" & Chr(10) & Language.GetMsg(2284) & " "
     vert = ThisDrawing.GetVariable("BLIPMODE") : ThisDrawing.SetVariable("BLIPMODE", 0)
-    array = ToolsACAD.GetPoint(Nothing, msg) ' Nothing on cancel, where Utility.GetPoint raises
+    basept = ToolsACAD.GetPoint(Nothing, msg) ' Nothing on cancel, where Utility.GetPoint raises
     ' BLIPMODE is restored whether or not a point was picked.
-    ok = Not array Is Nothing : ThisDrawing.SetVariable("BLIPMODE", vert)
+    ok = Not basept Is Nothing : ThisDrawing.SetVariable("BLIPMODE", vert)
 
     If ok Then
 
@@ -836,7 +836,7 @@ Module Other_3D
 
      ' The picked point becomes the block origin, and the block is inserted there under the world
      ' UCS so the geometry stays in place.
-     myblk = ThisDrawing.Blocks.Add(array, "*D")
+     myblk = ThisDrawing.Blocks.Add(basept, "*D")
      ThisDrawing.CopyObjects(el, myblk)
 
      ary = New Object() {Nothing, "?", "", "", "", Run.CurrentRun(0)}
@@ -861,7 +861,7 @@ Module Other_3D
 
      msg = "BLOCK_" & myblk.Name
 
-     blref = ToolsACAD.Insert(msg, array)
+     blref = ToolsACAD.Insert(msg, basept)
 
      ToolsACAD.UCS("POP")
 
@@ -900,7 +900,7 @@ Module Other_3D
   Dim blrefs() As AcadBlockReference
   Dim blref As AcadBlockReference
   Dim str As String
-  Dim sup As Object
+  Dim runrec As Object
   Dim pt(2) As Double
 
    If opts < 0 Then
@@ -948,8 +948,8 @@ Module Other_3D
 
      ' The support macro is chosen by the first three characters of the run product, or of the
      ' device REF_ when the run has no XRecord.
-     If ToolsACAD.GetXRecord("Run", name, sup) = 0 Then
-      str = sup(1)
+     If ToolsACAD.GetXRecord("Run", name, runrec) = 0 Then
+      str = runrec(1)
      Else
       str = vvar(0)
      End If
@@ -1043,12 +1043,12 @@ Module Other_3D
   Dim entity, subent As AcadEntity
   Dim blref, myblref As AcadBlockReference
   Dim pmesh1, pmesh2 As AcadPolygonMesh
-  Dim bname, su As String
+  Dim bname, devref As String
   Dim pos, pname As String
 
    atr = ent.GetConstantAttributes 'Merkmal
    For idx = 0 To UBound(atr)
-    If atr(idx).TagString = "REF_" Then su = RTrim(atr(idx).TextString)
+    If atr(idx).TagString = "REF_" Then devref = RTrim(atr(idx).TextString)
    Next
 
   'jsup: location of support for button1
@@ -1171,7 +1171,7 @@ Module Other_3D
        If atr > 0 Then
         ' For KR types with RU at position 8 and two contact meshes, sup(3..5) hold the two
         ' distances and ±1 showing which mesh is kept.
-        If Not pmesh1 Is Nothing And Left(su, 2) = "KR" And Mid(su, 8, 2) = "RU" Then
+        If Not pmesh1 Is Nothing And Left(devref, 2) = "KR" And Mid(devref, 8, 2) = "RU" Then
          sup(3) = Tools.GetDistance(pmesh2.Coordinate(0), pmesh2.Coordinate(atr))
          sup(4) = Tools.GetDistance(pmesh1.Coordinate(0), pmesh1.Coordinate(atr))
          If Tools.GetDistance(pmesh2.Coordinate(0), pmesh2.Coordinate(atr / 2)) > Tools.GetDistance(pmesh1.Coordinate(0), pmesh1.Coordinate(atr / 2)) Then
@@ -1307,7 +1307,7 @@ Module Other_3D
       nmin = vtex(1) * 2 : If nmin < 0 Then nmin = -nmin
       hmin = vtex(2) * 2 : If hmin < 0 Then hmin = -hmin
 
-      If Left(su, 2) = "KR" And Mid(su, 8, 1) = "F" Then nmin += 40 : hmin += 40
+      If Left(devref, 2) = "KR" And Mid(devref, 8, 1) = "F" Then nmin += 40 : hmin += 40
 
       If pmesh1.MVertexCount > 2 Then 'Nur Exportart 1 (die Spalten mit mehr als 2 Kontakte vergleichen)
 
@@ -1409,7 +1409,7 @@ Module Other_3D
 
    End If
 
-   atr = New Object() {su, imin, pos, mmin, pname, msize, nmin, hmin, y, zdir, Hauptcosz, x, sup}
+   atr = New Object() {devref, imin, pos, mmin, pname, msize, nmin, hmin, y, zdir, Hauptcosz, x, sup}
 
   GetSupportInfos = atr
 
@@ -1432,8 +1432,8 @@ Module Other_3D
  Public Sub InsertSupport(ByVal name As String, ByVal ent As AcadBlockReference, ByVal supp As String, ByVal infos As Object)
 
   Dim j, m As Integer
-  Dim suppName As String
-  Dim vvar As String
+  Dim tokenChar As String
+  Dim token As String
   Dim vsupp As Object
   Dim blref As AcadBlockReference
   Dim mblk As AcadBlock
@@ -1462,22 +1462,22 @@ Module Other_3D
    ' once.
    Do
 
-    vvar = Left(supp, 5) : suppName = Left(vvar, 1)
+    token = Left(supp, 5) : tokenChar = Left(token, 1)
     supp = Mid(supp, 6)
 
     vsupp = Nothing
 
     ' R/L/U/D tokens turn the UCS through a profile. S passes the number after the letter. B
     ' applies the measured contour.
-    Select Case suppName
-    Case "R", "L", "U", "D" : vsupp = New Object() {0, vvar, 0}
-    Case "S" : vsupp = Val(Mid(vvar, 2))
+    Select Case tokenChar
+    Case "R", "L", "U", "D" : vsupp = New Object() {0, token, 0}
+    Case "S" : vsupp = Val(Mid(token, 2))
     Case "B" 'Checken ob eine Konturverschiebung stattfinden soll
      If kont(0) > 0 Then 'Kontureckpunkte Supports für Konturverschiebung
       v1(0) = kont(3) : v1(1) = kont(4) : v1(2) = kont(5) 'Vector gemessenes Bauteil
       v2 = ThisDrawing.Utility.TranslateCoordinates(v1, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, False)
-      If InStr(vvar, "w") > 0 Then width = 1 Else width = -1 'X-achse
-      If InStr(vvar, "h") > 0 Then height = 1 Else height = -1 'Y-achse
+      If InStr(token, "w") > 0 Then width = 1 Else width = -1 'X-achse
+      If InStr(token, "h") > 0 Then height = 1 Else height = -1 'Y-achse
       If width > 0 Or height > 0 Then
        v1(0) = kont(6) : v1(1) = kont(7) : v1(2) = kont(8) 'Vector X-achse
        v3 = ThisDrawing.Utility.TranslateCoordinates(v1, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, False)
@@ -1509,23 +1509,23 @@ Module Other_3D
        If height > 0 Then by = height
        ' The letters l, r, u and d shift the contour point by half the width or height. Any of
        ' them, or a c in the token, moves the UCS origin there.
-       If InStr(vvar, "l") > 0 Then
+       If InStr(token, "l") > 0 Then
         v2(1) += bx / 2
-        vvar = vvar & "c"
+        token = token & "c"
        End If
-       If InStr(vvar, "r") > 0 Then
+       If InStr(token, "r") > 0 Then
         v2(1) -= bx / 2
-        vvar = vvar & "c"
+        token = token & "c"
        End If
-       If InStr(vvar, "u") > 0 Then
+       If InStr(token, "u") > 0 Then
         v2(2) += by / 2
-        vvar = vvar & "c"
+        token = token & "c"
        End If
-       If InStr(vvar, "d") > 0 Then
+       If InStr(token, "d") > 0 Then
         v2(2) -= by / 2
-        vvar = vvar & "c"
+        token = token & "c"
        End If
-       If InStr(vvar, "c") > 0 Then
+       If InStr(token, "c") > 0 Then
         ToolsACAD.UCS("TRANSX", v2(0))
         ToolsACAD.UCS("TRANSY", v2(1))
         ToolsACAD.UCS("TRANSZ", v2(2))
@@ -1533,8 +1533,8 @@ Module Other_3D
       End If
      End If
     ' 10000 only marks that ",w=" must be appended even when the value is 0.
-    Case "W" : bx = Val(Mid(vvar, 2, 4)) : width = 10000 'Breite
-    Case "H" : by = Val(Mid(vvar, 2, 4)) : height = 10000 'Höhe
+    Case "W" : bx = Val(Mid(token, 2, 4)) : width = 10000 'Breite
+    Case "H" : by = Val(Mid(token, 2, 4)) : height = 10000 'Höhe
     Case "+", ">", "<", "^", "v"
      v1 = ThisDrawing.Utility.TranslateCoordinates(PT000, AcCoordinateSystem.acUCS, AcCoordinateSystem.acWorld, False)
      ' Everything added to model space from here on (snap, support and its exploded parts) is
@@ -1543,13 +1543,13 @@ Module Other_3D
      v2 = PT000.Clone
      ToolsACAD.Insert("suppsnap", v2)
      ' This token places the support 50 units lower along UCS Z.
-     If vvar = "+ D!R" Then v2(2) = v2(2) - 50
+     If token = "+ D!R" Then v2(2) = v2(2) - 50
      blref = ToolsACAD.Insert("support", v2)
      If Not blref Is Nothing Then
       'Check size w, h
-      If bx > 0 Or width = 10000 Then vvar = vvar & ",w=" & Format(bx, "0")
-      If by > 0 Or height = 10000 Then vvar = vvar & ",h=" & Format(by, "0")
-      Dev_3D.ExplodeStretch(blref, True, True, vvar)
+      If bx > 0 Or width = 10000 Then token = token & ",w=" & Format(bx, "0")
+      If by > 0 Or height = 10000 Then token = token & ",h=" & Format(by, "0")
+      Dev_3D.ExplodeStretch(blref, True, True, token)
      End If
      j = ThisDrawing.ModelSpace.Count - j - 1
      If j >= 0 Then
@@ -1567,8 +1567,8 @@ Module Other_3D
       For m = 0 To j : el(m).Delete() : Next m
       'Block einfügen
       ToolsACAD.UCS("WCS", PT000, PT100, PT010)
-      vvar = "BLOCK_" & mblk.Name
-      blref = ToolsACAD.Insert(vvar, v1)
+      token = "BLOCK_" & mblk.Name
+      blref = ToolsACAD.Insert(token, v1)
       blref.Update()
      End If
 
