@@ -8,16 +8,16 @@ Partial Module Dev_3D
         Dim st As Object = New Object() {0, "?", 0, "?", 0, "?", 0, "?", 0, "?", 0, "?", 0}
         Dim ind As Short = 0
         Dim lastmain As Short = 0
-        If FindParam(200, params, valu, typ) Then
+        If FindParam(LEG1, params, valu, typ) Then
             ' The start offset r1 is taken only from the leading lengths.
             st(ind) = valu - r1
-            If k = 1 And FindParam(128, params, valu, typ) Then
+            If k = 1 And FindParam(FBL1, params, valu, typ) Then
                 ind += 2
                 st(ind) = valu - r1
                 st(ind - 1) = "I" & Left(CurrentRun(1), 2) & "_fb"
             End If
             If k = 1 Or k = 0 Then
-                If FindParam(201, params, valu, typ) Then
+                If FindParam(LEG2, params, valu, typ) Then
                     ' Only the bits under mask 480 pick the direction. Under the 1024 pattern they
                     ' are shifted first, e.g. 256 becomes 64 ("R") and 160 becomes 96 ("U").
                     typ = devcode And 480
@@ -52,7 +52,7 @@ Partial Module Dev_3D
                         ' becomes "R3".
                         st(ind - 1) = st(ind - 1) + Format(valu, "0")
                     End If
-                    If FindParam(256, params, valu, typ) Then
+                    If FindParam(FBL2, params, valu, typ) Then
                         st(ind + 1) = "I" & Left(CurrentRun(1), 2) & "_fb"
                         ind += 2
                         st(ind) = valu
@@ -62,7 +62,7 @@ Partial Module Dev_3D
                 End If
             End If
             If k = 1 Or k = 2 Then
-                If FindParam(202, params, valu, typ) Then
+                If FindParam(LEG3, params, valu, typ) Then
                     If k = 1 Then
                         Select Case devcode And 32736
                             Case &H2E20, &H3140, &H3180
@@ -85,7 +85,7 @@ Partial Module Dev_3D
                         st(lastmain) = st(lastmain) + valu
                         GoTo line001
                     End If
-                    If FindParam(512, params, valu, typ) Then
+                    If FindParam(FBL3, params, valu, typ) Then
                         st(ind + 1) = "I" & Left(CurrentRun(1), 2) & "_fb"
                         ind += 2
                         st(ind) = valu
@@ -94,7 +94,7 @@ Partial Module Dev_3D
                     GoTo line001
                 End If
             End If
-            If FindParam(203, params, valu, typ) Then
+            If FindParam(LEG4, params, valu, typ) Then
                 Select Case devcode And 480
                     Case 320, 384
                         st(ind + 1) = "R"
