@@ -288,11 +288,11 @@ Partial Module Dev_3D
     ' The first element is a count, followed by pairs; a value equal to either member of a pair is
     ' swapped for the other one. Values not in the table stay unchanged.
     Select Case iFamily
-      Case 10752, 11264 : pairs = New Object() {2, &H20S, &H40S}
-      Case 11776 : pairs = New Object() {2, &H60S, &H80S}
-      Case 12288 : pairs = New Object() {8, &HA0S, &H140S, &HC0S, &H180S, &HE0S, &H120S, &H100S, &H160S}
-      Case 12800 : pairs = New Object() {8, &HA0S, &H180S, &HC0S, &H140S, &HE0S, &H160S, &H100S, &H120S}
-      Case 1024 : pairs = New Object() {4, &H60S, &H80S, &HE0S, &H100S}
+      Case ELBOW, TEE : pairs = New Object() {2, &H20S, &H40S}
+      Case ZED : pairs = New Object() {2, &H60S, &H80S}
+      Case EDGEFLAT : pairs = New Object() {8, &HA0S, &H140S, &HC0S, &H180S, &HE0S, &H120S, &H100S, &H160S}
+      Case FOURLEGS : pairs = New Object() {8, &HA0S, &H180S, &HC0S, &H140S, &HE0S, &H160S, &H100S, &H120S}
+      Case ALIM_ELBOW : pairs = New Object() {4, &H60S, &H80S, &HE0S, &H100S}
     End Select
     i = pairs(0)
     Do While i >= 1
@@ -306,7 +306,7 @@ Partial Module Dev_3D
 
     pairs = New Object() {0}
     Select Case iFamily
-      Case 11264
+      Case TEE
         pairs = New Object() {4, &H7S, &H8S, &H9S, &HAS}
       Case 512, 1024, 1536, 2048, 3072, 4096, 4608, 5120
         pairs = New Object() {10, &H8S, &H9S, &H7S, &HAS, &H3S, &H5S, &H4S, &H6S, &H1S, &H2S}
@@ -340,7 +340,7 @@ Partial Module Dev_3D
           If FindParam(203, params, vResult, vResult2) Then
             n2 = vResult
 
-            If iFamily = 12800 Then
+            If iFamily = FOURLEGS Then
 
               UpdateParam(200, params, n2, 0)
               UpdateParam(203, params, j, 0)
