@@ -1235,7 +1235,7 @@ Module Other_3D
 
     ' Adding pi points the UCS X axis opposite the snap rotation. The Y axis is turned 90 degrees
     ' one way for jsup 1 and the other way otherwise.
-    atr = ThisDrawing.Utility.PolarPoint(PT000, iloc + 3.14159265358979, 1000)
+    atr = ThisDrawing.Utility.PolarPoint(PT000, iloc + PI, 1000)
     pz = ThisDrawing.Utility.TranslateCoordinates(atr, AcCoordinateSystem.acOCS, AcCoordinateSystem.acWorld, False, myblref.Normal)
     pz = ToolsACAD.GetBlockRefCoord(ent, pz, True)
 
@@ -1369,7 +1369,7 @@ Module Other_3D
       If jloc < 0 Then jloc = -jloc
 
       'atan2(x, y): The four-quadrant inverse tangent, giving (-pi, pi]. Uses the sign of each argument to determine which quadrant to return a value for.
-      nsz = nsz + Atan2(vva2(0) - vva1(0), jloc) * 180 / 3.14159265358979
+      nsz = nsz + Atan2(vva2(0) - vva1(0), jloc) * 180 / PI
 
      End If
 
@@ -1426,7 +1426,7 @@ Module Other_3D
    ' The clamp keeps Acos defined when rounding pushes the ratio slightly past ±1.
    If z > 1 Then z = 1
    If z < -1 Then z = -1
-   GetZ = 90 - Acos(z) * 180 / 3.14159265358979
+   GetZ = 90 - Acos(z) * 180 / PI
  End Function
 
  Public Sub InsertSupport(ByVal name As String, ByVal ent As AcadBlockReference, ByVal supp As String, ByVal infos As Object)
