@@ -10,7 +10,7 @@ Partial Module Dev_3D
     '       it handles explode, delete block, delete original block.
     ':: V5 18/apr/2019
     Public Function ExplodeStretch(ByRef bl As AcadBlockReference, ByRef bDel As Boolean, ByRef bDelBlock As Boolean, Optional ByRef st As String = "0") As Object
-        Const cLive = 0.0000001
+        Const cLive = EPSILON
         Dim pw As Double, ph As Double, ents As Object
         Dim o As Object, nv As Object, j As Short, j2 As Short, t As Object
         Dim r As Object, p As AcadPolygonMesh, f As Acad3DFace, pl As Acad3DPolyline
