@@ -23,9 +23,8 @@ Partial Friend Class DlgBOM
 		ret = GetXRecord("Run", "_FIRST", vData)
 		Do While ret = 0
             CbRun.Items.Add(vData(0))
-            ' 8201 is vbArray (8192) plus vbObject (9), so CurrentRun is read only when it holds
-            ' an object array.
-            If VarType(CurrentRun) = 8201 Then
+            ' CurrentRun is read only when it holds an object array.
+            If VarType(CurrentRun) = (VariantType.Array Or VariantType.Object) Then
                 If vData(0) = CurrentRun(0) Then i = CbRun.Items.Count - 1
             End If
             ret = GetXRecord("Run", "_NEXT", vData)
