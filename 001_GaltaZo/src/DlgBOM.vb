@@ -69,7 +69,7 @@ Handles CbLayout.SelectedIndexChanged
         Dim pntbl As Object, pnt As Object, attval As Object, src As Object
         Dim SelSet As AcadSelectionSet
         Dim cpy() As AcadBlockReference
-        Dim subscale(2) As Double
+        Dim basept(2) As Double
         Dim height As Double
         Dim ent As AcadEntity
         Dim txt As String
@@ -101,13 +101,13 @@ Handles CbLayout.SelectedIndexChanged
 
         ' Rows are built at a fixed far point. The first row's insertion point later becomes the
         ' block base.
-        subscale(0) = -1000000 : subscale(1) = -1000000 : subscale(2) = 0
+        basept(0) = -1000000 : basept(1) = -1000000 : basept(2) = 0
 
         For j = 0 To cnt - 1
             ' Each row sits one header height below the previous one, measured from the first
             ' row's bounding box.
-            If j > 0 Then subscale(1) = subscale(1) - height
-            pntbl = ThisDrawing.Utility.TranslateCoordinates(subscale, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
+            If j > 0 Then basept(1) = basept(1) - height
+            pntbl = ThisDrawing.Utility.TranslateCoordinates(basept, AcCoordinateSystem.acWorld, AcCoordinateSystem.acUCS, 0)
             cpy(j) = Insert("BOMLine", pntbl, 1, 0)
 
             If j = 0 Then
@@ -147,8 +147,8 @@ Handles CbLayout.SelectedIndexChanged
         Next j
 	
 		' X is unchanged, so the base is reset to the header row's insertion point.
-		subscale(1) = -1000000
-		blk = ThisDrawing.Blocks.Add(subscale, blkname)
+		basept(1) = -1000000
+		blk = ThisDrawing.Blocks.Add(basept, blkname)
         ThisDrawing.CopyObjects(cpy, blk)
 
         ' The temporary references are removed once their copies live in the block.
