@@ -10,7 +10,7 @@ Friend Class DlgAcc
         Dim ihs As Short, fam As Short
         Dim ti As Short, n As Short, v As Short, v1 As Short, v2 As Short, p As Short, j As Short, h As Short, ty As Short
         Dim code As Short, i As Short, o As Short, t As Short
-        Dim i1 As Single, m As Single
+        Dim hdif As Single, m As Single
         DlgRet = 3
         Language.Translate(CType(Me, System.Windows.Forms.Form))
         Run.RunInCaption(CType(Me, System.Windows.Forms.Form))
@@ -100,11 +100,11 @@ Friend Class DlgAcc
         If m < 5 Then
             ' Shrinks the variant frame to the largest item count, at least 2. E.g. m = 3 removes
             ' two rows of 21 pixels, 42 in all.
-            i1 = (5 - m) * (OptAcc2.Top - OptAcc1.Top)
-            Frame4.Height = CInt(Frame4.Height - i1)
-            BtnOK.Top = CInt(BtnOK.Top - i1)
-            BtnCancel.Top = CInt(BtnCancel.Top - i1)
-            Me.Height = CInt(Me.Height - i1)
+            hdif = (5 - m) * (OptAcc2.Top - OptAcc1.Top)
+            Frame4.Height = CInt(Frame4.Height - hdif)
+            BtnOK.Top = CInt(BtnOK.Top - hdif)
+            BtnCancel.Top = CInt(BtnCancel.Top - hdif)
+            Me.Height = CInt(Me.Height - hdif)
         End If
         SetUtils(CShort(0))
     End Sub
