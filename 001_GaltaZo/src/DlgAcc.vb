@@ -12,8 +12,8 @@ Friend Class DlgAcc
         Dim code As Short, i As Short, o As Short, t As Short
         Dim hdif As Single, m As Single
         DlgRet = 3
-        Language.Translate(CType(Me, System.Windows.Forms.Form))
-        Run.RunInCaption(CType(Me, System.Windows.Forms.Form))
+        Language.Translate(Me)
+        Run.RunInCaption(Me)
         ihs = CShort(Run.CurrentRun(2))
         Run.KVar = ihs
         fam = CShort(Run.CurrentRun(3))
