@@ -128,16 +128,16 @@ Friend Class DlgEditBOM
 
         If NoLigneRef Then
 
-            Dim Il : Il = DlgVar
+            Dim LigneTab : LigneTab = DlgVar
             Cpt = 1
             NewDLigneRef = EditBOM(Cpt)
             If NewDLigneRef = 0 Or NewDLigneRef = NoLigneRef Then
-                DlgVar = Il
+                DlgVar = LigneTab
                 Exit Sub
             End If
             BlockBom = DlgVar
             ' DlgVar is restored before the loop, which reads DlgVar(6) and writes DlgVar(1).
-            DlgVar = Il
+            DlgVar = LigneTab
 
             For Each EntityBlock In BlockBom
                 If EntityBlock.ObjectName = "AcDbBlockReference" Then
@@ -146,10 +146,10 @@ Friend Class DlgEditBOM
 
                     If IsBomLine And Not TooC Then
                         LigneBlock = EntityBlock
-                        Il = LigneBlock.GetAttributes
-                        For Cpt = 0 To UBound(Il)
-                            If Il(Cpt).TagString = "POS" Then
-                                Retour = Il(Cpt).TextString
+                        LigneTab = LigneBlock.GetAttributes
+                        For Cpt = 0 To UBound(LigneTab)
+                            If LigneTab(Cpt).TagString = "POS" Then
+                                Retour = LigneTab(Cpt).TextString
                                 Cpt2 = Len(Retour)
                                 Do While Cpt2 >= 1
                                     If Mid(Retour, Cpt2, 1) = "." Then Exit Do
@@ -200,7 +200,7 @@ Friend Class DlgEditBOM
                                         Loop
                                         Retour = Strings.Left(Retour, NewDLigne) + ".." + Mid(Retour, Cpt2)
                                     End If
-                                    If Il(Cpt).TextString <> Retour Then Il(Cpt).TextString = Retour
+                                    If LigneTab(Cpt).TextString <> Retour Then LigneTab(Cpt).TextString = Retour
 
                                     ' Only the moved line can land on NewDLigneRef, because the
                                     ' other shifts stop one short of it.
@@ -221,12 +221,12 @@ Friend Class DlgEditBOM
             BomSelBlock = GetEntities(Retour, "DEV")
             If Not BomSelBlock Is Nothing Then
                 For Each BomBlock In BomSelBlock
-                    Il = BomBlock.GetAttributes
-                    For Cpt = 0 To UBound(Il)
-                        If Il(Cpt).TagString = "POS" Then
+                    LigneTab = BomBlock.GetAttributes
+                    For Cpt = 0 To UBound(LigneTab)
+                        If LigneTab(Cpt).TagString = "POS" Then
                             ' A device POS holds the bare line number, without the prefix and dot
                             ' used on BOM lines.
-                            DLigne = Val(Il(Cpt).TextString)
+                            DLigne = Val(LigneTab(Cpt).TextString)
                             NewDLigne = 0
                             If DLigne = NoLigneRef Then
                                 NewDLigne = NewDLigneRef - NoLigneRef
@@ -238,8 +238,8 @@ Friend Class DlgEditBOM
                             If DLigne > 0 And NewDLigne Then
                                 DLigne = DLigne + NewDLigne
                                 value = Format(DLigne, "0")
-                                If Il(Cpt).TextString <> value Then
-                                    Il(Cpt).TextString = value
+                                If LigneTab(Cpt).TextString <> value Then
+                                    LigneTab(Cpt).TextString = value
                                 End If
                             End If
                             Exit For
