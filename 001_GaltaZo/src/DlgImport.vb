@@ -253,7 +253,7 @@ quitq:
 
         Dim cname As String
         Dim C3DSset As AcadSelectionSet
-        Dim toto As AcadEntity
+        Dim ent As AcadEntity
 
         If Not DlgVar Is Nothing Then
 
@@ -266,9 +266,9 @@ quitq:
                     C3DSset = GetEntities(cname, "DEV")
                     If Not C3DSset Is Nothing Then
 
-                        For Each toto In C3DSset
+                        For Each ent In C3DSset
 
-                            toto.Delete()
+                            ent.Delete()
 
                         Next
 
