@@ -42,12 +42,12 @@ Friend Class DlgNewRun
 			b = False
 			' A blank makes the branch below run even for an empty source name.
 			If DlgVar = "" Then DlgVar = " "
-			' Tries "A", "A_001" … "A_999" and keeps the first for which GetXRecord returns 3; if
-			' none does, "A_999" is kept.
+			' Tries "A", "A_001" … "A_999" and keeps the first for which GetXRecord returns
+			' XREC_NEXIST; if none does, "A_999" is kept.
 			For i = 0 To 999
 				en = m(0)
 				If i > 0 Then en = en & "_" & Format(i, "000")
-				If GetXRecord("Run", en, v) = 3 Then
+				If GetXRecord("Run", en, v) = XREC_NEXIST Then
 					Exit For
 				End If
 			Next i
@@ -177,10 +177,10 @@ Friend Class DlgNewRun
 				BtnOK.Enabled = True
 			End If
 		Else
-			' A new run gets the first letter A–Z for which GetXRecord returns 3; if none does,
-			' the name stays empty and OK stays disabled.
+			' A new run gets the first letter A–Z for which GetXRecord returns XREC_NEXIST; if
+			' none does, the name stays empty and OK stays disabled.
 			For i = 65 To 90
-				If GetXRecord("Run", Chr(i), m) = 3 Then
+				If GetXRecord("Run", Chr(i), m) = XREC_NEXIST Then
 					Exit For
 				End If
 			Next i
@@ -267,11 +267,11 @@ Friend Class DlgNewRun
 			For j = 1 To 20
 				i = GetProdPol(en, rVal, j)
 				If i = 0 Then Exit For
-				If i <> -1 Then
+				If i <> GRAYED Then
 					CbPolarity.Items.Add(GetPolName(i, en))
 					SetItemData(CbPolarity, CStr(i))
 					' Keeps the earlier polarity if it is still offered, else the first code 4,
-					' else the first entry. A 0 ends the list and -1 skips an entry.
+					' else the first entry. A 0 ends the list and GRAYED skips an entry.
 					If i = pol Or (i = 4 And pVal < 0) Then
 						pVal = CbPolarity.Items.Count - 1
 					End If
@@ -310,7 +310,7 @@ Friend Class DlgNewRun
 		For j = 1 To 20
 			i = GetProdOpt(en, rVal, pVal, j)
 			If i = 0 Then Exit For
-			If i <> -1 Then
+			If i <> GRAYED Then
 				CbOption1.Items.Add(GetOptName(i))
 				SetItemData(CbOption1, CStr(i))
 				If i = opt Then
