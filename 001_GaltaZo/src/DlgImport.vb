@@ -127,7 +127,7 @@ Partial Friend Class DlgImport
         For pv = 1 To 20
 
             rc = GetProdPol(cprod, cdrate, pv)
-            If rc <> 0 And rc = cdpole And rc <> -1 Then Exit For
+            If rc <> 0 And rc = cdpole And rc <> GRAYED Then Exit For
 
         Next
 
@@ -152,7 +152,7 @@ Partial Friend Class DlgImport
         For pv = 1 To 20
 
             rc = GetProdOpt(cprod, cdrate, cdpole, pv)
-            If rc <> 0 And rc = cdopt And rc <> -1 Then Exit For
+            If rc <> 0 And rc = cdopt And rc <> GRAYED Then Exit For
 
         Next
 
