@@ -58,10 +58,9 @@ Friend Class DlgProp
 
 		EdtName.Text = Nom 'Bloc Courant
 
-		Dim sRunRec = "Run"
 		Dim RunRec As System.Object
 		' The run fields stay blank unless GetXRecord returns 0.
-		If GetXRecord(sRunRec, Nom, RunRec) = 0 Then
+		If GetXRecord("Run", Nom, RunRec) = 0 Then
 			EdtProd.Text = GetProdName(RunRec(1), 2)
 
 			EdtRating.Text = Str(RunRec(2)) & " A"
