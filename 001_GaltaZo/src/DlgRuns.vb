@@ -20,14 +20,12 @@ Friend Class DlgRuns
 	
 	Private Sub DlgRuns_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		' chargement dialogue
-        Dim kk As Object
 
         ' par defaut
         DlgRet = 3
 
         ' traduction du formulaire
-        kk = Me
-        Translate(kk)
+        Translate(Me)
 
         LoadList(Run.CurrentRun(0))
 
