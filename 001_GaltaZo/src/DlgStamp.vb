@@ -287,13 +287,13 @@ Partial Friend Class DlgStamp
     ''' </summary>
     Public Sub UpdateFields(ByVal bsave As Short)
 
-        Dim t As AcadEntity
+        Dim ent As AcadEntity
         Dim attr As AcadAttributeReference
-        Dim z As Object
-        Dim i, j, k, z2, s2 As Short
-        Dim z4 As AcadLayout
+        Dim atts As Object
+        Dim i, j, k, itag, flags As Short
+        Dim sheet As AcadLayout
         Dim c As System.Windows.Forms.Control
-        Dim f, f2, f3 As Boolean
+        Dim bShared, bCtrl, bSelected As Boolean
 
         'Init 
         If bsave < 0 Then
@@ -304,28 +304,28 @@ Partial Friend Class DlgStamp
         i = SpinLayout.Maximum
         For j = 0 To i
             If bsave <> 2 Then
-                z4 = ThisDrawing.Layouts.Item(spin(j))
+                sheet = ThisDrawing.Layouts.Item(spin(j))
             Else
-                z4 = ThisDrawing.ActiveLayout
+                sheet = ThisDrawing.ActiveLayout
             End If
             ' A field without flag 1, such as the page number, is read and written only on the
             ' selected layout.
-            f3 = z4 Is lay 'Layout actif
-            For Each t In z4.Block
-                If t.ObjectName = "AcDbBlockReference" Then
-                    z = CObj(t).GetAttributes
+            bSelected = sheet Is lay 'Layout actif
+            For Each ent In sheet.Block
+                If ent.ObjectName = "AcDbBlockReference" Then
+                    atts = CObj(ent).GetAttributes
                     'Scan items in tag array
-                    For k = UBound(z) To 0 Step -1
-                        attr = z(k)
+                    For k = UBound(atts) To 0 Step -1
+                        attr = atts(k)
                         ' Search Field
-                        For z2 = UBound(vtag) To 2 Step -3
-                            If vtag(z2) = attr.TagString Then
+                        For itag = UBound(vtag) To 2 Step -3
+                            If vtag(itag) = attr.TagString Then
                                 'Find Field
-                                s2 = vtag(z2 - 1)
-                                f = (s2 And 1) <> 0 'custom
-                                f2 = (s2 And 2) = 0 'between  block and dlg
-                                If f2 Then
-                                    c = vtag(z2 - 2) 'access dlg field
+                                flags = vtag(itag - 1)
+                                bShared = (flags And 1) <> 0 'custom
+                                bCtrl = (flags And 2) = 0 'between  block and dlg
+                                If bCtrl Then
+                                    c = vtag(itag - 2) 'access dlg field
                                 Else
                                     c = BtnOK 'btn ok
                                 End If
@@ -334,37 +334,37 @@ Partial Friend Class DlgStamp
                                     ' For DlgVar fields, BtnOK.Enabled stands in for the control
                                     ' state. An empty value is never written, so clearing a box
                                     ' leaves the attribute as it was.
-                                    If (f Or f3) And c.Enabled Then
-                                        Dim t4 As String
-                                        t4 = ""
-                                        If f2 Then
-                                            t4 = c.Text 'get text between dlg
-                                        ElseIf DlgVar(vtag(z2 - 2)) <> UNV Then
-                                            t4 = DlgVar(vtag(z2 - 2)) 'get text between globals #Unavailable#
+                                    If (bShared Or bSelected) And c.Enabled Then
+                                        Dim txt As String
+                                        txt = ""
+                                        If bCtrl Then
+                                            txt = c.Text 'get text between dlg
+                                        ElseIf DlgVar(vtag(itag - 2)) <> UNV Then
+                                            txt = DlgVar(vtag(itag - 2)) 'get text between globals #Unavailable#
                                         End If
-                                        If t4 <> "" Then
-                                            attr.TextString = t4 'Set text to attr
+                                        If txt <> "" Then
+                                            attr.TextString = txt 'Set text to attr
                                         End If
                                     End If
                                 Else
-                                    If f Or f3 Then 'Init
+                                    If bShared Or bSelected Then 'Init
                                         ' A shared field takes the first value met across the
                                         ' layouts, but the selected layout always overrides it.
-                                        If ((s2 And 1024) = 0) Or f3 Then 'Dlg mode
-                                            If f2 Then
+                                        If ((flags And 1024) = 0) Or bSelected Then 'Dlg mode
+                                            If bCtrl Then
                                                 c.Text = attr.TextString 'get from block
                                             Else
-                                                DlgVar(vtag(z2 - 2)) = attr.TextString 'set from block
+                                                DlgVar(vtag(itag - 2)) = attr.TextString 'set from block
                                             End If
                                         End If
-                                        vtag(z2 - 1) = (s2 Or 1024)
+                                        vtag(itag - 1) = (flags Or 1024)
 
-                                        If f2 Then
+                                        If bCtrl Then
                                             c.Enabled = True
                                             If Not (c Is EdtInd) And Not (c Is EdtModif) Then
                                                 ' Per-layout fields are tinted when several layouts
                                                 ' are listed. Here i still holds SpinLayout.Maximum.
-                                                If f Or i = 0 Then
+                                                If bShared Or i = 0 Then
                                                     c.BackColor = System.Drawing.SystemColors.Window 'default
                                                 Else
                                                     c.BackColor = System.Drawing.SystemColors.Info
@@ -374,25 +374,25 @@ Partial Friend Class DlgStamp
                                     End If
                                 End If
                             End If
-                        Next z2
+                        Next itag
                     Next k
                 End If
-            Next t
+            Next ent
             If bsave = 2 Then
                 Exit For 'Save Un seul layout
             End If
         Next j
 
         If bsave = 0 Then 'Clear custom flags for init and checkbox fields
-            For z2 = UBound(vtag) To 2 Step -3
-                s2 = vtag(z2 - 1)
-                f2 = (s2 And 2) = 0 'between dlg and globals
-                If (s2 And 1024) = 0 Then
-                    If f2 Then
-                        c = vtag(z2 - 2)
+            For itag = UBound(vtag) To 2 Step -3
+                flags = vtag(itag - 1)
+                bCtrl = (flags And 2) = 0 'between dlg and globals
+                If (flags And 1024) = 0 Then
+                    If bCtrl Then
+                        c = vtag(itag - 2)
                         ' And binds tighter than Or: clear when flag 4 is absent, or when the
                         ' control is CbScale and there is no viewport.
-                        If (s2 And 4) = 0 Or c Is CbScale And pvp Is Nothing Then
+                        If (flags And 4) = 0 Or c Is CbScale And pvp Is Nothing Then
                             c.Text = ""
                             c.Enabled = False
                             If Not Object.ReferenceEquals(c, EdtInd) And Not _
@@ -408,13 +408,13 @@ Partial Friend Class DlgStamp
                     Else
                         ' UNV marks a revision attribute the block lacks, as distinct from one
                         ' that is present but empty.
-                        DlgVar(vtag(z2 - 2)) = UNV
+                        DlgVar(vtag(itag - 2)) = UNV
                     End If
                 Else
                     ' Clears the found-marker so the next pass starts fresh.
-                    vtag(z2 - 1) = s2 And (Not 1024)
+                    vtag(itag - 1) = flags And (Not 1024)
                 End If
-            Next z2
+            Next itag
 
             If EdtInd.Text <> "" Then  'Recherche modification associée à l'indice
                 i = 0
@@ -434,11 +434,11 @@ Partial Friend Class DlgStamp
 
         Else
             If bsave = 2 Then
-                z4 = ThisDrawing.ActiveLayout
+                sheet = ThisDrawing.ActiveLayout
             Else
-                z4 = lay
+                sheet = lay
             End If
-            UpdateZoom(z4)
+            UpdateZoom(sheet)
         End If
 
     End Sub
