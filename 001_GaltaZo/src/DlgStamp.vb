@@ -179,7 +179,7 @@ Partial Friend Class DlgStamp
         If CbScale.SelectedIndex = 0 AndAlso Not pvp Is Nothing Then
             Dim j As Double
             Dim s As Short
-            Dim i As String
+            Dim txt As String
             For s = CbScale.Items.Count - 1 To 1 Step -1
                 If pvp.StandardScale = vzoom(s) Then
                     CbScale.Text = CbScale.Items.Item(s)
@@ -193,13 +193,13 @@ Partial Friend Class DlgStamp
                 If j <> 0 Then
                     ' Example: a CustomScale of 0.004 gives j = 250, shown as "1:250".
                     j = 1 / j
-                    i = "1:" & Format(j, "0.###")
-                    s = Len(i)
-                    If Mid(i, s, 1) = "." Or Mid(i, s, 1) = "," Then
-                        i = Microsoft.VisualBasic.Left(i, s - 1)
+                    txt = "1:" & Format(j, "0.###")
+                    s = Len(txt)
+                    If Mid(txt, s, 1) = "." Or Mid(txt, s, 1) = "," Then
+                        txt = Microsoft.VisualBasic.Left(txt, s - 1)
                     End If
                     ' Posted so that the text is set after this handler has returned.
-                    Me.BeginInvoke(New delegateText(AddressOf ScaleText), i)
+                    Me.BeginInvoke(New delegateText(AddressOf ScaleText), txt)
                 End If
             End If
         End If
