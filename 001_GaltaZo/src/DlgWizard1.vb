@@ -14,7 +14,7 @@ Friend Class DlgWizard1
 	Private Sub DlgWizard1_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		Dim p, ndev, is1, i, u, k As Short
 		Dim msg As String
-		Dim threshold As Single
+		Dim offset As Single
 		
 		' The result stays 3 unless OK (1) or Cancel (2) sets it.
 		DlgRet = 3
@@ -24,10 +24,10 @@ Friend Class DlgWizard1
 		
 		If CurrentRun(1) <> "KSAnew" Then
 			Frame4.Visible = False
-			threshold = BtnOK.Top - Frame4.Top
-			BtnOK.Top = BtnOK.Top - threshold
-			BtnCancel.Top = BtnCancel.Top - threshold
-			Me.Height = Me.Height - threshold
+			offset = BtnOK.Top - Frame4.Top
+			BtnOK.Top = BtnOK.Top - offset
+			BtnCancel.Top = BtnCancel.Top - offset
+			Me.Height = Me.Height - offset
 			bSprinkler = False
 		Else
 			bSprinkler = True
