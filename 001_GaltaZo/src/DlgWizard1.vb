@@ -238,7 +238,7 @@ next_i:
 	End Sub
 	
 	Private Sub BtnOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BtnOK.Click
-		Dim j, [type], pipediam, qunit As Short
+		Dim [type], pipediam, qunit As Short
 		
 		DlgRet = 1
 		Me.Hide()
@@ -271,8 +271,7 @@ next_i:
 			ToolsACAD.UCS("POP", Nothing, Nothing, Nothing)
 			If bSprinkler And ChkSpk.Enabled And ChkSpk.Checked Then
 				ret = New Object() {CShort(21505)}
-				j = 21505
-				Call FindUdev(j, ret)
+				Call FindUdev(21505S, ret)
 				' With 5 bars, 4 heads are placed one bar length apart, starting one bar along X.
 				If qunit > 2 Then
 					ret = AddOptionsParam(ret, New Object() {vbNullString, CShort(213), qunit - 1, pipediam})
