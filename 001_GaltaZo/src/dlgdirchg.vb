@@ -658,11 +658,10 @@ Friend Class DlgDirChg
 
     Private Sub UpdateAngle()
         Dim v, v2 As Object
-        Dim u As Short
         Dim w As Short = 90
         Dim s As String
         If VarType(DlgVar) <> VariantType.Short Then
-            u = 6 : If FindParam(u, DlgVar, v, v2) Then w = v
+            If FindParam(6, DlgVar, v, v2) Then w = v
         End If
         ' 90 is the default and is not shown. Str puts a space before a positive number, so 45
         ' shows as the message followed by " 45".
