@@ -661,7 +661,7 @@ Friend Class DlgDirChg
         Dim w As Short = 90
         Dim s As String
         If VarType(DlgVar) <> VariantType.Short Then
-            If FindParam(6, DlgVar, v, v2) Then w = v
+            If FindParam(ANGL, DlgVar, v, v2) Then w = v
         End If
         ' 90 is the default and is not shown. Str puts a space before a positive number, so 45
         ' shows as the message followed by " 45".
