@@ -736,7 +736,7 @@ Fin:
 			End If
 		End If
 		If prod = "KH" Then
-			UCS("ROTX", Nothing, Nothing, 3.14159265358979)
+			UCS("ROTX", Nothing, Nothing, PI)
 			m = m + 32
 			m3 = m3 - 1
 		End If
