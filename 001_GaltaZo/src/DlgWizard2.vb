@@ -315,7 +315,7 @@ Friend Class DlgWizard2
 	End Sub
 	
 	Private Sub MinMaxK()
-		Dim k3 As Short
+		Dim wSpk As Short
 		
 		Select Case prod
 			Case "KS"
@@ -337,23 +337,23 @@ Friend Class DlgWizard2
 				Pmax1 = 1200
 				Pdef = 1000
 				If ChkSpk.Checked Then
-					k3 = 650
+					wSpk = 650
 					If CurrentRun(1) = "KTC" And CurrentRun(2) >= 2000 Then
 						If CurrentRun(2) >= 4000 Then
-							k3 = 950
+							wSpk = 950
 						Else
-							k3 = 750
+							wSpk = 750
 						End If
 					End If
 					If Opt1.Checked Then
-						rmin = k3 + 2400
+						rmin = wSpk + 2400
 						rmax = 5200
-						' For example, with k3 650 the default is 325 + 100 + 600 = 1025.
-						Pdef = k3 / 2 + 100 + Pdelta
+						' For example, with wSpk 650 the default is 325 + 100 + 600 = 1025.
+						Pdef = wSpk / 2 + 100 + Pdelta
 					Else
 						rmin = 2500
 						rmax = 4000
-						Pmin1 = k3 / 2
+						Pmin1 = wSpk / 2
 					End If
 				Else
 					If Opt1.Checked Then
@@ -383,10 +383,10 @@ Friend Class DlgWizard2
 				Pdef = Pmin1
 			Case "KR"
 				Pdelta = 0
-				If ChkSpk.Checked Then k3 = 650 Else k3 = 200
+				If ChkSpk.Checked Then wSpk = 650 Else wSpk = 200
 				' With ChkSpk this gives 650/2 + 100 = 425 and Pmax1 = 3000 - 425 - 200 = 2375.
 				' Without it, the limits are 200 and 2600.
-				Pmin1 = k3 / 2 + 100 + Pdelta
+				Pmin1 = wSpk / 2 + 100 + Pdelta
 				Pmax1 = 3000 - Pmin1 - 200
 				Pdef = 1000
 				rmin = 2500
