@@ -220,15 +220,15 @@ Friend Class DlgWizard2
 	End Sub
 	
 	Private Sub MinMaxP()
-		Dim k7, k6, k4, k3, Pmin, Pmax, Pm0, Pm1, Hnm0, Pup, Pdn As Short
+		Dim Phigh, PminH, PmaxH, Plow, Pmin, Pmax, Pbelow, Pcur, Hcur, Pup, Hbelow As Short
 		Dim msg As Short
 		Dim bShow As Boolean
 		
-		Hnm0 = floors(floor, 0)
-		Pm1 = floors(floor, 1)
+		Hcur = floors(floor, 0)
+		Pcur = floors(floor, 1)
 		If floor > 0 Then
-			Pdn = floors(floor - 1, 0)
-			Pm0 = floors(floor - 1, 1) + floors(floor - 1, 2)
+			Hbelow = floors(floor - 1, 0)
+			Pbelow = floors(floor - 1, 1) + floors(floor - 1, 2)
 		End If
 		Pup = 0
 		If floor < nfloor Then Pup = floors(floor + 1, 1)
@@ -241,61 +241,61 @@ Friend Class DlgWizard2
 		End If
 		If floor = 0 Then
 			msg = 0
-			k3 = 0
-			k7 = 0
+			Plow = 0
+			Phigh = 0
 		Else
 			msg = 2124
 			If floor = 1 Then
 				If prod = "KS" Then
-					k3 = 900
-					k7 = 2300
+					Plow = 900
+					Phigh = 2300
 				Else
-					k3 = rmin
-					k7 = rmax
+					Plow = rmin
+					Phigh = rmax
 					If prod = "KT" Then
-						k3 = 500
+						Plow = 500
 						If Opt1.Checked Then
-							k7 = 3000
+							Phigh = 3000
 						Else
-							k7 = 2000
+							Phigh = 2000
 						End If
 					End If
 					If prod = "KR" Then
-						k3 = 500
-						k7 = 3000
+						Plow = 500
+						Phigh = 3000
 					End If
 				End If
-				k3 = k3 - Pdn + Pdelta
-				k7 = k7 - Pdn + Pdelta
+				Plow = Plow - Hbelow + Pdelta
+				Phigh = Phigh - Hbelow + Pdelta
 				If Chk2PG.Checked And Not b2PGinv Then 'Option modif modèle nouveau système double portée; reportée
-					k3 = k3 - rmin
-					k7 = k7 - rmax
+					Plow = Plow - rmin
+					Phigh = Phigh - rmax
 				End If
 			Else
-				k3 = rmin + Pm0 - Pdn
-				k7 = rmax + Pm0 - Pdn
+				Plow = rmin + Pbelow - Hbelow
+				Phigh = rmax + Pbelow - Hbelow
 			End If
 			' The span must also keep this floor's height between rmin and rmax once the span
 			' above is counted.
 			If floor < nfloor Then
-				k6 = Hnm0 + Pup - rmax
-				If k6 > k3 Then k3 = k6
-				k4 = Hnm0 + Pup - rmin
-				If k4 < k7 Then k7 = k4
+				PminH = Hcur + Pup - rmax
+				If PminH > Plow Then Plow = PminH
+				PmaxH = Hcur + Pup - rmin
+				If PmaxH < Phigh Then Phigh = PmaxH
 			End If
-			If k3 < Pmin Then k3 = Pmin
-			If k7 > Pmax Then k7 = Pmax
+			If Plow < Pmin Then Plow = Pmin
+			If Phigh > Pmax Then Phigh = Pmax
 		End If
 		
 		bShow = msg > 0 And Not ChkFeeder.Checked
 		TxtP.Visible = bShow
 		EdtP.Visible = bShow
 		TxtP.Text = "- " & GetMsg(msg)
-		bShow = bShow And Not (k3 = k7)
+		bShow = bShow And Not (Plow = Phigh)
 		TxtMinP.Visible = bShow
 		TxtMaxP.Visible = bShow
-		TxtMinP.Text = Format(k3 - 1, "0") & " mm <"
-		TxtMaxP.Text = "< " & Format(k7 + 1, "0") & " mm"
+		TxtMinP.Text = Format(Plow - 1, "0") & " mm <"
+		TxtMaxP.Text = "< " & Format(Phigh + 1, "0") & " mm"
 		EdtP.ReadOnly = Not bShow
 		If bShow Then
 			EdtP.BackColor = System.Drawing.SystemColors.Window
@@ -306,11 +306,11 @@ Friend Class DlgWizard2
 		' A negative span is a provisional default set by BtnAdd, BtnDel or chk2P. Here it is made
 		' positive, clamped into the current range and stored. For example, -1000 with a range of
 		' 1200..1400 becomes 1200.
-		If Pm1 < 0 Then
-			Pm1 = -Pm1
-			If Pm1 < k3 Then Pm1 = k3
-			If Pm1 > k7 Then Pm1 = k7
-			floors(floor, 1) = Pm1
+		If Pcur < 0 Then
+			Pcur = -Pcur
+			If Pcur < Plow Then Pcur = Plow
+			If Pcur > Phigh Then Pcur = Phigh
+			floors(floor, 1) = Pcur
 		End If
 	End Sub
 	
