@@ -395,58 +395,58 @@ Friend Class DlgWizard2
 	End Sub
 	
 	Private Sub Enbl2P()
-		Dim m1, m7, m2, m3, m4, m6, Pup, dn As Short
-		Dim m0 As Boolean
+		Dim Hcur, Hbelow, m2, Plow, PmaxH, PminH, Pup, dn As Short
+		Dim bEnable As Boolean
 		
 		If Not Chk2P.Visible Then Exit Sub
-		m1 = floors(floor, 0)
+		Hcur = floors(floor, 0)
 		If floor > 0 Then
-			m7 = floors(floor - 1, 0)
+			Hbelow = floors(floor - 1, 0)
 			dn = floors(floor - 1, 1) + floors(floor - 1, 2)
 		End If
 		Pup = 0
 		If floor < nfloor Then Pup = floors(floor + 1, 1)
 		If floors(floor, 2) > 0 Then
-			m0 = True
+			bEnable = True
 		Else
-			If m1 > 0 Then
+			If Hcur > 0 Then
 				If floor = 0 Then
 					If floor < nfloor Then
-						m2 = m1 + Pup - Pdelta
+						m2 = Hcur + Pup - Pdelta
 					Else
-						m2 = m1 + Pmax1 - Pdelta
+						m2 = Hcur + Pmax1 - Pdelta
 					End If
 				Else
 					If floor = 1 Then
-						m3 = rmin - m7 + Pdelta
-						m2 = rmax - m7 + Pdelta
+						Plow = rmin - Hbelow + Pdelta
+						m2 = rmax - Hbelow + Pdelta
 					Else
-						m3 = rmin + dn - m7
-						m2 = rmax + dn - m7
+						Plow = rmin + dn - Hbelow
+						m2 = rmax + dn - Hbelow
 					End If
 					If floor < nfloor Then
-						m6 = m1 + Pup - rmax
-						If m6 > m3 Then m3 = m6
-						m4 = m1 + Pup - rmin
-						If m4 < m2 Then m2 = m4
+						PminH = Hcur + Pup - rmax
+						If PminH > Plow Then Plow = PminH
+						PmaxH = Hcur + Pup - rmin
+						If PmaxH < m2 Then m2 = PmaxH
 					End If
-					' No span fits within Pmin2..Pmax2, so m0 stays False.
-					If m3 > Pmax2 Or m2 < Pmin2 Then GoTo Fin
-					If m3 < Pmin2 Then m3 = Pmin2
+					' No span fits within Pmin2..Pmax2, so bEnable stays False.
+					If Plow > Pmax2 Or m2 < Pmin2 Then GoTo Fin
+					If Plow < Pmin2 Then Plow = Pmin2
 					If floor < nfloor Then
-						m2 = m1 + Pup - m3
+						m2 = Hcur + Pup - Plow
 					Else
-						m2 = m1 + Pmax1 - m3
+						m2 = Hcur + Pmax1 - Plow
 					End If
 				End If
 				' The second span takes 1000 mm, so the option is offered only if the remaining
 				' height still reaches rmin.
-				m0 = (m2 - 1000) >= rmin
+				bEnable = (m2 - 1000) >= rmin
 			End If
 		End If
 		
 Fin:
-		Chk2P.Enabled = m0
+		Chk2P.Enabled = bEnable
 	End Sub
 	
 	''' <summary>
