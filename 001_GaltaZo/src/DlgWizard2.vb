@@ -454,22 +454,22 @@ Fin:
 	''' because the height path may switch it to 1 so that the span is stored as well.
 	''' </summary>
 	Private Function VerifHP(ByRef k As Short) As Boolean
-		Dim nDec, k4, k5, m3, m6, idx, wSpk As Short
+		Dim nDec, vmax, vmin, Hcur, Pcur, idx, wSpk As Short
 		Dim OK, OK_j As Boolean
 		
 		If floor < 0 Or bRecurs Then Exit Function
 		' The bounds are read back from the labels that MinMaxH wrote. "(Hmin-1) mm <" plus 1
 		' gives Hmin, and Mid from char 3 of "< (Hmax+1) mm" minus 1 gives Hmax. The same applies
 		' to the span labels, so any change to the label format breaks this parse.
-		k5 = Val(TxtMinH.Text) + 1
-		k4 = Val(Mid(TxtMaxH.Text, 3)) - 1
+		vmin = Val(TxtMinH.Text) + 1
+		vmax = Val(Mid(TxtMaxH.Text, 3)) - 1
 		If prod = "KS" Then nDec = 5 Else nDec = 0
-		OK = VerifEdt(EdtH, k5, k4, nDec)
+		OK = VerifEdt(EdtH, vmin, vmax, nDec)
 		If k = 0 And OK Then
-			m3 = Val(EdtH.Text)
-			floors(floor, 0) = m3
+			Hcur = Val(EdtH.Text)
+			floors(floor, 0) = Hcur
 			idx = listFloor.Items.Count - 1 - floor
-			listFloor.Items(idx).SubItems(1).Text = Format(m3, "0")
+			listFloor.Items(idx).SubItems(1).Text = Format(Hcur, "0")
 			' For KS the span box is read-only because min equals max, so the span is stored
 			' together with the height.
 			If prod = "KS" And EdtP.ReadOnly Then
@@ -484,27 +484,27 @@ Fin:
 						wSpk = 750
 					End If
 				End If
-				m6 = Pdef
+				Pcur = Pdef
 				If Opt1.Checked Then
-					k5 = wSpk / 2 + 100 + Pdelta
-					If m6 < k5 Then m6 = k5
+					vmin = wSpk / 2 + 100 + Pdelta
+					If Pcur < vmin Then Pcur = vmin
 				Else
 					' For example, with wSpk 650 and height 3000 the upper limit is 3000 - 325 -
 					' 2300 + 600 = 975.
-					k4 = m3 - wSpk / 2 - 2300 + Pdelta
-					If m6 > k4 Then m6 = k4
+					vmax = Hcur - wSpk / 2 - 2300 + Pdelta
+					If Pcur > vmax Then Pcur = vmax
 				End If
 				' Setting EdtP.Text raises EdtP_TextChanged here, since bRecurs is False.
-				EdtP.Text = m6
+				EdtP.Text = Pcur
 				k = 1
 			End If
 		End If
-		k5 = Val(TxtMinP.Text) + 1
-		k4 = Val(Mid(TxtMaxP.Text, 3)) - 1
-		OK_j = VerifEdt(EdtP, k5, k4, nDec)
+		vmin = Val(TxtMinP.Text) + 1
+		vmax = Val(Mid(TxtMaxP.Text, 3)) - 1
+		OK_j = VerifEdt(EdtP, vmin, vmax, nDec)
 		If k = 1 And OK_j Then
-			m6 = Val(EdtP.Text)
-			floors(floor, 1) = m6
+			Pcur = Val(EdtP.Text)
+			floors(floor, 1) = Pcur
 		End If
 		
 		' nfloor < 50 keeps the next floor inside the 51 rows of floors.
