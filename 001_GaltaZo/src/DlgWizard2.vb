@@ -531,7 +531,7 @@ Fin:
 	End Sub
 	
 	Private Sub BtnAdd_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BtnAdd.Click
-		Dim n, m4 As Short
+		Dim n, h As Short
 		Dim tableau(4) As String
 		Dim msg As String
 		
@@ -561,8 +561,8 @@ Fin:
 		tableau(0) = msg
 		listFloor.Items.Insert(0, New ListViewItem(tableau))
 		
-		m4 = floors(nfloor, 0)
-		If m4 > 0 Then listFloor.Items(0).SubItems(1).Text = Format(m4, "0")
+		h = floors(nfloor, 0)
+		If h > 0 Then listFloor.Items(0).SubItems(1).Text = Format(h, "0")
 		' Selecting raises listFloor_SelectedIndexChanged, which fills the boxes from floors, so
 		' floors must be set first.
 		listFloor.Items(0).Selected = True
