@@ -709,9 +709,9 @@ Fin:
 	End Sub
 	
 	Public Sub InsertRising()
-		Dim j, n, h, m, m3, m5, m6, m7 As Short
-		Dim dPm0, dPm5, dPm7, vProp, vOpt As Object
-		Dim OK, OK4, bSilo As Boolean
+		Dim j, n, h, m, jlast, xSupp, Hcur, nSupp As Short
+		Dim dev, riser, jct, vProp, vOpt As Object
+		Dim OK, binv, bSilo As Boolean
 		
 		bSilo = False
 		If prod = "KS" Then
@@ -726,7 +726,7 @@ Fin:
 			Exit Sub
 		End If
 		
-		m3 = nfloor
+		jlast = nfloor
 		m = 6656
 		If prod = "KT" Then
 			If ChkPLUG1.Checked Then
@@ -738,76 +738,76 @@ Fin:
 		If prod = "KH" Then
 			UCS("ROTX", Nothing, Nothing, PI)
 			m = m + 32
-			m3 = m3 - 1
+			jlast = jlast - 1
 		End If
 		' KS, KT and KR stop the loop at nfloor - 1, and KH already did so above. Other products
 		' run to nfloor.
-		If prod = "KS" Or prod = "KT" Or prod = "KR" Then m3 = m3 - 1 Else FindUdev(m, Nothing)
+		If prod = "KS" Or prod = "KT" Or prod = "KR" Then jlast = jlast - 1 Else FindUdev(m, Nothing)
 		DlgVar = New Object() {m, 200S, 0, 0, 208S, 1, 0}
 		ClickJct(Me, 1)
 		ClickNinv(Me, 1)
-		dPm5 = DlgVar
-		OK = FindParam(217S, dPm5, vProp, vOpt)
-		If OK Then dPm7 = New Object() {0, 217S, vProp, vOpt}
-		OK4 = b2PG And b2PGinv Or prod = "KT" Or prod = "KH"
+		riser = DlgVar
+		OK = FindParam(217S, riser, vProp, vOpt)
+		If OK Then jct = New Object() {0, 217S, vProp, vOpt}
+		binv = b2PG And b2PGinv Or prod = "KT" Or prod = "KH"
 		
 		' Floor 0 has no span of its own, so its slot is overwritten with Pdelta. Formulas using
 		' floors(j,1) then subtract Pdelta for the ground floor.
 		floors(0, 1) = Pdelta
-		For j = 0 To m3
-			m5 = 0
+		For j = 0 To jlast
+			xSupp = 0
 			h = 0
 			If prod = "KV" And floors(j, 2) > 0 Then
-				dPm5(2) = floors(j, 2)
-				dPm5(4) = 1S
+				riser(2) = floors(j, 2)
+				riser(4) = 1S
 				UCS("PUSH", Nothing, Nothing, Nothing)
-				InsertDev3D(dPm5, OK4)
+				InsertDev3D(riser, binv)
 				UCS("POP", Nothing, Nothing, Nothing)
-				UCS("TRANSX", dPm5(2), Nothing, Nothing)
-				h = -dPm5(2)
-				m5 = h + 500
+				UCS("TRANSX", riser(2), Nothing, Nothing)
+				h = -riser(2)
+				xSupp = h + 500
 			End If
 			
 			If prod = "KS" Then
-				m6 = floors(j, 0)
+				Hcur = floors(j, 0)
 				If j = 0 Then
 					' A KS floor is built from a lower piece h plus a standard section of 2500,
 					' 2000 or 1500, chosen by the same thresholds used below. For example, a
 					' height of 3000 gives 1000 + 2000, and 2800 gives 1300 + 1500.
-					h = m6 + 450
+					h = Hcur + 450
 				Else
-					If m6 >= 3400 Then
-						h = m6 - 2500
+					If Hcur >= 3400 Then
+						h = Hcur - 2500
 					Else
-						h = m6 - 2000
+						h = Hcur - 2000
 					End If
-					If m6 < 2900 Then h = m6 - 1500
+					If Hcur < 2900 Then h = Hcur - 1500
 				End If
 				If bSilo Then n = 7 Else n = 4
-				dPm0 = New Object() {7680S + n, 200S, h, 0, 128S, h - 450, 0, 208S, 1, 1}
-				InsertDev3D(dPm0, OK4)
+				dev = New Object() {7680S + n, 200S, h, 0, 128S, h - 450, 0, 208S, 1, 1}
+				InsertDev3D(dev, binv)
 				If j = 0 And Not bSpring Then
 					n = 2
 					h = -h + 65
-				ElseIf m6 > 3500 Then
+				ElseIf Hcur > 3500 Then
 					n = 1
 					h = -700
 				Else
 					n = 0
 				End If
 				If n > 0 Then
-					dPm0 = New Object() {23552S + n}
-					FindUdev(CShort(23552 + n), dPm0)
+					dev = New Object() {23552S + n}
+					FindUdev(CShort(23552 + n), dev)
 					UCS("PUSH+TRANSX", h, Nothing, Nothing)
-					InsertDev3D(dPm0, OK4)
+					InsertDev3D(dev, binv)
 					UCS("POP", Nothing, Nothing, Nothing)
 				End If
 				If bSpk Then
-					dPm0 = New Object() {21505S}
-					FindUdev(21505S, dPm0)
-					InsertDev3D(dPm0, OK4)
+					dev = New Object() {21505S}
+					FindUdev(21505S, dev)
+					InsertDev3D(dev, binv)
 				End If
-				dPm5(0) = 6664S
+				riser(0) = 6664S
 				If floors(j + 1, 0) >= 3400 Then
 					h = 2500
 				Else
@@ -815,23 +815,23 @@ Fin:
 				End If
 				If floors(j + 1, 0) < 2900 Then
 					h = 1500
-					If CurrentRun(2) <= 400 Then dPm5(0) = 6147S
+					If CurrentRun(2) <= 400 Then riser(0) = 6147S
 				End If
 			End If
 			
 			If prod = "KT" Then
-				m6 = floors(j, 0)
+				Hcur = floors(j, 0)
 				If j = 0 Then
-					h = m6 + floors(j + 1, 1) - Pdelta
+					h = Hcur + floors(j + 1, 1) - Pdelta
 				Else
-					h = m6 + floors(j + 1, 1) - floors(j, 1) - 2000
+					h = Hcur + floors(j + 1, 1) - floors(j, 1) - 2000
 				End If
 				If bOpt1 Then
-					dPm0 = New Object() {5639S, 200S, h, 0, 208S, 1, 1}
+					dev = New Object() {5639S, 200S, h, 0, 208S, 1, 1}
 					UCS("PUSH", Nothing, Nothing, Nothing)
-					InsertDev3D(dPm0, OK4)
+					InsertDev3D(dev, binv)
 					UCS("POP", Nothing, Nothing, Nothing)
-					UCS("TRANSX", dPm0(2), Nothing, Nothing)
+					UCS("TRANSX", dev(2), Nothing, Nothing)
 					h = 2000
 				Else
 					h = h + 2000
@@ -839,23 +839,23 @@ Fin:
 			End If
 			
 			If prod = "KR" Then
-				m6 = floors(j, 0)
+				Hcur = floors(j, 0)
 				If j = 0 Then
-					h = m6 + floors(j + 1, 1) - Pdelta
+					h = Hcur + floors(j + 1, 1) - Pdelta
 					m = h
 				Else
-					h = m6 + floors(j + 1, 1) - floors(j, 1)
+					h = Hcur + floors(j + 1, 1) - floors(j, 1)
 				End If
 				' Above 3000, a piece of h - 2500 goes in first, leaving a 2500 section. For
 				' example, 3400 gives 900 + 2500.
 				If h > 3000 Then
 					m = h - 2500
-					dPm0 = New Object() {5639S, 200S, m, 0, 208S, 1, 1}
-					If OK Then dPm0 = AddOptionsParam(dPm0, dPm7)
+					dev = New Object() {5639S, 200S, m, 0, 208S, 1, 1}
+					If OK Then dev = AddOptionsParam(dev, jct)
 					UCS("PUSH", Nothing, Nothing, Nothing)
-					InsertDev3D(dPm0, OK4)
+					InsertDev3D(dev, binv)
 					UCS("POP", Nothing, Nothing, Nothing)
-					UCS("TRANSX", dPm0(2), Nothing, Nothing)
+					UCS("TRANSX", dev(2), Nothing, Nothing)
 					h = h - m
 				End If
 			End If
@@ -870,18 +870,18 @@ Fin:
 				' On the top floor the remaining height must reach 1000 for KV, or rmin otherwise.
 				' KV can fall back to a 350 section using part 5639. If it is still too short,
 				' message 2180 is shown and nothing is placed.
-				m6 = h + floors(j, 0) - floors(j, 1) + Pdelta
+				Hcur = h + floors(j, 0) - floors(j, 1) + Pdelta
 				If prod = "KV" Then
 					h = 1000
 				Else
 					h = rmin
 				End If
-				If m6 < h Then
+				If Hcur < h Then
 					If prod = "KV" Then
 						h = 350
-						dPm5(0) = 5639S
+						riser(0) = 5639S
 					End If
-					If m6 < h Then
+					If Hcur < h Then
 						MsgBox(GetMsg(2180), MsgBoxStyle.Exclamation, "GaltaZo")
 						h = 0
 					End If
@@ -889,61 +889,61 @@ Fin:
 			End If
 			
 			If h > 0 Then
-				dPm5(2) = h
-				dPm5(4) = 208S
+				riser(2) = h
+				riser(4) = 208S
 				'Cas particuliers
-				If prod = "KS" And (h = 2500 Or h = 2000 Or h = 1500) Then dPm5(4) = 1S
-				If prod = "KT" And h = 2000 Then dPm5(4) = 1S
-				If prod = "KV" And (h = 3000 Or h = 2000 Or h = 1000) Then dPm5(4) = 1S
+				If prod = "KS" And (h = 2500 Or h = 2000 Or h = 1500) Then riser(4) = 1S
+				If prod = "KT" And h = 2000 Then riser(4) = 1S
+				If prod = "KV" And (h = 3000 Or h = 2000 Or h = 1000) Then riser(4) = 1S
 				If prod = "KH" Then
 					If bFeeder Then m = 8192S Else m = 6656S
 					If j = 0 Then
 						m = m + 64
-						m7 = 1
-					ElseIf j = m3 Then
+						nSupp = 1
+					ElseIf j = jlast Then
 						m = m + 128
-						m7 = 3
+						nSupp = 3
 					Else
 						m = m + 32
-						m7 = 2
+						nSupp = 2
 					End If
 					FindUdev(m, Nothing)
-					dPm5(0) = m
-					m5 = -600
-					' This presets the part so the support block below uses 23552 + m7 instead of
+					riser(0) = m
+					xSupp = -600
+					' This presets the part so the support block below uses 23552 + nSupp instead of
 					' its default.
-					m = 23552S + m7
+					m = 23552S + nSupp
 				End If
 				If prod = "KR" Then
-					dPm5(0) = 5632S
-					If h = 4000 Then dPm5(4) = 1S
+					riser(0) = 5632S
+					If h = 4000 Then riser(4) = 1S
 				End If
 				
 				UCS("PUSH", Nothing, Nothing, Nothing)
-				InsertDev3D(dPm5, OK4)
-				If prod = "KS" And bSpk And j < m3 Then
-					dPm0 = New Object() {21505S}
-					FindUdev(21505S, dPm0)
-					InsertDev3D(dPm0, OK4)
+				InsertDev3D(riser, binv)
+				If prod = "KS" And bSpk And j < jlast Then
+					dev = New Object() {21505S}
+					FindUdev(21505S, dev)
+					InsertDev3D(dev, binv)
 				End If
 				UCS("POP", Nothing, Nothing, Nothing)
 				If (prod = "KT" Or prod = "KR") And bSpk Then
-					dPm0 = New Object() {22529S}
-					FindUdev(22529S, dPm0)
+					dev = New Object() {22529S}
+					FindUdev(22529S, dev)
 					m = h - floors(j + 1, 1) - 100
 					If prod = "KT" Then m = m - 1400
 					UCS("PUSH+TRANSX", m, Nothing, Nothing)
-					InsertDev3D(dPm0, OK4)
+					InsertDev3D(dev, binv)
 					UCS("POP", Nothing, Nothing, Nothing)
 					' m held the barrier's offset; cleared so the support below gets its default part.
 					m = 0
 				End If
-				If prod = "KV" And dPm5(0) = 5639S Then
-					dPm0 = New Object() {21505S}
-					FindUdev(21505S, dPm0)
+				If prod = "KV" And riser(0) = 5639S Then
+					dev = New Object() {21505S}
+					FindUdev(21505S, dev)
 					UCS("PUSH+ROTX", Nothing, 180, Nothing)
 					UCS("ROTZ", Nothing, 180, Nothing)
-					InsertDev3D(dPm0, OK4)
+					InsertDev3D(dev, binv)
 					UCS("POP", Nothing, Nothing, Nothing)
 				End If
 				' The origin advances by h after each floor so the next floor starts on top of it.
@@ -951,48 +951,48 @@ Fin:
 				UCS("TRANSX", h, Nothing, Nothing)
 				If prod = "KS" Then
 					If bSpring Then
-						m5 = -h - 250
+						xSupp = -h - 250
 					Else
-						m5 = -165S
+						xSupp = -165S
 					End If
 				End If
-				If prod = "KT" Then m5 = -1150S
-				If prod = "KV" Then m5 = -h + 500
+				If prod = "KT" Then xSupp = -1150S
+				If prod = "KV" Then xSupp = -h + 500
 			End If
 			
-			If m5 < 0 Then
+			If xSupp < 0 Then
 				If m = 0 Then
 					m = 23553S
 					If bSpring Then m = 23555S
 				End If
-				dPm0 = New Object() {m}
-				FindUdev(m, dPm0)
-				UCS("PUSH+TRANSX", m5, Nothing, Nothing)
+				dev = New Object() {m}
+				FindUdev(m, dev)
+				UCS("PUSH+TRANSX", xSupp, Nothing, Nothing)
 				' With bDbl the support is inserted twice, at -188 and +188 in Z. The PUSH before
 				' and the POP after this block undo the net shift.
 				If bDbl Then
 					UCS("PUSH+TRANSZ", -188, Nothing, Nothing)
-					InsertDev3D(dPm0, OK4)
+					InsertDev3D(dev, binv)
 					UCS("POP", Nothing, Nothing, Nothing)
 					UCS("TRANSZ", 188, Nothing, Nothing)
 				End If
-				InsertDev3D(dPm0, OK4)
+				InsertDev3D(dev, binv)
 				If bCantilever Then
 					m = 23556S
-					dPm0 = New Object() {m}
-					FindUdev(m, dPm0)
-					InsertDev3D(dPm0, OK4)
+					dev = New Object() {m}
+					FindUdev(m, dev)
+					InsertDev3D(dev, binv)
 					m = 23557S
-					dPm0 = New Object() {m}
-					FindUdev(m, dPm0)
-					InsertDev3D(dPm0, OK4)
+					dev = New Object() {m}
+					FindUdev(m, dev)
+					InsertDev3D(dev, binv)
 				End If
 				UCS("POP", Nothing, Nothing, Nothing)
 			End If
 		Next j
 		
-		dPm0 = New Object() {3584S}
-		If prod <> "KR" Then InsertDev3D(dPm0, OK4)
+		dev = New Object() {3584S}
+		If prod <> "KR" Then InsertDev3D(dev, binv)
 		PreInsertDev3D(Nothing, 2, 0)
 	End Sub
 End Class
