@@ -41,7 +41,7 @@ Friend Class DlgSetup
 		Dim i, maxsiz As Short
 		Dim couch, couchcan As String
 		Dim lay0 As AcadLayout
-		Dim estV As Boolean
+		Dim bHoriz As Boolean
 		Dim w, h As Double
 		
 		' Suppresses ListModel while the orientation buttons are set, so the list is rebuilt once,
@@ -62,11 +62,11 @@ Friend Class DlgSetup
 			If i >= 0 Then
 				maxsiz = i
 				lay0.GetPaperSize(w, h)
-				estV = w > h
+				bHoriz = w > h
 				' A sheet counts as landscape when the paper is wider than tall; a 90 or 270
 				' degree plot rotation swaps that.
-				If lay0.PlotRotation = AcPlotRotation.ac90degrees Or lay0.PlotRotation = AcPlotRotation.ac270degrees Then estV = Not estV
-				If estV Then
+				If lay0.PlotRotation = AcPlotRotation.ac90degrees Or lay0.PlotRotation = AcPlotRotation.ac270degrees Then bHoriz = Not bHoriz
+				If bHoriz Then
 					OptOrientH.Checked = True
 				Else
 					OptOrientV.Checked = True
