@@ -12,7 +12,7 @@ Friend Class DlgWizard1
 	Dim bKR As Boolean
 	
 	Private Sub DlgWizard1_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-		Dim p, ndev, is1, i, u, k As Short
+		Dim p, ndev, code, i, u, k As Short
 		Dim msg As String
 		Dim offset As Single
 		
@@ -47,10 +47,10 @@ Friend Class DlgWizard1
 		ndims = 0
 		u = 0
 		For i = 0 To UBound(KVar) Step p
-			is1 = KVar(i + 1)
-			If is1 = -1 Then GoTo next_i
-			is1 = is1 And 32256 'remove variant
-			If is1 <> 22 * 256 And is1 <> 24 * 256 And is1 <> 34 * 256 Then GoTo next_i
+			code = KVar(i + 1)
+			If code = -1 Then GoTo next_i
+			code = code And 32256 'remove variant
+			If code <> 22 * 256 And code <> 24 * 256 And code <> 34 * 256 Then GoTo next_i
 			For k = 0 To p - 2
 				dims(ndims, k) = KVar(1 + i + k)
 			Next k
@@ -64,11 +64,11 @@ Friend Class DlgWizard1
 			If dims(ndims, 1) > 0 Or dims(ndims, 2) > 0 Then
 				ndims = ndims + 1
 				' An item is added only when the code differs from the last kept one.
-				If is1 <> u Then
+				If code <> u Then
 					msg = GetMsg(KVar(i))
 					CbUtil.Items.Add(msg)
-					SetItemData(CbUtil, CStr(is1))
-					u = is1
+					SetItemData(CbUtil, CStr(code))
+					u = code
 				End If
 			End If
 next_i: 
@@ -79,7 +79,7 @@ next_i:
 		
 	End Sub
 	Private Sub CbUtil_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CbUtil.SelectedIndexChanged
-		Dim is1, i, k, prop, nval As Short
+		Dim code, i, k, prop, nval As Short
 		Dim msg As String
 		
 		nval = CbUtil.SelectedIndex
@@ -90,13 +90,13 @@ next_i:
 		nval = 0
 		CbProp.Items.Clear()
 		For i = 0 To ndims - 1
-			is1 = dims(i, 0)
-			If (is1 And 32256) <> k Then GoTo next_i
+			code = dims(i, 0)
+			If (code And 32256) <> k Then GoTo next_i
 			If index < 0 Then index = i
-			prop = is1 And 480
+			prop = code And 480
 			If prop > 0 Then
 				If bKR Then
-					If (is1 And 31) = 7 Then
+					If (code And 31) = 7 Then
 						msg = "ET"
 					Else
 						msg = "FT"
