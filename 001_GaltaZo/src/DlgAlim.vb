@@ -291,10 +291,9 @@ Friend Class DlgAlim
 	End Sub
 
 	Private Sub EdtLength(ByRef k As Short)
-		Dim r As Short = 0
 		If index < 0 Then Exit Sub
 		Dim txt As TextBox = Frame4.Controls.Item("EdtLength" & Format(k, "0"))
-		VerifEdt(txt, dims(index, 3 * k - 1), dims(index, 3 * k), r)
+		VerifEdt(txt, dims(index, 3 * k - 1), dims(index, 3 * k), 0)
 	End Sub
 
 	Private Sub EdtLength1_TextChanged(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles EdtLength1.TextChanged
