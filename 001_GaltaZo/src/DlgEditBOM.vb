@@ -129,8 +129,7 @@ Friend Class DlgEditBOM
         If NoLigneRef Then
 
             Dim LigneTab : LigneTab = DlgVar
-            Cpt = 1
-            NewDLigneRef = EditBOM(Cpt)
+            NewDLigneRef = EditBOM(1)
             If NewDLigneRef = 0 Or NewDLigneRef = NoLigneRef Then
                 DlgVar = LigneTab
                 Exit Sub
