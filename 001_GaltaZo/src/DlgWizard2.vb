@@ -978,13 +978,11 @@ Fin:
 				End If
 				InsertDev3D(dev, binv)
 				If bCantilever Then
-					m = 23556S
-					dev = New Object() {m}
-					FindUdev(m, dev)
+					dev = New Object() {23556S}
+					FindUdev(23556S, dev)
 					InsertDev3D(dev, binv)
-					m = 23557S
-					dev = New Object() {m}
-					FindUdev(m, dev)
+					dev = New Object() {23557S}
+					FindUdev(23557S, dev)
 					InsertDev3D(dev, binv)
 				End If
 				UCS("POP", Nothing, Nothing, Nothing)
