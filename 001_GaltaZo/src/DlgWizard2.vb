@@ -747,8 +747,8 @@ Fin:
 		ClickJct(Me, 1)
 		ClickNinv(Me, 1)
 		riser = DlgVar
-		OK = FindParam(217S, riser, vProp, vOpt)
-		If OK Then jct = New Object() {0, 217S, vProp, vOpt}
+		OK = FindParam(JCTS, riser, vProp, vOpt)
+		If OK Then jct = New Object() {0, JCTS, vProp, vOpt}
 		binv = b2PG And b2PGinv Or prod = "KT" Or prod = "KH"
 		
 		' Floor 0 has no span of its own, so its slot is overwritten with Pdelta. Formulas using
