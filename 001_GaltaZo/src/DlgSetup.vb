@@ -177,12 +177,12 @@ Friend Class DlgSetup
 	
 	Private Function SetBackground(ByRef model As String, ByRef txtlay As String) As Boolean
 		Dim i, j As Short
-		Dim couch, lay0 As String
+		Dim chars, lay0 As String
 		Dim lay1 As AcadLayout
 		Dim init, pend As Object
 		Dim w, h, f As Double
-		Dim reg0 As AcadEntity
-		Dim ptr0 As AcadBlockReference
+		Dim ent As AcadEntity
+		Dim bref As AcadBlockReference
 		Dim vpo As AcadPViewport
 		Dim estV As Boolean
 		Dim stamp As DlgStamp
@@ -195,13 +195,13 @@ Friend Class DlgSetup
 			
 			lay0 = GetMsg(1521)
 			' Characters not allowed in layout names are stripped from the localized base name.
-			couch = "<>/\:?*|,`""" ' Invalidos
+			chars = "<>/\:?*|,`""" ' Invalidos
 			
-			For i = Len(couch) To 1 Step - 1
-				j = InStr(1, lay0, Mid(couch, i, 1), CompareMethod.Binary)
+			For i = Len(chars) To 1 Step - 1
+				j = InStr(1, lay0, Mid(chars, i, 1), CompareMethod.Binary)
 				Do While j > 0
 					lay0 = Strings.Left(lay0, j - 1) & Mid(lay0, j + 1)
-					j = InStr(j, lay0, Mid(couch, i, 1), CompareMethod.Binary)
+					j = InStr(j, lay0, Mid(chars, i, 1), CompareMethod.Binary)
 				Loop 
 			Next i
 			
@@ -272,22 +272,22 @@ Friend Class DlgSetup
 		stamp.UpdateFields(-1)
 		
 		j = 0
-		For Each reg0 In ThisDrawing.PaperSpace
+		For Each ent In ThisDrawing.PaperSpace
 			estV = True
-			If reg0.ObjectName = "AcDbViewport" Then
-				If reg0 Is ThisDrawing.ActivePViewport Then
+			If ent.ObjectName = "AcDbViewport" Then
+				If ent Is ThisDrawing.ActivePViewport Then
 					estV = False
 				End If
 			End If
 			If estV Then
-				lay0 = reg0.Layer
+				lay0 = ent.Layer
 				If ("ATT_LINE,BKG_LINE,BKG_TEXT,BKG_LOGO,BKG_ATT,BKG_VIEW" Like "*" & lay0 & "*") Then
 				Else
 					j = j + 1
 				End If
-				If estV Then reg0.Delete()
+				If estV Then ent.Delete()
 			End If
-		Next reg0
+		Next ent
 		
 		' base de nuevo
 
@@ -295,25 +295,25 @@ Friend Class DlgSetup
         ' Insertion at the WCS origin at scale 1 keeps block-definition coordinates equal to paper
         ' coordinates.
         UCS("WCS", PT000, PT100, PT010)
-        ptr0 = Insert(model, PT000, 1, 0)
+        bref = Insert(model, PT000, 1, 0)
 		
 		' Ajuste de Ventana en funcion del marco del modelo
 		ThisDrawing.Regen(AcRegenType.acActiveViewport)
 		lay1.PlotType = AcPlotType.acExtents
 		lay1.CenterPlot = True
 
-        If ptr0 Is Nothing Then Exit Function
+        If bref Is Nothing Then Exit Function
 		
 		' encontrar el viewfrom del bloque
-		ptr0.GetBoundingBox(init, pend)
+		bref.GetBoundingBox(init, pend)
 		' The frame polyline on BKG_VIEW sets the viewport; without one, the whole block's extents
 		' are used.
-		For Each reg0 In ThisDrawing.Blocks.Item(ptr0.Name)
-			If reg0.ObjectName = "AcDbPolyline" And reg0.Layer = "BKG_VIEW" Then
-				reg0.GetBoundingBox(init, pend)
+		For Each ent In ThisDrawing.Blocks.Item(bref.Name)
+			If ent.ObjectName = "AcDbPolyline" And ent.Layer = "BKG_VIEW" Then
+				ent.GetBoundingBox(init, pend)
 				Exit For
 			End If
-		Next reg0
+		Next ent
 		
 		' Block coordinates are in millimetres; 254 mm becomes 10 inches.
 		If lay1.PaperUnits = AcPlotPaperUnits.acInches Then
