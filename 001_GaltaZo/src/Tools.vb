@@ -659,7 +659,6 @@ Module Tools
         cdev = 0
         ssdev = 0
         oldnbdev = ReadNumber("nbdev", 1)
-        ReDim ptparams(2)
         ptparams(0) = 0
         ptparams(1) = oldnbdev
         ptparams(2) = 0
