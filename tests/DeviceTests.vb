@@ -174,4 +174,23 @@ Public Class DeviceTests
         Assert.True(UCS("RAZ"))                           ' the stack is balanced
     End Sub
 
+    ' A KS offset to the left takes a custom first leg, as the other offsets do (250..750): the box is not fixed.
+    <Fact>
+    Public Sub KSOffsetToTheLeftTakesACustomFirstLeg()
+        NewRun("KSAnew", 400, 4)
+        Dim fixed As Boolean
+        WhenShown(Of DlgDirChg)(Sub(d)
+                                    d.Frame1.Controls.OfType(Of RadioButton)().Single(Function(o) o.Text = "Offset").Checked = True
+                                    d.CbProp.SelectedIndex = 1          ' Left, in custom lengths only
+                                    fixed = d.EdtLength1.ReadOnly
+                                    d.EdtLength1.Text = "500"
+                                    d.EdtLength2.Text = "300"
+                                    d.EdtLength3.Text = "400"
+                                    d.BtnOK.PerformClick()
+                                End Sub)
+        Cmd("CNC_Elbow", "0,0,0", "1000,0,0")
+        Assert.False(fixed)
+        Assert.Equal("A=500,B=300,C=400", Att(Devices().Single(), "DIM"))
+    End Sub
+
 End Class

@@ -278,7 +278,7 @@ Module Cat_KS
          1112, 11353S, HD, 0, 0, HD, 0, 0, HD, 0, 0, 0, 0, 0, 1S, _
          1112, 11321S, HD, 0, 0, HD, 0, 0, HD, 0, 0, 0, 0, 0, 1S, _
          1113, 11866S, 0, Hv, Hc, 0, Hyd, Hyi, 0, Hv, Hc, 0, 0, 0, FlagsD, _
-         1113, 11835S, 0, Hv, Hv, 0, Hyd, Hyi, 0, Hv, Hc, 0, 0, 0, FlagsD, _
+         1113, 11835S, 0, Hv, Hc, 0, Hyd, Hyi, 0, Hv, Hc, 0, 0, 0, FlagsD, _
          1113, 11932S, 0, HvUpDown, HcUpDown, 0, Hyd, Hyi, 0, HvUpDown, HcUpDown, 0, 0, 0, FlagsD, _
          1113, 11900S, 0, HvUpDown, HcUpDown, 0, Hyd, Hyi, 0, HvUpDown, HcUpDown, 0, 0, 0, FlagsD, _
          1114, 12559S, 0, HvUpDown, Hc, 0, Hyd, Hyr, 0, HvUpDown, HcUpDown, 0, 0, 0, FlagsD, _
