@@ -54,4 +54,22 @@ Public Class AlimTests
         Assert.Empty(Devices())
     End Sub
 
+    ' A three-pole KS 250 feed unit (block KS_alim250tri) built backwards, as its first variant is, lies
+    ' where the four-pole one does: its end face 5 before the point, its casing from the point on.
+    <Fact>
+    Public Sub ThreePoleKSFeedUnitBuiltBackwardsStartsAtThePoint()
+        NewDrawing()
+        MakeRun("A", "KSAnew", 250)          ' three-pole, the first polarity offered
+        WhenShown(Of DlgAlim)(Sub(d)
+                                  d.Frame1.Controls.OfType(Of RadioButton)().Single(Function(o) o.Text = "Feed unit").Checked = True
+                                  d.CbTyp.SelectedIndex = 0
+                                  d.CbDims.SelectedIndex = 0
+                                  d.BtnOK.PerformClick()
+                              End Sub)
+        Cmd("CNC_Alim", "0,0,0", "1000,0,0")
+        Dim xs As IEnumerable(Of Double) = ThisDrawing.Blocks.Item(Devices().Single().Name).OfType(Of AcadPolygonMesh)().SelectMany(
+            Function(m) CType(m.Coordinates, Double()).Where(Function(c, i) i Mod 3 = 0))
+        Assert.Equal({-5.0, 100.0}, {Math.Round(xs.Min()), Math.Round(xs.Max())})
+    End Sub
+
 End Class

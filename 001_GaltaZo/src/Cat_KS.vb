@@ -1343,7 +1343,7 @@ Module Cat_KS
       Else
          If N > 0 Then
             If Family = ALIM Then
-               If BlockName = "KS_alim250" Then UCS("TRANSX", -Bars1(0), Nothing, Nothing)
+               If Left(BlockName, 10) = "KS_alim250" Then UCS("TRANSX", -Bars1(0), Nothing, Nothing)
                UCS("TRANSX", N, Nothing, Nothing)
             End If
             UCS("PUSH+ROTZ", Nothing, 180, 0)
