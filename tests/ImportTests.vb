@@ -96,4 +96,17 @@ Public Class ImportTests
         Assert.Equal(3S, GetXRecord("Run", "Imp", Nothing))
     End Sub
 
+    ' A KS file of the old step (a negative option) keeps the step on the run it is imported into, also when
+    ' its run's name is taken and the new run gets another.
+    <Fact>
+    Public Sub AnOldStepFileKeepsItsStepWhenItsNameIsTaken()
+        NewDrawing()
+        MakeRun("Imp", "KSAnew", 400)
+        Dim file As String = Data & "Step.C3D"
+        IO.File.WriteAllText(file, IO.File.ReadAllText(Data & "Import.C3D").Replace("prod:KTA", "prod:KSAnew").Replace("rating:1600", "rating:400").Replace("opt:1", "opt:-1"))
+        Import(file, "", "0,0,0", "1000,0,0", "1000,0,0")
+        Dim v As Object = Nothing
+        Assert.True(GetProp("Hall", "KS_STEP", v) AndAlso v = 0)
+    End Sub
+
 End Class

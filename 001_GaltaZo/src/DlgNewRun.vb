@@ -159,12 +159,12 @@ Friend Class DlgNewRun
 			If ChkPlus.Visible Then
 				' A stored value of 0 means checked; BtnOK_Click writes 0 or Nothing.
 				If strProd.StartsWith("KT") Then
-					If GetProp(m(0), "KT_ED_STEP", v) Then
+					If GetProp(If(bArr, DlgVar, m(0)), "KT_ED_STEP", v) Then
 						ChkPlus.Checked = (v = 0)
 					End If
 				End If
 				If strProd.StartsWith("KS") Then
-					If GetProp(m(0), "KS_STEP", v) Then
+					If GetProp(If(bArr, DlgVar, m(0)), "KS_STEP", v) Then
 						ChkPlus.Checked = (v = 0)
 					End If
 				End If
