@@ -40,7 +40,7 @@ Partial Module Dev_3D
             ' giving offsets -20, 0 and 20.
             If c > 1 Then cnt = c : dsum = (1 - cnt) * b1 / 2
             If c < 0 Then cnt = 2 : mov(2) = mov(2) + (c1 - c) / 2
-            If CurrentRun(1) = "KHF" And (op <> 3 * 256 Or KVar3) Then lim = 0 Else lim = 1
+            If CurrentRun(1) = "KHF" And (op <> 6 * 256 Or KVar3) Then lim = 0 Else lim = 1
             ' Setting c to 100 reuses the c > 1 repeat path, so copies stack in z instead of
             ' spreading in y.
             If (k And 4) = 4 Then t = b1 : b1 = c1 : c1 = t : mov(2) = dsum : dsum = 0 : c = 100 : lim = 5
@@ -73,7 +73,7 @@ Partial Module Dev_3D
                 If c < 0 Then mov(2) = mov(2) + c - c1
             Next
             If Left(CurrentRun(1), 2) = "KT" Then
-                If (op = 3 * 256 And (params(0) And 480) <> 7 * 32) Then
+                If (op = 6 * 256 And (params(0) And 480) <> 7 * 32) Then
                     If FindParam(215, params, ent, r) Then
                         If ent = 2 Or ent = 3 Then mov(1) = i1 / 2 Else mov(1) = j1 / 2
                         If (k And 16) = 0 Then a1 = 50
