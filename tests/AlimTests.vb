@@ -67,9 +67,8 @@ Public Class AlimTests
                                   d.BtnOK.PerformClick()
                               End Sub)
         Cmd("CNC_Alim", "0,0,0", "1000,0,0")
-        Dim xs As IEnumerable(Of Double) = ThisDrawing.Blocks.Item(Devices().Single().Name).OfType(Of AcadPolygonMesh)().SelectMany(
-            Function(m) CType(m.Coordinates, Double()).Where(Function(c, i) i Mod 3 = 0))
-        Assert.Equal({-5.0, 100.0}, {Math.Round(xs.Min()), Math.Round(xs.Max())})
+        Dim ext As Double()() = Extent(Devices().Single())
+        Assert.Equal({-5.0, 100.0}, {ext(0)(0), ext(1)(0)})
     End Sub
 
 End Class

@@ -60,6 +60,21 @@ Public Module Host
         Return atts.First(Function(a) a.TagString = tag).TextString
     End Function
 
+    ' World extent {min, max} of the meshes and faces the device's block holds.
+    Public Function Extent(ByVal dev As AcadBlockReference) As Double()()
+        Dim pts As New List(Of Double())
+        For Each e As AcadEntity In ThisDrawing.Blocks.Item(dev.Name)
+            If TypeOf e Is AcadPolygonMesh OrElse TypeOf e Is Acad3DFace Then
+                Dim c As Double() = CType(e, Object).Coordinates
+                For i As Integer = 0 To c.Length - 1 Step 3
+                    pts.Add(New Double() {Math.Round(c(i)), Math.Round(c(i + 1)), Math.Round(c(i + 2))})
+                Next
+            End If
+        Next
+        Return {Enumerable.Range(0, 3).Select(Function(i) pts.Min(Function(p) p(i))).ToArray(),
+                Enumerable.Range(0, 3).Select(Function(i) pts.Max(Function(p) p(i))).ToArray()}
+    End Function
+
     Public Function MenuItem(ByVal tag As String) As AcadPopupMenuItem
         Return GetMenuItem(CanCADmg.Menus.Item(0), tag)
     End Function
